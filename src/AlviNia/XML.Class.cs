@@ -12,6 +12,9 @@ namespace AlviNia
         /// <summary>The reason the last failing member gave.</summary>
         public string LastError { get; set; } = "";
 
+        /// <summary>The current invoice; null until one is created or loaded.</summary>
+        internal iXML.ZUGFeRD Invoice;
+
         /// <summary>The invoice standard given to the constructor.</summary>
         internal iXML.ZUGFeRDVersion Standard = iXML.ZUGFeRDVersion.Version2;
 

@@ -17,12 +17,29 @@ namespace AlviNia
 
         public bool WriteAllBytes(string path, Byte[] bytes)
         {
-            throw new NotImplementedException();
+            try
+            {
+                File.WriteAllBytes(path, bytes);
+                return true;
+            }
+            catch (Exception ex)
+            {
+                LastError = ex.Message;
+                return false;
+            }
         }
 
         public byte[] ReadAllBytes(string path)
         {
-            throw new NotImplementedException();
+            try
+            {
+                return File.ReadAllBytes(path);
+            }
+            catch (Exception ex)
+            {
+                LastError = ex.Message;
+                return null;
+            }
         }
 
         public string GetElectronicAddressSchemeNameFromValue(string value)
@@ -158,11 +175,37 @@ namespace AlviNia
             throw new NotImplementedException();
         }
 
-        public string TempFolder { get { throw new NotImplementedException(); } }
+        /// <summary>The folder for files the caller leaves unnamed; made when missing.</summary>
+        public string TempFolder
+        {
+            get
+            {
+                string dir = Path.Combine(Path.GetTempPath(), "AlviNia");
+                Directory.CreateDirectory(dir);
+                return dir;
+            }
+        }
 
         public bool WaitForFile(string filePath, int waitTimeInMilliseconds)
         {
-            throw new NotImplementedException();
+            // Waits until the file exists and can be opened alone (the writer has closed it).
+            DateTime until = DateTime.Now.AddMilliseconds(waitTimeInMilliseconds);
+            while (true)
+            {
+                try
+                {
+                    if (File.Exists(filePath))
+                        using (File.Open(filePath, FileMode.Open, FileAccess.Read, FileShare.None))
+                            return true;
+                }
+                catch (IOException) { }
+                if (DateTime.Now >= until)
+                {
+                    LastError = "File not available: " + filePath;
+                    return false;
+                }
+                System.Threading.Thread.Sleep(100);
+            }
         }
 
         public bool ValidateXmlAgainstXsd(string xmlPath, string xsdPath, string schemaNamespace = null)
