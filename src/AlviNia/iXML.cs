@@ -24,10 +24,13 @@ namespace AlviNia
             NotDefined = 1,
             Cash = 10,
             Cheque = 20,
+            CreditTransfer = 30,
             DebitTransfer = 31,
             PaymentToBankAccount = 42,
             BankCard = 48,
             DirectDebit = 49,
+            CreditCard = 54,
+            DebitCard = 55,
             StandingAgreement = 57,
             SEPACreditTransfer = 58,
             SEPADirectDebit = 59,
@@ -73,7 +76,7 @@ namespace AlviNia
             FR_VAT_9957,
             IT_VAT_9906,
             NL_VAT_9944,
-            PEPPOL_0192,
+            NO_ORG_0192,
             IBAN_9918
         }
 
@@ -123,7 +126,8 @@ namespace AlviNia
             Export,             // G
             NotSubject,         // O
             CanaryIslands,      // L
-            CeutaMelilla        // M
+            CeutaMelilla,       // M
+            Unknown = -1        // no UNTDID 5305 code
         }
 
         public partial class TradeItem { }
