@@ -1,7 +1,7 @@
 using System;
 using System.Collections.Generic;
-using System.Globalization;
 using System.Diagnostics;
+using System.Globalization;
 using System.IO;
 using System.Linq;
 using System.Reflection;
@@ -227,7 +227,7 @@ namespace AlviNia
         public void EnableXmlSerializationCompileSwitch(int Level = (int)-1)
         {
             // Sets the framework's switch "XmlSerialization.Compilation" as its line in a config file
-            // would: any level but 0 keeps the sources XmlSerializer compiles in the temp folder.
+            // would: any level but 0 keeps the serializer files XmlSerializer generates in the temp folder.
             var keep = typeof(XmlSerializer).Assembly.GetType("System.Xml.DiagnosticsSwitches")?
                 .GetProperty("KeepTempFiles", BindingFlags.Static | BindingFlags.Public | BindingFlags.NonPublic)?.GetValue(null) as BooleanSwitch;
             if (keep == null)
