@@ -18,16 +18,6 @@ using System.Xml.Serialization;
 
 namespace AlviNia
 {
-    public partial interface iXML
-    {
-        /// <summary>A date as CII writes it: udt:DateTimeString and its format code (UNTDID 2379).</summary>
-        public partial class DocumentDate
-        {
-            public string DateTimeString = "";
-            public string Format = "102";
-        }
-    }
-
     [Serializable]
     public partial class XML
     {
