@@ -10,6 +10,10 @@ namespace SelravioPDF.NET
         /// <summary>A file embedded in a PDF.</summary>
         public class File_Attachment
         {
+            public string FileName = "";
+            public string Description = "";
+            public string MimeType = "";
+            public byte[] FileData;
         }
     }
 }
