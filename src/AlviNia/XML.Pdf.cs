@@ -49,7 +49,7 @@ namespace AlviNia
         private iXML.PDFAttachment LoadedAttachment(int Index)
         {
             if (Index >= 0 && Index < loadedAttachments.Count) return loadedAttachments[Index];
-            LastError = "No attachment at index " + Index + " (LoadPDF2Mem loaded " + loadedAttachments.Count + ").";
+            LastError = "No attachment at index " + Index;
             return null;
         }
 
@@ -85,12 +85,8 @@ namespace AlviNia
             [Optional, DefaultParameterValue("")] string Licensekey, [Optional, DefaultParameterValue("")] ref string ZUGFeRD_DocumentType, [Optional, DefaultParameterValue("")] ref string XMLMetaDataSTR)
         {
             string xmp = get_PDFMetaData_STR(InputPDF);
-            string[] fx = xmp == "" ? null : PdfJob(null, () => PdfFile.FacturX(xmp));
-            if (fx == null)
-            {
-                if (xmp != "") LastError = "The XMP metadata hold no ZUGFeRD / Factur-X values.";
-                return false;
-            }
+            string[] fx = xmp == "" ? null : PdfJob(null, () => PdfFile.FacturX(xmp) ?? throw new InvalidDataException("The XMP holds no Factur-X values."));
+            if (fx == null) return false;
             ZUGFeRD_DocumentType = fx[0];
             ZUGFeRD_FileName = fx[1];
             ZUGFeRD_Version = fx[2];
@@ -135,7 +131,7 @@ namespace AlviNia
             string Licensekey,
             bool ConverDecimalDot2Comma = false)
         {
-            // ConverDecimalDot2Comma concerns invoice text; a conversion without an invoice has none.
+            // ConverDecimalDot2Comma concerns invoice text, which a PDF alone has not.
             return PdfToFile(OutputPDF == "" ? InputPDF : OutputPDF, true, () => PdfFile.Change(File.ReadAllBytes(InputPDF), "", true, doc => null));
         }
 
@@ -144,7 +140,7 @@ namespace AlviNia
             return PdfToFile(OutPutPDF, DoOverWrite, () => PdfFile.Change(File.ReadAllBytes(InputPDF), "", false, doc =>
             {
                 foreach (string f in AttachmentFileList)
-                    PdfFile.Embed(doc, Path.GetFileName(f), File.ReadAllBytes(f), "Unspecified", "");
+                    PdfFile.Embed(doc, Path.GetFileName(f), File.ReadAllBytes(f), "Unspecified");
                 return null;
             }));
         }
@@ -169,14 +165,11 @@ namespace AlviNia
                 string[] fx = PdfFile.InvoiceValues(xml);
                 byte[] pdf = PdfFile.Change(PdfFile.Bytes(PDFInputStream), "", true, doc =>
                 {
-                    PdfFile.Embed(doc, fx[1], xml, "Alternative", "Invoice");
-                    foreach (string f in filesToAttach.Concat(new[] { AdditionalFile }).Where(f => !string.IsNullOrEmpty(f)))
-                        PdfFile.Embed(doc, Path.GetFileName(f), File.ReadAllBytes(f), "Supplement", "");
-                    PdfDocumentInformation info = doc.Info;
-                    if (!string.IsNullOrEmpty(Author)) info.Author = Author;
-                    if (!string.IsNullOrEmpty(Title)) info.Title = Title;
-                    if (!string.IsNullOrEmpty(Subject)) info.Subject = Subject;
-                    if (!string.IsNullOrEmpty(Keywords)) info.Keywords = Keywords;
+                    PdfFile.Embed(doc, fx[1], xml, "Alternative");
+                    foreach (string f in filesToAttach.Append(AdditionalFile).Where(f => !string.IsNullOrEmpty(f)))
+                        PdfFile.Embed(doc, Path.GetFileName(f), File.ReadAllBytes(f), "Supplement");
+                    foreach (var (key, value) in new[] { ("/Author", Author), ("/Title", Title), ("/Subject", Subject), ("/Keywords", Keywords) })
+                        if (!string.IsNullOrEmpty(value)) doc.Info.Elements.SetString(key, value);
                     return fx;
                 });
                 output.Write(pdf, 0, pdf.Length);
@@ -259,7 +252,6 @@ namespace AlviNia
     {
         const string FxNamespace = "urn:factur-x:pdfa:CrossIndustryDocument:invoice:1p0#";
 
-        /// <summary>The Factur-X XMP properties, in the order of the values arrays.</summary>
         static readonly string[] FxNames = { "DocumentType", "DocumentFileName", "Version", "ConformanceLevel" };
 
         internal static byte[] Bytes(Stream s)
@@ -276,7 +268,6 @@ namespace AlviNia
             return d;
         }
 
-        /// <summary>The text of an element or attribute of that local name, "" when missing.</summary>
         static string Value(XmlDocument d, string name) =>
             d.SelectSingleNode($"//*[local-name()='{name}']|//@*[local-name()='{name}']")?.InnerText ?? "";
 
@@ -286,14 +277,13 @@ namespace AlviNia
             XmlDocument d = new XmlDocument();
             d.Load(new MemoryStream(xml));
             string g = d.SelectSingleNode("//*[local-name()='GuidelineSpecifiedDocumentContextParameter']/*[local-name()='ID']")?.InnerText.ToLowerInvariant()
-                ?? throw new InvalidDataException("The XML holds no guideline ID (ExchangedDocumentContext): it is no ZUGFeRD / XRechnung invoice.");
+                ?? throw new InvalidDataException("The XML holds no guideline ID: it is no ZUGFeRD / XRechnung invoice.");
             string level = g.Contains("xrechnung") ? "XRECHNUNG" : g.Contains("extended") ? "EXTENDED" : g.Contains("basicwl") ? "BASIC WL"
                 : g.Contains("basic") ? "BASIC" : g.Contains("minimum") ? "MINIMUM" : g.Contains("en16931") ? "EN 16931"
                 : throw new InvalidDataException("Unknown guideline ID: " + g);
             return new[] { "INVOICE", level == "XRECHNUNG" ? "xrechnung.xml" : "factur-x.xml", "1.0", level };
         }
 
-        /// <summary>The Factur-X values of XMP metadata, or null when it has none.</summary>
         internal static string[] FacturX(string xmp)
         {
             XmlDocument d = LoadXml(xmp);
@@ -307,15 +297,15 @@ namespace AlviNia
             return x == null ? null : Encoding.UTF8.GetString(x);
         }
 
-        /// <summary>The files of the EmbeddedFiles name tree: name and file specification.</summary>
-        static List<KeyValuePair<string, PdfItem>> Files(PdfDocument doc)
+        /// <summary>Name and file specification of the EmbeddedFiles name tree's files.</summary>
+        static List<(string, PdfItem)> Files(PdfDocument doc)
         {
-            var list = new List<KeyValuePair<string, PdfItem>>();
+            var list = new List<(string, PdfItem)>();
             void Walk(PdfDictionary node)
             {
                 PdfArray names = node?.Elements.GetArray("/Names"), kids = node?.Elements.GetArray("/Kids");
                 for (int k = 0; names != null && k + 1 < names.Elements.Count; k += 2)
-                    list.Add(new KeyValuePair<string, PdfItem>(names.Elements.GetString(k), names.Elements[k + 1]));
+                    list.Add((names.Elements.GetString(k), names.Elements[k + 1]));
                 for (int k = 0; kids != null && k < kids.Elements.Count; k++)
                     Walk(kids.Elements.GetDictionary(k));
             }
@@ -336,7 +326,7 @@ namespace AlviNia
             using (var doc = PdfReader.Open(new MemoryStream(pdf), password, PdfDocumentOpenMode.ReadOnly))
                 return Files(doc).Select(f =>
                 {
-                    PdfDictionary spec = Deref(f.Value), ef = spec.Elements.GetDictionary("/EF");
+                    PdfDictionary spec = Deref(f.Item2), ef = spec.Elements.GetDictionary("/EF");
                     PdfDictionary file = ef.Elements.GetDictionary("/UF") ?? ef.Elements.GetDictionary("/F");
                     return new iXML.PDFAttachment
                     {
@@ -344,59 +334,37 @@ namespace AlviNia
                         Description = spec.Elements.GetString("/Desc"),
                         MimeType = file.Elements.GetName("/Subtype").TrimStart('/'),
                         AFRelationship = spec.Elements.GetName("/AFRelationship").TrimStart('/'),
-                        Data = file.Stream?.UnfilteredValue ?? new byte[0]
+                        Data = file.Stream.UnfilteredValue
                     };
                 }).ToList();
         }
 
-        /// <summary>The embedded invoice: the first XML attachment holding a Cross Industry document.</summary>
+        /// <summary>The first XML attachment holding a Cross Industry document.</summary>
         internal static byte[] InvoiceXml(byte[] pdf) =>
             Attachments(pdf, "").FirstOrDefault(a => a.FileName.EndsWith(".xml", StringComparison.OrdinalIgnoreCase)
                 && Encoding.UTF8.GetString(a.Data).Contains("CrossIndustry"))?.Data
             ?? throw new InvalidDataException("The PDF holds no ZUGFeRD / XRechnung invoice XML.");
 
-        static string Mime(string name)
+        /// <summary>Embeds a file (replacing one of that name) into the EmbeddedFiles name tree and /AF, as PDF/A-3 asks.</summary>
+        internal static void Embed(PdfDocument doc, string name, byte[] data, string relationship)
         {
-            switch (Path.GetExtension(name).ToLowerInvariant())
-            {
-                case ".xml": return "text/xml";
-                case ".pdf": return "application/pdf";
-                case ".png": return "image/png";
-                case ".jpg": case ".jpeg": return "image/jpeg";
-                case ".csv": return "text/csv";
-                case ".txt": return "text/plain";
-                case ".xlsx": return "application/vnd.openxmlformats-officedocument.spreadsheetml.sheet";
-                case ".ods": return "application/vnd.oasis.opendocument.spreadsheet";
-                default: return "application/octet-stream";
-            }
-        }
-
-        /// <summary>
-        /// Embeds a file under name (one of that name is replaced), listed in the EmbeddedFiles
-        /// name tree and the catalog's /AF with its AFRelationship, as PDF/A-3 asks.
-        /// </summary>
-        internal static void Embed(PdfDocument doc, string name, byte[] data, string relationship, string description)
-        {
+            string[] mime = " .xml text/xml .pdf application/pdf .png image/png .jpg image/jpeg .csv text/csv".Split(' ');
+            int m = Array.IndexOf(mime, Path.GetExtension(name).ToLowerInvariant());
             var stream = new PdfEmbeddedFileStream(doc, new MemoryStream(data));
-            stream.Elements.SetName("/Subtype", "/" + Mime(name));
+            stream.Elements.SetName("/Subtype", "/" + (m > 0 ? mime[m + 1] : "application/octet-stream"));
             var spec = new PdfFileSpecification(doc, stream, name);
             spec.Elements.SetName("/AFRelationship", "/" + relationship);
-            if (description != "") spec.Elements.SetString("/Desc", description);
             doc.Internals.AddObject(spec);
             PdfCatalog catalog = doc.Internals.Catalog;
-            var files = Files(doc).Where(f => f.Key != name).Append(new KeyValuePair<string, PdfItem>(name, spec.Reference))
-                .OrderBy(f => f.Key, StringComparer.Ordinal).SelectMany(f => new[] { new PdfString(f.Key), f.Value });
+            var files = Files(doc).Where(f => f.Item1 != name).Append((name, spec.Reference)).OrderBy(f => f.Item1, StringComparer.Ordinal);
             var tree = new PdfDictionary(doc);
-            tree.Elements["/Names"] = new PdfArray(doc, files.ToArray());
+            tree.Elements["/Names"] = new PdfArray(doc, files.SelectMany(f => new[] { new PdfString(f.Item1), f.Item2 }).ToArray());
             catalog.Names.Elements["/EmbeddedFiles"] = tree;
             PdfArray af = catalog.Elements.GetArray("/AF") ?? new PdfArray(doc);
-            for (int k = af.Elements.Count - 1; k >= 0; k--)
-                if (FileName(Deref(af.Elements[k])) == name) af.Elements.RemoveAt(k);
-            af.Elements.Add(spec.Reference);
-            catalog.Elements["/AF"] = af;
+            catalog.Elements["/AF"] = new PdfArray(doc, af.Elements.Where(f => FileName(Deref(f)) != name).Append(spec.Reference).ToArray());
         }
 
-        /// <summary>PDF 1.7 and an sRGB output intent (the profile ships with this assembly).</summary>
+        /// <summary>PDF 1.7 and an sRGB output intent.</summary>
         static void MakePdfA(PdfDocument doc)
         {
             if (doc.Version < 17) doc.Version = 17;
@@ -411,14 +379,13 @@ namespace AlviNia
             intent.Elements.SetName("/Type", "/OutputIntent");
             intent.Elements.SetName("/S", "/GTS_PDFA1");
             intent.Elements.SetString("/OutputConditionIdentifier", "sRGB");
-            intent.Elements.SetString("/Info", "sRGB IEC61966-2.1");
             intent.Elements.SetReference("/DestOutputProfile", profile);
             catalog.Elements["/OutputIntents"] = new PdfArray(doc, intent);
         }
 
         /// <summary>
-        /// Opens a PDF for change, lets edit work on it and saves it. A PDF/A input (or pdfa) is
-        /// saved as PDF/A-3B; its XMP keeps the Factur-X values of the input unless edit returns new ones.
+        /// Lets edit change a PDF. A PDF/A input (or pdfa) is saved as PDF/A-3B, keeping the
+        /// input's Factur-X values unless edit returns new ones.
         /// </summary>
         internal static byte[] Change(byte[] pdf, string password, bool pdfa, Func<PdfDocument, string[]> edit)
         {
@@ -426,22 +393,22 @@ namespace AlviNia
             {
                 string xmp = Xmp(doc);
                 string[] fx = edit(doc) ?? (xmp == null ? null : FacturX(xmp));
-                if (!pdfa && (xmp == null || Value(LoadXml(xmp), "part") == "")) return Save(doc, null, false);
-                MakePdfA(doc);
-                return Save(doc, fx, true);
+                pdfa |= xmp != null && Value(LoadXml(xmp), "part") != "";
+                if (pdfa) MakePdfA(doc);
+                return Save(doc, fx, pdfa);
             }
         }
 
-        static string Iso(DateTime t) => t == DateTime.MinValue ? "" : t.ToString("yyyy-MM-dd'T'HH:mm:sszzz", CultureInfo.InvariantCulture);
+        static string Iso(DateTime t) => t.ToString("yyyy-MM-dd'T'HH:mm:sszzz", CultureInfo.InvariantCulture);
 
-        /// <summary>PDF/A-3B XMP metadata from the document information, with the Factur-X values and their extension schema.</summary>
+        /// <summary>PDF/A-3B XMP from the document information, with the Factur-X values and their schema.</summary>
         static string XmpFor(PdfDocumentInformation info, string[] fx)
         {
             var s = new StringBuilder("<?xpacket begin=\"\uFEFF\" id=\"W5M0MpCehiHzreSzNTczkc9d\"?><x:xmpmeta xmlns:x=\"adobe:ns:meta/\"><rdf:RDF xmlns:rdf=\"http://www.w3.org/1999/02/22-rdf-syntax-ns#\">");
             void Add(string ns, string body) => s.Append("<rdf:Description rdf:about=\"\" xmlns:" + ns + "\">" + body + "</rdf:Description>\n");
-            string Tag(string tag, string value, string list = null) => value == "" ? "" : "<" + tag + ">"
-                + (list == null ? SecurityElement.Escape(value) : "<rdf:" + list + "><rdf:li" + (list == "Alt" ? " xml:lang=\"x-default\">" : ">") + SecurityElement.Escape(value) + "</rdf:li></rdf:" + list + ">")
-                + "</" + tag + ">";
+            string Tag(string tag, string value, string list = null) => value == "" ? "" : $"<{tag}>"
+                + (list == null ? SecurityElement.Escape(value) : $"<rdf:{list}><rdf:li{(list == "Alt" ? " xml:lang=\"x-default\"" : "")}>{SecurityElement.Escape(value)}</rdf:li></rdf:{list}>")
+                + $"</{tag}>";
             Add("pdfaid=\"http://www.aiim.org/pdfa/ns/id/", "<pdfaid:part>3</pdfaid:part><pdfaid:conformance>B</pdfaid:conformance>");
             Add("dc=\"http://purl.org/dc/elements/1.1/", Tag("dc:title", info.Title, "Alt") + Tag("dc:creator", info.Author, "Seq") + Tag("dc:description", info.Subject, "Alt"));
             Add("pdf=\"http://ns.adobe.com/pdf/1.3/", Tag("pdf:Producer", info.Producer) + Tag("pdf:Keywords", info.Keywords));
@@ -452,28 +419,28 @@ namespace AlviNia
                 Add("pdfaExtension=\"http://www.aiim.org/pdfa/ns/extension/\" xmlns:pdfaSchema=\"http://www.aiim.org/pdfa/ns/schema#\" xmlns:pdfaProperty=\"http://www.aiim.org/pdfa/ns/property#",
                     "<pdfaExtension:schemas><rdf:Bag><rdf:li rdf:parseType=\"Resource\"><pdfaSchema:schema>Factur-X PDFA Extension Schema</pdfaSchema:schema><pdfaSchema:namespaceURI>"
                     + FxNamespace + "</pdfaSchema:namespaceURI><pdfaSchema:prefix>fx</pdfaSchema:prefix><pdfaSchema:property><rdf:Seq>"
-                    + string.Concat(FxNames.Select(n => "<rdf:li rdf:parseType=\"Resource\"><pdfaProperty:name>" + n + "</pdfaProperty:name><pdfaProperty:valueType>Text</pdfaProperty:valueType><pdfaProperty:category>external</pdfaProperty:category><pdfaProperty:description>" + n + " of the embedded invoice</pdfaProperty:description></rdf:li>"))
+                    + string.Concat(FxNames.Select(n => "<rdf:li rdf:parseType=\"Resource\"><pdfaProperty:name>" + n + "</pdfaProperty:name><pdfaProperty:valueType>Text</pdfaProperty:valueType><pdfaProperty:category>external</pdfaProperty:category><pdfaProperty:description>" + n + "</pdfaProperty:description></rdf:li>"))
                     + "</rdf:Seq></pdfaSchema:property></rdf:li></rdf:Bag></pdfaExtension:schemas>");
             }
             return s.Append("</rdf:RDF></x:xmpmeta><?xpacket end=\"w\"?>").ToString();
         }
 
         /// <summary>
-        /// Saves the document. PDFsharp always writes XMP of its own, so the PDF/A XMP follows as
-        /// an incremental update: a new revision of that metadata object, with its xref and trailer.
+        /// Saves the document. PDFsharp always writes its own XMP, so the PDF/A XMP follows as an
+        /// incremental update: a new revision of that metadata object.
         /// </summary>
         static byte[] Save(PdfDocument doc, string[] fx, bool pdfa)
         {
             doc.Info.ModificationDate = DateTime.Now;
             if (doc.Info.CreationDate == DateTime.MinValue) doc.Info.CreationDate = doc.Info.ModificationDate;
-            doc.Internals.Catalog.Elements.Remove("/Metadata"); // so that the old XMP is not written again
+            doc.Internals.Catalog.Elements.Remove("/Metadata"); // the old XMP is not written again
             var m = new MemoryStream();
             doc.Save(m);
             if (!pdfa) return m.ToArray();
             Encoding latin1 = Encoding.GetEncoding(28591);
             string text = latin1.GetString(m.ToArray());
             int startxref = text.LastIndexOf("startxref"), trailer = text.LastIndexOf("trailer");
-            string prev = text.Substring(startxref + 9, text.IndexOf("%%EOF", startxref) - startxref - 9).Trim();
+            string prev = text.Substring(startxref + 9).Split('\n')[1];
             string dict = text.Substring(trailer + 7, text.LastIndexOf(">>", startxref) - trailer - 7);
             PdfReference meta = doc.Internals.Catalog.Elements.GetReference("/Metadata");
             byte[] xmp = Encoding.UTF8.GetBytes(XmpFor(doc.Info, fx));

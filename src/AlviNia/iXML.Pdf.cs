@@ -7,7 +7,6 @@ namespace AlviNia
         {
             public string FileName = "";
             public string Description = "";
-            /// <summary>MIME type, e.g. text/xml.</summary>
             public string MimeType = "";
             /// <summary>Alternative, Source, Data, Supplement or Unspecified.</summary>
             public string AFRelationship = "";
