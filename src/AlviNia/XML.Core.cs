@@ -377,13 +377,15 @@ namespace AlviNia
 
         static string TaxID(iXML.TradeParty p, string Scheme) => p.TaxRegistrations.Find(t => t.Scheme == Scheme)?.ID ?? "";
 
-        /// <summary>Opens an XML file, or null with the reason in LastError.</summary>
+        /// <summary>Opens an XML file, or the invoice XML a PDF carries; null with the reason in LastError.</summary>
         XmlDocument OpenXml(string XMLPath)
         {
             try
             {
                 XmlDocument doc = new XmlDocument();
-                doc.Load(XMLPath);
+                byte[] data = File.ReadAllBytes(XMLPath);
+                bool pdf = data.Length > 4 && System.Text.Encoding.ASCII.GetString(data, 0, 5) == "%PDF-";
+                doc.Load(new MemoryStream(pdf ? PdfFile.InvoiceXml(data) : data));
                 return doc;
             }
             catch (Exception ex)
