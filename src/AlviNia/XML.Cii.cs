@@ -204,6 +204,16 @@ namespace AlviNia
             AddDate(e, "ram:EndDateTime", p.EndDateTime);
         }
 
+        /// <summary>Adds an element holding the given pairs of element name and value; nothing when every value is empty.</summary>
+        internal static void AddGroup(XmlNode parent, string name, params string[] pairs)
+        {
+            bool any = false;
+            for (int i = 1; i < pairs.Length; i += 2) any |= !string.IsNullOrEmpty(pairs[i]);
+            if (!any) return;
+            XmlElement e = Add(parent, name);
+            for (int i = 0; i < pairs.Length; i += 2) Val(e, pairs[i], pairs[i + 1]);
+        }
+
         // ---------------------------------------------------------------- reader
 
         /// <summary>The prefixes rsm, ram, udt and qdt for the reader's paths.</summary>

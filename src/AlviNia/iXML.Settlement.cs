@@ -1,0 +1,92 @@
+using System.Collections.Generic;
+
+namespace AlviNia
+{
+    /// <summary>
+    /// The invoice's settlement: payment means and terms, totals, document taxes, allowances and
+    /// charges, logistics charges, advance payments, the billing period and the delivery date.
+    /// </summary>
+    public partial interface iXML
+    {
+        public partial class ZUGFeRD
+        {
+            public List<PaymentMeans> Payments = new List<PaymentMeans>();
+            /// <summary>The SEPA creditor identifier of a direct debit, and the agency that gave it.</summary>
+            public string CreditorReferenceID = "";
+            public string CreditorReferenceAgencyID = "";
+            public List<TradeTax> Taxes = new List<TradeTax>();
+            public BillingPeriod BillingPeriod = new BillingPeriod();
+            /// <summary>Written as the billing period's CompleteDateTime.</summary>
+            public DocumentDate CompleteDate = new DocumentDate();
+            public List<TradeAllowanceCharge> AllowanceCharges = new List<TradeAllowanceCharge>();
+            public List<LogisticsServiceCharge> LogisticsCharges = new List<LogisticsServiceCharge>();
+            public List<PaymentTerms> PaymentTerms = new List<PaymentTerms>();
+            /// <summary>The monetary summation's amounts and their currencies, by SummationType.</summary>
+            public string[] Totals = { "", "", "", "", "", "", "", "", "" };
+            public string[] TotalCurrencies = { "", "", "", "", "", "", "", "", "" };
+            public List<TradeAccountingAccount> ReceivableAccounts = new List<TradeAccountingAccount>();
+            public List<AdvancePayment> AdvancePayments = new List<AdvancePayment>();
+            public DocumentDate DeliveryDate = new DocumentDate();
+        }
+
+        /// <summary>A payment means; TypeCode is its UNTDID 4461 code.</summary>
+        public partial class PaymentMeans
+        {
+            public string TypeCode = "";
+            public string Information = "";
+            public string CardID = "";
+            public string CardholderName = "";
+            /// <summary>The payee's account (credit transfer) and the payer's (direct debit).</summary>
+            public FinancialAccount Creditor = new FinancialAccount();
+            public FinancialAccount Debtor = new FinancialAccount();
+        }
+
+        /// <summary>A bank account and its bank.</summary>
+        public class FinancialAccount
+        {
+            public string IBAN = "";
+            public string AccountName = "";
+            public string ProprietaryID = "";
+            public string BIC = "";
+            public string GermanBankleitzahlID = "";
+            public string BankName = "";
+        }
+
+        public class PaymentTerms
+        {
+            public string Description = "";
+            public DocumentDate DueDate = new DocumentDate();
+            public string DirectDebitMandateID = "";
+            /// <summary>The discount terms: basis date, period and its unit, basis amount, percent and amount.</summary>
+            public DocumentDate BasisDateTime = new DocumentDate();
+            public string Period = "";
+            public string PeriodUnit = "";
+            public string BasisAmount = "";
+            public string CalculationPercent = "";
+            public string ActualDiscountAmount = "";
+        }
+
+        public class LogisticsServiceCharge
+        {
+            public string Description = "";
+            public string AppliedAmount = "";
+            public string AppliedAmountCurrencyID = "";
+            public Trade_Tax Tax = new Trade_Tax();
+        }
+
+        public class AdvancePayment
+        {
+            public string PaidAmount = "";
+            public DocumentDate ReceivedDate = new DocumentDate();
+            public List<Trade_Tax> Taxes = new List<Trade_Tax>();
+            /// <summary>The invoice the payment was made against.</summary>
+            public DeliveryNoteReferencedDocument Invoice = new DeliveryNoteReferencedDocument();
+        }
+
+        public class TradeAccountingAccount
+        {
+            public string ID = "";
+            public string TypeCode = "";
+        }
+    }
+}
