@@ -152,6 +152,10 @@ namespace AlviNia
     /// </summary>
     public class InvoiceTradeItems
     {
-        public class InvoiceTradeItem : iXML.TradeItem { }
+        public class InvoiceTradeItem : iXML.TradeItem
+        {
+            /// <summary>The line itself, or when it is a plain TradeItem a line sharing all its parts.</summary>
+            internal static InvoiceTradeItem Of(iXML.TradeItem t) => t as InvoiceTradeItem ?? new InvoiceTradeItem { LineID = t.LineID, Notes = t.Notes, Product = t.Product, Agreement = t.Agreement, Delivery = t.Delivery, Settlement = t.Settlement };
+        }
     }
 }
