@@ -148,7 +148,7 @@ namespace AlviNia
         internal static void AddDocument(XmlNode parent, string name, iXML.DeliveryNoteReferencedDocument d)
         {
             iXML.Attachment a = d as iXML.Attachment;
-            if (d == null || (d.IssuerAssignedID == "" && (a == null || a.URIID == ""))) return;
+            if (d == null || (d.IssuerAssignedID == "" && d.LineID == "" && (a == null || a.URIID == ""))) return;
             XmlElement e = Add(parent, name);
             Val(e, "ram:IssuerAssignedID", d.IssuerAssignedID);
             if (a != null) Val(e, "ram:URIID", a.URIID);

@@ -622,7 +622,7 @@ namespace AlviNia
                ref string ID,
                [Optional, DefaultParameterValue("")] ref string TypeCode)
         {
-            iXML.LineAccountingAccount a = GetFrom(PositionNO, t => t.Settlement.ReceivableAccounts, ItemNo, "accounting account") ?? new iXML.LineAccountingAccount();
+            iXML.TradeAccountingAccount a = GetFrom(PositionNO, t => t.Settlement.ReceivableAccounts, ItemNo, "accounting account") ?? new iXML.TradeAccountingAccount();
             ID = a.ID;
             TypeCode = a.TypeCode;
         }
@@ -631,7 +631,7 @@ namespace AlviNia
            string ID,
            string TypeCode = "")
         {
-            return AddTo(PositionNO, t => t.Settlement.ReceivableAccounts, new iXML.LineAccountingAccount { ID = ID, TypeCode = TypeCode }) >= 0;
+            return AddTo(PositionNO, t => t.Settlement.ReceivableAccounts, new iXML.TradeAccountingAccount { ID = ID, TypeCode = TypeCode }) >= 0;
         }
 
         public bool Add_SpecifiedLineTradeSettlement_AdditionalReferencedDocument(int PositionNO,
@@ -684,12 +684,8 @@ namespace AlviNia
             if (s.LineTotalAmount != "") Val(Add(e, "ram:SpecifiedTradeSettlementLineMonetarySummation"), "ram:LineTotalAmount", s.LineTotalAmount, "currencyID", s.LineTotalAmountCurrency);
             AddDocument(e, "ram:InvoiceReferencedDocument", s.InvoiceReferencedDocument);
             foreach (iXML.DeliveryNoteReferencedDocument d in s.AdditionalReferencedDocuments) AddDocument(e, "ram:AdditionalReferencedDocument", d);
-            foreach (iXML.LineAccountingAccount a in s.ReceivableAccounts)
-            {
-                XmlElement ae = Add(e, "ram:ReceivableSpecifiedTradeAccountingAccount");
-                Val(ae, "ram:ID", a.ID);
-                Val(ae, "ram:TypeCode", a.TypeCode);
-            }
+            foreach (iXML.TradeAccountingAccount a in s.ReceivableAccounts)
+                AddGroup(e, "ram:ReceivableSpecifiedTradeAccountingAccount", "ram:ID", a.ID, "ram:TypeCode", a.TypeCode);
             return e;
         }
 
@@ -848,7 +844,7 @@ namespace AlviNia
                 s.InvoiceReferencedDocument = ReadDocument<iXML.DeliveryNoteReferencedDocument>(l, S + "ram:InvoiceReferencedDocument") ?? s.InvoiceReferencedDocument;
                 foreach (XmlNode x in Nodes(l, S + "ram:AdditionalReferencedDocument")) s.AdditionalReferencedDocuments.Add(ReadDocument<iXML.DeliveryNoteReferencedDocument>(x, "."));
                 foreach (XmlNode x in Nodes(l, S + "ram:ReceivableSpecifiedTradeAccountingAccount"))
-                    s.ReceivableAccounts.Add(new iXML.LineAccountingAccount { ID = Text(x, "ram:ID"), TypeCode = Text(x, "ram:TypeCode") });
+                    s.ReceivableAccounts.Add(new iXML.TradeAccountingAccount { ID = Text(x, "ram:ID"), TypeCode = Text(x, "ram:TypeCode") });
                 inv.TradeItems.Add(t);
             }
         }

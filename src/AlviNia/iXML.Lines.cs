@@ -100,14 +100,7 @@ namespace AlviNia
             public DeliveryNoteReferencedDocument InvoiceReferencedDocument = new DeliveryNoteReferencedDocument();
             /// <summary>Further documents of the line, e.g. TypeCode 130: the invoiced object.</summary>
             public List<DeliveryNoteReferencedDocument> AdditionalReferencedDocuments = new List<DeliveryNoteReferencedDocument>();
-            public List<LineAccountingAccount> ReceivableAccounts = new List<LineAccountingAccount>();
-        }
-
-        /// <summary>The buyer's accounting account a line is booked to.</summary>
-        public class LineAccountingAccount
-        {
-            public string ID = "";
-            public string TypeCode = "";
+            public List<TradeAccountingAccount> ReceivableAccounts = new List<TradeAccountingAccount>();
         }
     }
 }

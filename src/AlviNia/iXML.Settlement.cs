@@ -83,6 +83,7 @@ namespace AlviNia
             public DeliveryNoteReferencedDocument Invoice = new DeliveryNoteReferencedDocument();
         }
 
+        /// <summary>The buyer's accounting account the invoice or a line is booked to.</summary>
         public class TradeAccountingAccount
         {
             public string ID = "";
