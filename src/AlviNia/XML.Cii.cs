@@ -270,10 +270,7 @@ namespace AlviNia
             return new iXML.DocumentDate { DateTimeString = d?.InnerText ?? "", Format = d?.GetAttribute("format") ?? "102" };
         }
 
-        internal T ReadNote<T>(XmlNode n) where T : iXML.DocumentNote, new()
-        {
-            return new T { Content = Text(n, "ram:Content"), SubjectCode = Text(n, "ram:SubjectCode"), ContentCode = Text(n, "ram:ContentCode") };
-        }
+        internal T ReadNote<T>(XmlNode n) where T : iXML.DocumentNote, new() => new T { Content = Text(n, "ram:Content"), SubjectCode = Text(n, "ram:SubjectCode"), ContentCode = Text(n, "ram:ContentCode") };
 
         internal iXML.TradeParty ReadParty(XmlNode node, string path)
         {

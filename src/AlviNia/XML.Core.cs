@@ -24,10 +24,7 @@ namespace AlviNia
             p.URIScheme = schemeID;
         }
 
-        public void remove_URIUniversalCommunication()
-        {
-            Inv.Seller.URI = Inv.Seller.URIScheme = Inv.Buyer.URI = Inv.Buyer.URIScheme = "";
-        }
+        public void remove_URIUniversalCommunication() => Inv.Seller.URI = Inv.Seller.URIScheme = Inv.Buyer.URI = Inv.Buyer.URIScheme = "";
 
         public void WriteBuyerContactPerson(string Person_Name, string Department = "", string email = "", string Telephone = "", string FAX = "")
         {
@@ -39,15 +36,9 @@ namespace AlviNia
             SetContact(Inv.Seller, Person_Name, Department, email, Telephone, FAX);
         }
 
-        public void GetShipToTradeParty(ref string CompanyName, ref string PostCode, ref string City, ref string Streetline1, [Optional, DefaultParameterValue("")] ref string Streetline2, [Optional, DefaultParameterValue("")] ref string CountryCode_2Letter_ISO, [Optional, DefaultParameterValue("")] ref string CustomerNo, [Optional, DefaultParameterValue("")] ref string VAT_No, [Optional, DefaultParameterValue("")] ref string Leitweg_ID, [Optional, DefaultParameterValue("")] ref string Streetline3, [Optional, DefaultParameterValue("")] ref string GlobalID, [Optional, DefaultParameterValue("")] ref string GlobalIDSchemeID)
-        {
-            GetParty(Inv.ShipTo, ref CompanyName, ref PostCode, ref City, ref Streetline1, ref Streetline2, ref CountryCode_2Letter_ISO, ref CustomerNo, ref VAT_No, ref Leitweg_ID, ref Streetline3, ref GlobalID, ref GlobalIDSchemeID);
-        }
+        public void GetShipToTradeParty(ref string CompanyName, ref string PostCode, ref string City, ref string Streetline1, [Optional, DefaultParameterValue("")] ref string Streetline2, [Optional, DefaultParameterValue("")] ref string CountryCode_2Letter_ISO, [Optional, DefaultParameterValue("")] ref string CustomerNo, [Optional, DefaultParameterValue("")] ref string VAT_No, [Optional, DefaultParameterValue("")] ref string Leitweg_ID, [Optional, DefaultParameterValue("")] ref string Streetline3, [Optional, DefaultParameterValue("")] ref string GlobalID, [Optional, DefaultParameterValue("")] ref string GlobalIDSchemeID) => GetParty(Inv.ShipTo, ref CompanyName, ref PostCode, ref City, ref Streetline1, ref Streetline2, ref CountryCode_2Letter_ISO, ref CustomerNo, ref VAT_No, ref Leitweg_ID, ref Streetline3, ref GlobalID, ref GlobalIDSchemeID);
 
-        public void GetShipFromTradeParty(ref string CompanyName, ref string PostCode, ref string City, ref string Streetline1, [Optional, DefaultParameterValue("")] ref string Streetline2, [Optional, DefaultParameterValue("")] ref string CountryCode_2Letter_ISO, [Optional, DefaultParameterValue("")] ref string CustomerNo, [Optional, DefaultParameterValue("")] ref string VAT_No, [Optional, DefaultParameterValue("")] ref string Leitweg_ID, [Optional, DefaultParameterValue("")] ref string Streetline3, [Optional, DefaultParameterValue("")] ref string GlobalID, [Optional, DefaultParameterValue("")] ref string GlobalIDSchemeID)
-        {
-            GetParty(Inv.ShipFrom, ref CompanyName, ref PostCode, ref City, ref Streetline1, ref Streetline2, ref CountryCode_2Letter_ISO, ref CustomerNo, ref VAT_No, ref Leitweg_ID, ref Streetline3, ref GlobalID, ref GlobalIDSchemeID);
-        }
+        public void GetShipFromTradeParty(ref string CompanyName, ref string PostCode, ref string City, ref string Streetline1, [Optional, DefaultParameterValue("")] ref string Streetline2, [Optional, DefaultParameterValue("")] ref string CountryCode_2Letter_ISO, [Optional, DefaultParameterValue("")] ref string CustomerNo, [Optional, DefaultParameterValue("")] ref string VAT_No, [Optional, DefaultParameterValue("")] ref string Leitweg_ID, [Optional, DefaultParameterValue("")] ref string Streetline3, [Optional, DefaultParameterValue("")] ref string GlobalID, [Optional, DefaultParameterValue("")] ref string GlobalIDSchemeID) => GetParty(Inv.ShipFrom, ref CompanyName, ref PostCode, ref City, ref Streetline1, ref Streetline2, ref CountryCode_2Letter_ISO, ref CustomerNo, ref VAT_No, ref Leitweg_ID, ref Streetline3, ref GlobalID, ref GlobalIDSchemeID);
 
         public void WriteShipToTradeParty(string CompanyName, string PostCode, string City, string Streetline1, string Streetline2 = "", string CountryCode_2Letter_ISO = "", string LocationID = "", string VAT_No = "", string Leitweg_ID = "", string Streetline3 = "", string GlobalID = "", string GlobalIDSchemeID = "")
         {
@@ -74,15 +65,9 @@ namespace AlviNia
             SetParty(Inv.Seller, CompanyName, PostCode, City, Streetline1, Streetline2, CountryCode_2Letter_ISO, null, VAT_No, null, Streetline3);
         }
 
-        public string get_VATNumber(bool Buyer)
-        {
-            return TaxID(Buyer ? Inv.Buyer : Inv.Seller, "VA");
-        }
+        public string get_VATNumber(bool Buyer) => TaxID(Buyer ? Inv.Buyer : Inv.Seller, "VA");
 
-        public string get_TAXNumber(bool Buyer)
-        {
-            return TaxID(Buyer ? Inv.Buyer : Inv.Seller, "FC");
-        }
+        public string get_TAXNumber(bool Buyer) => TaxID(Buyer ? Inv.Buyer : Inv.Seller, "FC");
 
         public void setZUGFeRD_StructureOBJ(ref object ZugferdObj)
         {
@@ -149,35 +134,17 @@ namespace AlviNia
             Inv.Seller.GlobalIDScheme = IDType;
         }
 
-        public void AddInvoiceeTradePartyTAX(string TAXNumber, string TAXType)
-        {
-            Inv.Invoicee.TaxRegistrations.Add(new iXML.TaxRegistration { ID = TAXNumber, Scheme = TAXType });
-        }
+        public void AddInvoiceeTradePartyTAX(string TAXNumber, string TAXType) => Inv.Invoicee.TaxRegistrations.Add(new iXML.TaxRegistration { ID = TAXNumber, Scheme = TAXType });
 
-        public void AddShipToTradePartyTAX(string TAXNumber, string TAXType)
-        {
-            Inv.ShipTo.TaxRegistrations.Add(new iXML.TaxRegistration { ID = TAXNumber, Scheme = TAXType });
-        }
+        public void AddShipToTradePartyTAX(string TAXNumber, string TAXType) => Inv.ShipTo.TaxRegistrations.Add(new iXML.TaxRegistration { ID = TAXNumber, Scheme = TAXType });
 
-        public void AddShipFromTradePartyTAX(string TAXNumber, string TAXType)
-        {
-            Inv.ShipFrom.TaxRegistrations.Add(new iXML.TaxRegistration { ID = TAXNumber, Scheme = TAXType });
-        }
+        public void AddShipFromTradePartyTAX(string TAXNumber, string TAXType) => Inv.ShipFrom.TaxRegistrations.Add(new iXML.TaxRegistration { ID = TAXNumber, Scheme = TAXType });
 
-        public void AddBuyerTAX(string TAXNumber, string TAXType)
-        {
-            Inv.Buyer.TaxRegistrations.Add(new iXML.TaxRegistration { ID = TAXNumber, Scheme = TAXType });
-        }
+        public void AddBuyerTAX(string TAXNumber, string TAXType) => Inv.Buyer.TaxRegistrations.Add(new iXML.TaxRegistration { ID = TAXNumber, Scheme = TAXType });
 
-        public void AddSellerTAX(string TAXNumber, string TAXType)
-        {
-            Inv.Seller.TaxRegistrations.Add(new iXML.TaxRegistration { ID = TAXNumber, Scheme = TAXType });
-        }
+        public void AddSellerTAX(string TAXNumber, string TAXType) => Inv.Seller.TaxRegistrations.Add(new iXML.TaxRegistration { ID = TAXNumber, Scheme = TAXType });
 
-        public iXML.DocumentNote get_Invoice_Document_Note(int Index)
-        {
-            return Item(Inv.Notes, Index, "note");
-        }
+        public iXML.DocumentNote get_Invoice_Document_Note(int Index) => Item(Inv.Notes, Index, "note");
 
         public void set_Invoice_Document_Note(int Index, iXML.DocumentNote value)
         {
@@ -244,10 +211,7 @@ namespace AlviNia
             return Invoice;
         }
 
-        public void Add_Invoice_Document_Note(string Content, string SubjectCode)
-        {
-            AddDocumentNote(Content, SubjectCode);
-        }
+        public void Add_Invoice_Document_Note(string Content, string SubjectCode) => AddDocumentNote(Content, SubjectCode);
 
         public void SetIncludedNote(string Content, string SubjectCode = "", string ContentCode = "")
         {
@@ -257,10 +221,7 @@ namespace AlviNia
             else Inv.Notes[0] = note;
         }
 
-        public void UnloadEverything()
-        {
-            Invoice = null;
-        }
+        public void UnloadEverything() => Invoice = null;
 
         public bool Save_XMLDoc(string XMLPath, string LicenseKey)
         {

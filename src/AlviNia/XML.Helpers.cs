@@ -85,10 +85,7 @@ namespace AlviNia
             }
         }
 
-        public void MyHandler(object sender, UnhandledExceptionEventArgs args)
-        {
-            LastError = (args.ExceptionObject as Exception)?.Message ?? Convert.ToString(args.ExceptionObject);
-        }
+        public void MyHandler(object sender, UnhandledExceptionEventArgs args) => LastError = (args.ExceptionObject as Exception)?.Message ?? Convert.ToString(args.ExceptionObject);
 
         public bool WriteAllBytes(string path, Byte[] bytes)
         {
@@ -137,10 +134,7 @@ namespace AlviNia
             return known ? r : iXML.GlobalIDSchemas.Unknown;
         }
 
-        public string GlobalID2String(iXML.GlobalIDSchemas c)
-        {
-            return KnownCode(c, iXML.GlobalIDSchemas.Unknown) ? ((int)c).ToString("0000") : "";
-        }
+        public string GlobalID2String(iXML.GlobalIDSchemas c) => KnownCode(c, iXML.GlobalIDSchemas.Unknown) ? ((int)c).ToString("0000") : "";
 
         public iXML.ElectronicAddressSchemes ElectronicAddressSchemeFromString(string s)
         {
@@ -170,10 +164,7 @@ namespace AlviNia
             return v.Major * 10000 + v.Minor * 100 + v.Build;
         }
 
-        public string AssemblyVersion()
-        {
-            return typeof(XML).Assembly.GetName().Version.ToString();
-        }
+        public string AssemblyVersion() => typeof(XML).Assembly.GetName().Version.ToString();
 
         public void Check18Digits(ref string inputnumber)
         {
@@ -235,15 +226,9 @@ namespace AlviNia
                 .Where(c => CharUnicodeInfo.GetUnicodeCategory(c) != UnicodeCategory.NonSpacingMark).ToArray());
         }
 
-        public string convertUBLdateToCII(string UBLDate)
-        {
-            return CIIDate(UBLDate, "yyyy-MM-dd");
-        }
+        public string convertUBLdateToCII(string UBLDate) => CIIDate(UBLDate, "yyyy-MM-dd");
 
-        public string convertFormsdateToCII(string FormDate)
-        {
-            return CIIDate(FormDate, DateForms);
-        }
+        public string convertFormsdateToCII(string FormDate) => CIIDate(FormDate, DateForms);
 
         public byte[] SignXML(string XMLPath,
             string CertHash,
@@ -324,15 +309,9 @@ namespace AlviNia
             return d == "" ? null : new iXML.DocumentDate { DateTimeString = d, Format = "102" };
         }
 
-        public string get_PaymentMeansCode(iXML.Payment_Means PaymentMeansType)
-        {
-            return KnownCode(PaymentMeansType, (iXML.Payment_Means)0) ? ((int)PaymentMeansType).ToString() : "";
-        }
+        public string get_PaymentMeansCode(iXML.Payment_Means PaymentMeansType) => KnownCode(PaymentMeansType, (iXML.Payment_Means)0) ? ((int)PaymentMeansType).ToString() : "";
 
-        public string get_VatCategoryCode(iXML.VAT_Category VatType)
-        {
-            return KnownCode(VatType, iXML.VAT_Category.Unknown) ? VatCodes[(int)VatType] : "";
-        }
+        public string get_VatCategoryCode(iXML.VAT_Category VatType) => KnownCode(VatType, iXML.VAT_Category.Unknown) ? VatCodes[(int)VatType] : "";
 
         public iXML.VAT_Category GetVatTypeByCategoryCode(string code)
         {
@@ -441,10 +420,7 @@ namespace AlviNia
             return xsdErrors.Count == 0;
         }
 
-        public List<string> GetXSDValidationErrors()
-        {
-            return new List<string>(xsdErrors);
-        }
+        public List<string> GetXSDValidationErrors() => new List<string>(xsdErrors);
 
         public void Dispose()
         {

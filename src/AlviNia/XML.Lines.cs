@@ -11,105 +11,51 @@ namespace AlviNia
 {
     public partial class XML
     {
-        public iXML.TradeItem get_SingleTradeItem(int Trade_Item_ID)
-        {
-            return LineItem(Trade_Item_ID);
-        }
+        public iXML.TradeItem get_SingleTradeItem(int Trade_Item_ID) => LineItem(Trade_Item_ID);
 
-        public int get_Trade_ItemAllowanceChargeCount(int TradeItem)
-        {
-            return LineItem(TradeItem)?.Settlement.AllowanceCharges.Count ?? 0;
-        }
+        public int get_Trade_ItemAllowanceChargeCount(int TradeItem) => LineItem(TradeItem)?.Settlement.AllowanceCharges.Count ?? 0;
 
-        public iXML.AppliedTradeAllowanceCharge[] get_Trade_ItemAllowanceCharges(int TradeItem)
-        {
-            return LineItem(TradeItem)?.Settlement.AllowanceCharges.ToArray();
-        }
+        public iXML.AppliedTradeAllowanceCharge[] get_Trade_ItemAllowanceCharges(int TradeItem) => LineItem(TradeItem)?.Settlement.AllowanceCharges.ToArray();
 
-        public iXML.TradeItem get_Trade_Item(int Index)
-        {
-            return LineItem(Index);
-        }
+        public iXML.TradeItem get_Trade_Item(int Index) => LineItem(Index);
 
         public void set_Trade_Item(int Index, iXML.TradeItem value)
         {
             if (LineItem(Index) != null) Invoice.TradeItems[Index] = value;
         }
 
-        public iXML.TradeAgreement get_Trade_ItemTradeAgreement(int Index)
-        {
-            return LineItem(Index)?.Agreement;
-        }
+        public iXML.TradeAgreement get_Trade_ItemTradeAgreement(int Index) => LineItem(Index)?.Agreement;
 
-        public void set_Trade_ItemTradeAgreement(int Index, iXML.TradeAgreement value)
-        {
-            LineItem(Index)?.Agreement = value;
-        }
+        public void set_Trade_ItemTradeAgreement(int Index, iXML.TradeAgreement value) => LineItem(Index)?.Agreement = value;
 
-        public void WriteLineItemOriginTradeCountry(int Index, string ID)
-        {
-            LineItem(Index)?.Product.OriginCountry = ID;
-        }
+        public void WriteLineItemOriginTradeCountry(int Index, string ID) => LineItem(Index)?.Product.OriginCountry = ID;
 
         public void addDesignatedProductClassification(int Index, string ClassCode, string listID, string listVersionID, string ClassName = "")
         {
             AddTo(Index, t => t.Product.Classifications, new iXML.ProductClassification { ClassCode = ClassCode, ListID = listID, ListVersionID = listVersionID, ClassName = ClassName });
         }
 
-        public string get_Trade_ItemTradeDescription(int Index)
-        {
-            return LineItem(Index)?.Product.Description ?? "";
-        }
+        public string get_Trade_ItemTradeDescription(int Index) => LineItem(Index)?.Product.Description ?? "";
 
-        public void set_Trade_ItemTradeDescription(int Index, string value)
-        {
-            LineItem(Index)?.Product.Description = value;
-        }
+        public void set_Trade_ItemTradeDescription(int Index, string value) => LineItem(Index)?.Product.Description = value;
 
-        public string get_Trade_ItemTradeSellerAssignedID(int Index)
-        {
-            return LineItem(Index)?.Product.SellerAssignedID ?? "";
-        }
+        public string get_Trade_ItemTradeSellerAssignedID(int Index) => LineItem(Index)?.Product.SellerAssignedID ?? "";
 
-        public void set_Trade_ItemTradeSellerAssignedID(int Index, string value)
-        {
-            LineItem(Index)?.Product.SellerAssignedID = value;
-        }
+        public void set_Trade_ItemTradeSellerAssignedID(int Index, string value) => LineItem(Index)?.Product.SellerAssignedID = value;
 
-        public string get_Trade_ItemTradeBuyerAssignedID(int Index)
-        {
-            return LineItem(Index)?.Product.BuyerAssignedID ?? "";
-        }
+        public string get_Trade_ItemTradeBuyerAssignedID(int Index) => LineItem(Index)?.Product.BuyerAssignedID ?? "";
 
-        public void set_Trade_ItemTradeBuyerAssignedID(int Index, string value)
-        {
-            LineItem(Index)?.Product.BuyerAssignedID = value;
-        }
+        public void set_Trade_ItemTradeBuyerAssignedID(int Index, string value) => LineItem(Index)?.Product.BuyerAssignedID = value;
 
-        public string get_Trade_ItemTradeProductName(int Index)
-        {
-            return LineItem(Index)?.Product.Name ?? "";
-        }
+        public string get_Trade_ItemTradeProductName(int Index) => LineItem(Index)?.Product.Name ?? "";
 
-        public void set_Trade_ItemTradeProductName(int Index, string value)
-        {
-            LineItem(Index)?.Product.Name = value;
-        }
+        public void set_Trade_ItemTradeProductName(int Index, string value) => LineItem(Index)?.Product.Name = value;
 
-        public iXML.TradeDelivery get_Trade_ItemTradeDelivery(int Index)
-        {
-            return LineItem(Index)?.Delivery;
-        }
+        public iXML.TradeDelivery get_Trade_ItemTradeDelivery(int Index) => LineItem(Index)?.Delivery;
 
-        public void set_Trade_ItemTradeDelivery(int Index, iXML.TradeDelivery value)
-        {
-            LineItem(Index)?.Delivery = value;
-        }
+        public void set_Trade_ItemTradeDelivery(int Index, iXML.TradeDelivery value) => LineItem(Index)?.Delivery = value;
 
-        public int getItemSpecifiedTradeAllowanceChargeCount(int ItemIndex)
-        {
-            return get_Trade_ItemAllowanceChargeCount(ItemIndex);
-        }
+        public int getItemSpecifiedTradeAllowanceChargeCount(int ItemIndex) => get_Trade_ItemAllowanceChargeCount(ItemIndex);
 
         public void getItemSpecifiedTradeAllowanceCharge(int ItemIndex, int ChargeIndex, ref bool isCharge, [Optional, DefaultParameterValue("")] ref string CalculationPercent, [Optional, DefaultParameterValue("")] ref string BasisAmount, [Optional, DefaultParameterValue("")] ref string ActualAmount, [Optional, DefaultParameterValue("")] ref string ReasonCode, [Optional, DefaultParameterValue("")] ref string Reason)
         {
@@ -122,20 +68,11 @@ namespace AlviNia
             Reason = a.Reason;
         }
 
-        public int addItemSpecifiedTradeAllowanceCharge(int ItemIndex, bool isCharge, string CalculationPercent, string BasisAmount, string ActualAmount, string ReasonCode, string Reason)
-        {
-            return AddTo(ItemIndex, t => t.Settlement.AllowanceCharges, new iXML.TradeAllowanceCharge { ChargeIndicator = isCharge, CalculationPercent = CalculationPercent, BasisAmount = BasisAmount, ActualAmount = ActualAmount, ReasonCode = ReasonCode, Reason = Reason });
-        }
+        public int addItemSpecifiedTradeAllowanceCharge(int ItemIndex, bool isCharge, string CalculationPercent, string BasisAmount, string ActualAmount, string ReasonCode, string Reason) => AddTo(ItemIndex, t => t.Settlement.AllowanceCharges, new iXML.TradeAllowanceCharge { ChargeIndicator = isCharge, CalculationPercent = CalculationPercent, BasisAmount = BasisAmount, ActualAmount = ActualAmount, ReasonCode = ReasonCode, Reason = Reason });
 
-        public iXML.TradeItemSettlement get_Trade_ItemTradeSettlement(int Index)
-        {
-            return LineItem(Index)?.Settlement;
-        }
+        public iXML.TradeItemSettlement get_Trade_ItemTradeSettlement(int Index) => LineItem(Index)?.Settlement;
 
-        public void set_Trade_ItemTradeSettlement(int Index, iXML.TradeItemSettlement value)
-        {
-            LineItem(Index)?.Settlement = value;
-        }
+        public void set_Trade_ItemTradeSettlement(int Index, iXML.TradeItemSettlement value) => LineItem(Index)?.Settlement = value;
 
         public iXML.Trade_Tax get_Trade_ItemTradeTax(int Index)
         {
@@ -152,105 +89,51 @@ namespace AlviNia
             else taxes[0] = value;
         }
 
-        public iXML.AppliedTradeAllowanceCharge get_Trade_ItemAllowance(int ItemIndex, int AllowanceIndex)
-        {
-            return GetFrom(ItemIndex, t => t.Settlement.AllowanceCharges, AllowanceIndex, "allowance or charge");
-        }
+        public iXML.AppliedTradeAllowanceCharge get_Trade_ItemAllowance(int ItemIndex, int AllowanceIndex) => GetFrom(ItemIndex, t => t.Settlement.AllowanceCharges, AllowanceIndex, "allowance or charge");
 
         public void set_Trade_ItemAllowance(int ItemIndex, int AllowanceIndex, iXML.AppliedTradeAllowanceCharge value)
         {
             if (get_Trade_ItemAllowance(ItemIndex, AllowanceIndex) != null) Invoice.TradeItems[ItemIndex].Settlement.AllowanceCharges[AllowanceIndex] = value;
         }
 
-        public iXML.TradeProduct get_Trade_ItemTradeProduct(int Index)
-        {
-            return LineItem(Index)?.Product;
-        }
+        public iXML.TradeProduct get_Trade_ItemTradeProduct(int Index) => LineItem(Index)?.Product;
 
-        public void set_Trade_ItemTradeProduct(int Index, iXML.TradeProduct value)
-        {
-            LineItem(Index)?.Product = value;
-        }
+        public void set_Trade_ItemTradeProduct(int Index, iXML.TradeProduct value) => LineItem(Index)?.Product = value;
 
-        public iXML.Attachment get_Trade_ItemTradeReferencedDocument(int Index)
-        {
-            return LineItem(Index)?.Agreement.ReferencedDocument;
-        }
+        public iXML.Attachment get_Trade_ItemTradeReferencedDocument(int Index) => LineItem(Index)?.Agreement.ReferencedDocument;
 
-        public void set_Trade_ItemTradeReferencedDocument(int Index, iXML.Attachment value)
-        {
-            LineItem(Index)?.Agreement.ReferencedDocument = value;
-        }
+        public void set_Trade_ItemTradeReferencedDocument(int Index, iXML.Attachment value) => LineItem(Index)?.Agreement.ReferencedDocument = value;
 
-        public iXML.DeliveryNoteReferencedDocument get_Trade_ItemTradeDeliveryDocument(int Index)
-        {
-            return LineItem(Index)?.Delivery.DeliveryNoteReferencedDocument;
-        }
+        public iXML.DeliveryNoteReferencedDocument get_Trade_ItemTradeDeliveryDocument(int Index) => LineItem(Index)?.Delivery.DeliveryNoteReferencedDocument;
 
-        public void set_Trade_ItemTradeDeliveryDocument(int Index, iXML.DeliveryNoteReferencedDocument value)
-        {
-            LineItem(Index)?.Delivery.DeliveryNoteReferencedDocument = value;
-        }
+        public void set_Trade_ItemTradeDeliveryDocument(int Index, iXML.DeliveryNoteReferencedDocument value) => LineItem(Index)?.Delivery.DeliveryNoteReferencedDocument = value;
 
-        public iXML.BillingPeriod get_Trade_ItemTradeBillingPeriod(int Index)
-        {
-            return LineItem(Index)?.Settlement.BillingPeriod;
-        }
+        public iXML.BillingPeriod get_Trade_ItemTradeBillingPeriod(int Index) => LineItem(Index)?.Settlement.BillingPeriod;
 
-        public void set_Trade_ItemTradeBillingPeriod(int Index, iXML.BillingPeriod value)
-        {
-            LineItem(Index)?.Settlement.BillingPeriod = value;
-        }
+        public void set_Trade_ItemTradeBillingPeriod(int Index, iXML.BillingPeriod value) => LineItem(Index)?.Settlement.BillingPeriod = value;
 
         public int Add_Trade_ItemTradeNote(int ItemIndex, string Content, string ContentCode = "", string SubjectCode = "")
         {
             return AddTo(ItemIndex, t => t.Notes, new iXML.TradeItemNote { Content = Content, ContentCode = ContentCode, SubjectCode = SubjectCode });
         }
 
-        public iXML.TradeItemNote[] get_Trade_ItemTradeNotes(int Index)
-        {
-            return LineItem(Index)?.Notes.ToArray();
-        }
+        public iXML.TradeItemNote[] get_Trade_ItemTradeNotes(int Index) => LineItem(Index)?.Notes.ToArray();
 
-        public void set_Trade_ItemTradeNotes(int Index, iXML.TradeItemNote[] value)
-        {
-            LineItem(Index)?.Notes = new List<iXML.TradeItemNote>(value ?? new iXML.TradeItemNote[0]);
-        }
+        public void set_Trade_ItemTradeNotes(int Index, iXML.TradeItemNote[] value) => LineItem(Index)?.Notes = new List<iXML.TradeItemNote>(value ?? new iXML.TradeItemNote[0]);
 
-        public iXML.TradeAgreement get_ItemTradeAgreement(int Index)
-        {
-            return get_Trade_ItemTradeAgreement(Index);
-        }
+        public iXML.TradeAgreement get_ItemTradeAgreement(int Index) => get_Trade_ItemTradeAgreement(Index);
 
-        public iXML.TradeItemSettlement get_ItemTradeItemSettlement(int Index)
-        {
-            return get_Trade_ItemTradeSettlement(Index);
-        }
+        public iXML.TradeItemSettlement get_ItemTradeItemSettlement(int Index) => get_Trade_ItemTradeSettlement(Index);
 
-        public iXML.TradeProduct get_TradeItemTradeProduct(int Index)
-        {
-            return get_Trade_ItemTradeProduct(Index);
-        }
+        public iXML.TradeProduct get_TradeItemTradeProduct(int Index) => get_Trade_ItemTradeProduct(Index);
 
-        public iXML.Attachment get_TradeItemReferencedDocument(int Index)
-        {
-            return get_Trade_ItemTradeReferencedDocument(Index);
-        }
+        public iXML.Attachment get_TradeItemReferencedDocument(int Index) => get_Trade_ItemTradeReferencedDocument(Index);
 
-        public iXML.DeliveryNoteReferencedDocument get_TradeItemDeliveryDocument(int Index)
-        {
-            return get_Trade_ItemTradeDeliveryDocument(Index);
-        }
+        public iXML.DeliveryNoteReferencedDocument get_TradeItemDeliveryDocument(int Index) => get_Trade_ItemTradeDeliveryDocument(Index);
 
-        public iXML.BillingPeriod get_TradeItemBillingPeriod(int Index)
-        {
-            return get_Trade_ItemTradeBillingPeriod(Index);
-        }
+        public iXML.BillingPeriod get_TradeItemBillingPeriod(int Index) => get_Trade_ItemTradeBillingPeriod(Index);
 
-        public object GetTradeItemAsObject(int index)
-        {
-            return LineItem(index);
-        }
+        public object GetTradeItemAsObject(int index) => LineItem(index);
 
         public void WriteShipToTradePartyItem(string ItemID, string CompanyName, string PostCode, string City, string Streetline1, string Streetline2 = "", string CountryCode_2Letter_ISO = "", string CustomerNo = "", string VAT_No = "", string Leitweg_ID = "", string Streetline3 = "", string GlobalID = "", string GlobalIDSchemeID = "")
         {
@@ -332,25 +215,13 @@ namespace AlviNia
                 TotalAmount, TotalAmountCurrencyID, GlobalID, GlobalIDScheme);
         }
 
-        public string get_TradeProductBuyerAssignedID(int PositionID)
-        {
-            return get_Trade_ItemTradeBuyerAssignedID(PositionID);
-        }
+        public string get_TradeProductBuyerAssignedID(int PositionID) => get_Trade_ItemTradeBuyerAssignedID(PositionID);
 
-        public void set_TradeProductBuyerAssignedID(int PositionID, string value)
-        {
-            set_Trade_ItemTradeBuyerAssignedID(PositionID, value);
-        }
+        public void set_TradeProductBuyerAssignedID(int PositionID, string value) => set_Trade_ItemTradeBuyerAssignedID(PositionID, value);
 
-        public string get_TradeProductSellerAssignedID(int PositionID)
-        {
-            return get_Trade_ItemTradeSellerAssignedID(PositionID);
-        }
+        public string get_TradeProductSellerAssignedID(int PositionID) => get_Trade_ItemTradeSellerAssignedID(PositionID);
 
-        public void set_TradeProductSellerAssignedID(int PositionID, string value)
-        {
-            set_Trade_ItemTradeSellerAssignedID(PositionID, value);
-        }
+        public void set_TradeProductSellerAssignedID(int PositionID, string value) => set_Trade_ItemTradeSellerAssignedID(PositionID, value);
 
         public void WriteItemTradeTax(int ItemIndex, string RateApplicablePercent, string CategoryCode, string Reason = "",
               string ExemptionReasonCode = "", string CalculatedAmount = "", string TypeCode = "VAT")
@@ -375,15 +246,9 @@ namespace AlviNia
             TypeCode = t.TypeCode;
         }
 
-        public void AddItemAllowancePercent(int Itemno, string AllowancePercent)
-        {
-            LastAllowanceCharge(Itemno)?.CalculationPercent = AllowancePercent;
-        }
+        public void AddItemAllowancePercent(int Itemno, string AllowancePercent) => LastAllowanceCharge(Itemno)?.CalculationPercent = AllowancePercent;
 
-        public void AddItemAllowanceBasisAmount(int Itemno, string AllowanceBasisAmount)
-        {
-            LastAllowanceCharge(Itemno)?.BasisAmount = AllowanceBasisAmount;
-        }
+        public void AddItemAllowanceBasisAmount(int Itemno, string AllowanceBasisAmount) => LastAllowanceCharge(Itemno)?.BasisAmount = AllowanceBasisAmount;
 
         public int AddProduct_Comfort(
            string PositionID,
@@ -482,20 +347,11 @@ namespace AlviNia
             return GetFrom(TradeItemIndex, t => t.Notes, NoteIndex, "note");
         }
 
-        public int get_TradeItemAllowanceCount(int TradeItemIndex)
-        {
-            return get_Trade_ItemAllowanceChargeCount(TradeItemIndex);
-        }
+        public int get_TradeItemAllowanceCount(int TradeItemIndex) => get_Trade_ItemAllowanceChargeCount(TradeItemIndex);
 
-        public iXML.AppliedTradeAllowanceCharge[] get_TradeItemAllowances(int TradeItemIndex)
-        {
-            return get_Trade_ItemAllowanceCharges(TradeItemIndex);
-        }
+        public iXML.AppliedTradeAllowanceCharge[] get_TradeItemAllowances(int TradeItemIndex) => get_Trade_ItemAllowanceCharges(TradeItemIndex);
 
-        public int get_TradeItemNotesCount(int TradeItemIndex)
-        {
-            return LineItem(TradeItemIndex)?.Notes.Count ?? 0;
-        }
+        public int get_TradeItemNotesCount(int TradeItemIndex) => LineItem(TradeItemIndex)?.Notes.Count ?? 0;
 
         public void AddItemIncludedTradeTax(int ItemIndex, string CalculatedAmount, string TypeCode, string CategoryCode, string RateApplicablePercent, string ExemptionReason = "", string ExemptionReasonCode = "")
         {
@@ -508,20 +364,11 @@ namespace AlviNia
             GetItemTradeTax(ItemNo, ref ApplicablePercent, ref CategoryCode, ref Reason, ref code, ref CalculatedAmount, ref TypeCode);
         }
 
-        public iXML.Trade_Tax get_TradeItemTax(int ItemNo)
-        {
-            return get_Trade_ItemTradeTax(ItemNo);
-        }
+        public iXML.Trade_Tax get_TradeItemTax(int ItemNo) => get_Trade_ItemTradeTax(ItemNo);
 
-        public iXML.DocumentDate get_ActualDeliveryDateItem(int Position)
-        {
-            return LineItem(Position)?.Delivery.ActualDeliveryDate;
-        }
+        public iXML.DocumentDate get_ActualDeliveryDateItem(int Position) => LineItem(Position)?.Delivery.ActualDeliveryDate;
 
-        public void set_ActualDeliveryDateItem(int Position, iXML.DocumentDate value)
-        {
-            LineItem(Position)?.Delivery.ActualDeliveryDate = value;
-        }
+        public void set_ActualDeliveryDateItem(int Position, iXML.DocumentDate value) => LineItem(Position)?.Delivery.ActualDeliveryDate = value;
 
         public void setActualDeliveryDateItem(int Position, string DeliveryDateTimeString, string DeliveryDateFormat = "102")
         {
@@ -535,35 +382,17 @@ namespace AlviNia
             return t == null ? null : (InvoiceTradeItems.InvoiceTradeItem)(Invoice.TradeItems[Index] = InvoiceTradeItems.InvoiceTradeItem.Of(t));
         }
 
-        public void set_Invoice_TradeItem(int Index, InvoiceTradeItems.InvoiceTradeItem value)
-        {
-            set_Trade_Item(Index, value);
-        }
+        public void set_Invoice_TradeItem(int Index, InvoiceTradeItems.InvoiceTradeItem value) => set_Trade_Item(Index, value);
 
-        public string get_ItemBuyerID(int ItemNo)
-        {
-            return get_Trade_ItemTradeBuyerAssignedID(ItemNo);
-        }
+        public string get_ItemBuyerID(int ItemNo) => get_Trade_ItemTradeBuyerAssignedID(ItemNo);
 
-        public void set_ItemBuyerID(int ItemNo, string value)
-        {
-            set_Trade_ItemTradeBuyerAssignedID(ItemNo, value);
-        }
+        public void set_ItemBuyerID(int ItemNo, string value) => set_Trade_ItemTradeBuyerAssignedID(ItemNo, value);
 
-        public string get_ItemSellerID(int ItemNo)
-        {
-            return get_Trade_ItemTradeSellerAssignedID(ItemNo);
-        }
+        public string get_ItemSellerID(int ItemNo) => get_Trade_ItemTradeSellerAssignedID(ItemNo);
 
-        public void set_ItemSellerID(int ItemNo, string value)
-        {
-            set_Trade_ItemTradeSellerAssignedID(ItemNo, value);
-        }
+        public void set_ItemSellerID(int ItemNo, string value) => set_Trade_ItemTradeSellerAssignedID(ItemNo, value);
 
-        public int get_ApplicableProductCharacteristicsCount(int ProductIndex)
-        {
-            return LineItem(ProductIndex)?.Product.Characteristics.Count ?? 0;
-        }
+        public int get_ApplicableProductCharacteristicsCount(int ProductIndex) => LineItem(ProductIndex)?.Product.Characteristics.Count ?? 0;
 
         public void getApplicableProductCharacteristics(int ProductIndex, int CharacteristicsIndex, ref string Description, ref string Value, [Optional, DefaultParameterValue("")] ref string TypeCode, [Optional, DefaultParameterValue("")] ref string ValueMeasure, [Optional, DefaultParameterValue("")] ref string ValueMeasureUnitCode)
         {

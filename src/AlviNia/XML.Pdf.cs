@@ -59,10 +59,7 @@ namespace AlviNia
             return xml == null ? "" : new StreamReader(new MemoryStream(xml)).ReadToEnd();
         }
 
-        public void AddFile2Attach(string FilePath)
-        {
-            filesToAttach.Add(FilePath);
-        }
+        public void AddFile2Attach(string FilePath) => filesToAttach.Add(FilePath);
 
         public iXML.PDFAttachment[] get_PDFAttachments(string InputPDFPath,
             string OwnwerPass = "",
@@ -219,25 +216,16 @@ namespace AlviNia
             return true;
         }
 
-        public void CloseAll()
-        {
-            loadedAttachments = new List<iXML.PDFAttachment>();
-        }
+        public void CloseAll() => loadedAttachments = new List<iXML.PDFAttachment>();
 
         public int get_AttachmentCount(string InputPDF = "", string OwnwerPass = "", string LicenseKey = "")
         {
             return InputPDF != "" && !LoadPDF2Mem(InputPDF, OwnwerPass) ? 0 : loadedAttachments.Count;
         }
 
-        public byte[] get_AttachmentBytes(int Index)
-        {
-            return LoadedAttachment(Index)?.Data;
-        }
+        public byte[] get_AttachmentBytes(int Index) => LoadedAttachment(Index)?.Data;
 
-        public string get_AttachmentName(int Index)
-        {
-            return LoadedAttachment(Index)?.FileName ?? "";
-        }
+        public string get_AttachmentName(int Index) => LoadedAttachment(Index)?.FileName ?? "";
 
         public bool SaveAttachment(string TargetPath, int Index, bool DoOverWrite = false)
         {

@@ -79,15 +79,9 @@ namespace AlviNia
             Inv.BillingPeriod = new iXML.BillingPeriod { StartDateTime = Date(StartDateTime, DateFormat), EndDateTime = Date(EndDateTime, DateFormat) };
         }
 
-        public iXML.PaymentMeans get_InvoicePaymentMeans(int Index)
-        {
-            return Means(Index);
-        }
+        public iXML.PaymentMeans get_InvoicePaymentMeans(int Index) => Means(Index);
 
-        public iXML.Payment_Means get_InvoicePaymentMeansCode(int Index)
-        {
-            return (iXML.Payment_Means)get_InvoicePaymentMeansCodeINT(Index);
-        }
+        public iXML.Payment_Means get_InvoicePaymentMeansCode(int Index) => (iXML.Payment_Means)get_InvoicePaymentMeansCodeINT(Index);
 
         public int get_InvoicePaymentMeansCodeINT(int Index)
         {
@@ -95,30 +89,15 @@ namespace AlviNia
             return code;
         }
 
-        public string get_InvoicePaymentMeansIBAN(int Index, bool UseCreditor)
-        {
-            return Account(Index, UseCreditor)?.IBAN ?? "";
-        }
+        public string get_InvoicePaymentMeansIBAN(int Index, bool UseCreditor) => Account(Index, UseCreditor)?.IBAN ?? "";
 
-        public string get_InvoicePaymentMeansBIC(int Index, bool UseCreditor)
-        {
-            return Account(Index, UseCreditor)?.BIC ?? "";
-        }
+        public string get_InvoicePaymentMeansBIC(int Index, bool UseCreditor) => Account(Index, UseCreditor)?.BIC ?? "";
 
-        public string get_InvoicePaymentMeansBankName(int Index, bool UseCreditor)
-        {
-            return Account(Index, UseCreditor)?.BankName ?? "";
-        }
+        public string get_InvoicePaymentMeansBankName(int Index, bool UseCreditor) => Account(Index, UseCreditor)?.BankName ?? "";
 
-        public string get_InvoicePaymentMeansAccountName(int Index, bool UseCreditor)
-        {
-            return Account(Index, UseCreditor)?.AccountName ?? "";
-        }
+        public string get_InvoicePaymentMeansAccountName(int Index, bool UseCreditor) => Account(Index, UseCreditor)?.AccountName ?? "";
 
-        public string GetMonetarySummation(iXML.SummationType SummationType)
-        {
-            return Item(Inv.Totals, (int)SummationType, "summation type") ?? "";
-        }
+        public string GetMonetarySummation(iXML.SummationType SummationType) => Item(Inv.Totals, (int)SummationType, "summation type") ?? "";
 
         public void AddMonetarySummation(string Amount, iXML.SummationType SummationType, string CurrencyID = "")
         {
@@ -128,10 +107,7 @@ namespace AlviNia
             inv.TotalCurrencies[(int)SummationType] = CurrencyID;
         }
 
-        public string get_PaymentTermsDescription(int Index)
-        {
-            return Terms(Index)?.Description ?? "";
-        }
+        public string get_PaymentTermsDescription(int Index) => Terms(Index)?.Description ?? "";
 
         public void set_PaymentTermsDescription(int Index, string value)
         {
@@ -139,10 +115,7 @@ namespace AlviNia
             if (t != null) t.Description = value;
         }
 
-        public string get_PaymentTermsDate(int Index)
-        {
-            return Terms(Index)?.DueDate.DateTimeString ?? "";
-        }
+        public string get_PaymentTermsDate(int Index) => Terms(Index)?.DueDate.DateTimeString ?? "";
 
         public void set_PaymentTermsDate(int Index, string value)
         {
@@ -150,15 +123,9 @@ namespace AlviNia
             if (t != null) t.DueDate.DateTimeString = value;
         }
 
-        public int PaymentTermsCount()
-        {
-            return Inv.PaymentTerms.Count;
-        }
+        public int PaymentTermsCount() => Inv.PaymentTerms.Count;
 
-        public void removeTradePaymentTerms()
-        {
-            Inv.PaymentTerms.Clear();
-        }
+        public void removeTradePaymentTerms() => Inv.PaymentTerms.Clear();
 
         public void AddTradePaymentTerms(string Description, string DueDate = "", string DueDateFormat = "", string DirectDebitMandateID = "", string PeriodUnit = "", string Period = "", string DiscountPercent = "", string DiscountAmount = "", string BasisOfDiscountAmount = "")
         {
@@ -175,10 +142,7 @@ namespace AlviNia
             });
         }
 
-        public int LogisticsServiceChargesCount()
-        {
-            return Inv.LogisticsCharges.Count;
-        }
+        public int LogisticsServiceChargesCount() => Inv.LogisticsCharges.Count;
 
         public void GetLogisticsServiceCharge(int Index, ref string Description, ref string AppliedAmount, ref string AppliedAmountCurrencyID, string TypeCode, ref string CategoryCode, ref string ApplicablePercent)
         {
@@ -222,10 +186,7 @@ namespace AlviNia
             Inv.AllowanceCharges.Add(a);
         }
 
-        public string get_TradeTaxBasisAmount(long Index)
-        {
-            return Tax(Index)?.BasisAmount ?? "";
-        }
+        public string get_TradeTaxBasisAmount(long Index) => Tax(Index)?.BasisAmount ?? "";
 
         public void set_TradeTaxBasisAmount(long Index, string value)
         {
@@ -233,10 +194,7 @@ namespace AlviNia
             if (t != null) t.BasisAmount = value;
         }
 
-        public string get_TradeTaxPercent(long Index)
-        {
-            return Tax(Index)?.RateApplicablePercent ?? "";
-        }
+        public string get_TradeTaxPercent(long Index) => Tax(Index)?.RateApplicablePercent ?? "";
 
         public void set_TradeTaxPercent(long Index, string value)
         {
@@ -244,10 +202,7 @@ namespace AlviNia
             if (t != null) t.RateApplicablePercent = value;
         }
 
-        public string get_TradeTaxType(long Index)
-        {
-            return Tax(Index)?.TypeCode ?? "";
-        }
+        public string get_TradeTaxType(long Index) => Tax(Index)?.TypeCode ?? "";
 
         public void set_TradeTaxType(long Index, string value)
         {
@@ -255,10 +210,7 @@ namespace AlviNia
             if (t != null) t.TypeCode = value;
         }
 
-        public string get_TradeTaxCategory(long Index)
-        {
-            return Tax(Index)?.CategoryCode ?? "";
-        }
+        public string get_TradeTaxCategory(long Index) => Tax(Index)?.CategoryCode ?? "";
 
         public void set_TradeTaxCategory(long Index, string value)
         {
@@ -266,10 +218,7 @@ namespace AlviNia
             if (t != null) t.CategoryCode = value;
         }
 
-        public int SpecifiedAdvancePaymentCount()
-        {
-            return Inv.AdvancePayments.Count;
-        }
+        public int SpecifiedAdvancePaymentCount() => Inv.AdvancePayments.Count;
 
         public void GetSpecifiedAdvancePaymentTax(int index, int TaxIndex, ref string CalculatedAmount, [Optional, DefaultParameterValue("")] ref string TypeCode, [Optional, DefaultParameterValue("")] ref string ExemptionReason, [Optional, DefaultParameterValue("")] ref string CategoryCode, [Optional, DefaultParameterValue("")] ref string RateApplicablePercent)
         {
@@ -352,20 +301,14 @@ namespace AlviNia
             CalculatedAmount = t.CalculatedAmount;
         }
 
-        public iXML.TradeAllowanceCharge get_TradeAllowanceChargeItem(int Item)
-        {
-            return Charge(Item);
-        }
+        public iXML.TradeAllowanceCharge get_TradeAllowanceChargeItem(int Item) => Charge(Item);
 
         public void set_TradeAllowanceChargeItem(int Item, iXML.TradeAllowanceCharge value)
         {
             if (Charge(Item) != null) Inv.AllowanceCharges[Item] = value;
         }
 
-        public iXML.TradeTax get_TradeTaxItem(int Item)
-        {
-            return Tax(Item);
-        }
+        public iXML.TradeTax get_TradeTaxItem(int Item) => Tax(Item);
 
         public void set_TradeTaxItem(int Item, iXML.TradeTax value)
         {
@@ -391,15 +334,9 @@ namespace AlviNia
             inv.CreditorReferenceAgencyID = DirectDebitAgencyID;
         }
 
-        public void AddPaymentMeansCard(iXML.Payment_Means Payment_Type, string Comment, string CardNumber, string CardholderName)
-        {
-            AddPaymentMeansCard(((int)Payment_Type).ToString(), Comment, CardNumber, CardholderName);
-        }
+        public void AddPaymentMeansCard(iXML.Payment_Means Payment_Type, string Comment, string CardNumber, string CardholderName) => AddPaymentMeansCard(((int)Payment_Type).ToString(), Comment, CardNumber, CardholderName);
 
-        public void AddPaymentMeansCard(string Payment_Type, string Comment, string CardNumber, string CardholderName)
-        {
-            Inv.Payments.Add(new iXML.PaymentMeans { TypeCode = Payment_Type, Information = Comment, CardID = CardNumber, CardholderName = CardholderName });
-        }
+        public void AddPaymentMeansCard(string Payment_Type, string Comment, string CardNumber, string CardholderName) => Inv.Payments.Add(new iXML.PaymentMeans { TypeCode = Payment_Type, Information = Comment, CardID = CardNumber, CardholderName = CardholderName });
 
         public void Set_Actual_DeliveryDate(string DeliveryDate, string DeliveryDateFormat = "102")
         {
