@@ -85,6 +85,8 @@ Public Class SignSettingsForm
         chkSavePW.Text = SignConfig.T("Save password (encrypted for this Windows user)", "Passwort speichern (verschlüsselt für diesen Windows-Benutzer)")
         chkSavePW.AutoSize = True
         AddRow(gr, Nothing, chkSavePW, Nothing)
+        ' Spans the empty button column too, so wider fonts (Mono) do not clip the text.
+        gr.SetColumnSpan(chkSavePW, 2)
 
         lblLevel.Text = SignConfig.T("Signature level:", "Signaturstufe:")
         cboLevel.DropDownStyle = ComboBoxStyle.DropDownList
@@ -213,7 +215,7 @@ Public Class SignSettingsForm
         grp.AutoSizeMode = AutoSizeMode.GrowAndShrink
         grp.Dock = DockStyle.Fill
         grp.Padding = New Padding(8, 4, 8, 8)
-        g.Dock = DockStyle.Fill
+        ' The grid stays undocked at its place: docked to fill, Mono grows it and the group in turn.
     End Sub
 
     ''' <summary>
