@@ -18,6 +18,7 @@ Public Class DialogTests
         Dim pressed As Boolean = False
         Dim t As New Timer With {.Interval = 200}
         AddHandler t.Tick, Sub()
+                               If Application.OpenForms.Count = 0 Then Return
                                Dim f As Form = Application.OpenForms(Application.OpenForms.Count - 1)
                                If Not TypeOf f Is SignSettingsForm OrElse pressed Then
                                    f.Close()
