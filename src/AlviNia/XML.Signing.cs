@@ -1,5 +1,6 @@
 using System;
 using System.Collections.Generic;
+using System.Drawing;
 using System.IO;
 using System.Runtime.InteropServices;
 using System.Runtime.Serialization;
@@ -41,7 +42,41 @@ namespace AlviNia
              [Optional, DefaultParameterValue(true)] bool StichOnTopOfEachOther,
              [Optional, DefaultParameterValue(null)] ref X509Certificate2 Usedx509)
         {
-            throw new NotImplementedException();
+            // RenderText joins the image as one picture; PDF.Sign_PDF does the rest.
+            string image = SignatureImagePath;
+            bool ok = false;
+            try
+            {
+                if (!string.IsNullOrEmpty(RenderText)) image = SignatureImage(SignatureImagePath, RenderText, RenderOnImage, StichOnTopOfEachOther);
+                ok = SelravioPDF.NET.PDF.Sign_PDF(InputPDFPath, Licensekey, CertificateSerialNumber, SignatureHashtype, SignReason, SignContact, SignLocation, OutputPDFPath, image, SignatureLeft, SignatureTop, SignatureWidth, SignatureHeight, SignPage, InputPDFPassword, DoOverWrite, TSAURL, signatureLength, SizeIsPercent, ForceSettingsGUI, StopIfCertNotFound, ref LastErrorSTR, DoCAdES, IncludeCRL, PIN, ref CertificateEmailAddress, ref Usedx509);
+                if (image != SignatureImagePath) File.Delete(image);
+            }
+            catch (Exception ex)
+            {
+                LastErrorSTR = ex.Message;
+            }
+            if (!ok) LastError = LastErrorSTR;
+            return ok;
+        }
+
+        /// <summary>A PNG in TempFolder: the text on the image, below it (stacked) or to its right.</summary>
+        string SignatureImage(string imagePath, string text, bool onImage, bool stacked)
+        {
+            using (var font = new Font(FontFamily.GenericSansSerif, 16))
+            using (Image img = imagePath == "" ? new Bitmap(1, 1) : Image.FromFile(imagePath))
+            {
+                Size t = Size.Ceiling(Graphics.FromImage(new Bitmap(1, 1)).MeasureString(text, font));
+                int x = onImage || stacked ? 0 : img.Width, y = onImage || !stacked ? 0 : img.Height;
+                using (var bmp = new Bitmap(Math.Max(img.Width, x + t.Width), Math.Max(img.Height, y + t.Height)))
+                using (var g = Graphics.FromImage(bmp))
+                {
+                    g.DrawImage(img, 0, 0, img.Width, img.Height);
+                    g.DrawString(text, font, Brushes.Black, x, y);
+                    string path = Path.Combine(TempFolder, Guid.NewGuid().ToString("N") + ".png");
+                    bmp.Save(path);
+                    return path;
+                }
+            }
         }
     }
 }
