@@ -1,10 +1,8 @@
 using System;
 using System.Collections.Generic;
 using System.Globalization;
-using System.IO;
+using System.Linq;
 using System.Runtime.InteropServices;
-using System.Runtime.Serialization;
-using System.Security.Cryptography.X509Certificates;
 using System.Xml;
 
 namespace AlviNia
@@ -30,10 +28,7 @@ namespace AlviNia
 
         public void WriteLineItemOriginTradeCountry(int Index, string ID) => LineItem(Index)?.Product.OriginCountry = ID;
 
-        public void addDesignatedProductClassification(int Index, string ClassCode, string listID, string listVersionID, string ClassName = "")
-        {
-            AddTo(Index, t => t.Product.Classifications, new iXML.ProductClassification { ClassCode = ClassCode, ListID = listID, ListVersionID = listVersionID, ClassName = ClassName });
-        }
+        public void addDesignatedProductClassification(int Index, string ClassCode, string listID, string listVersionID, string ClassName = "") => AddTo(Index, t => t.Product.Classifications, new iXML.ProductClassification { ClassCode = ClassCode, ListID = listID, ListVersionID = listVersionID, ClassName = ClassName });
 
         public string get_Trade_ItemTradeDescription(int Index) => LineItem(Index)?.Product.Description ?? "";
 
@@ -74,19 +69,14 @@ namespace AlviNia
 
         public void set_Trade_ItemTradeSettlement(int Index, iXML.TradeItemSettlement value) => LineItem(Index)?.Settlement = value;
 
-        public iXML.Trade_Tax get_Trade_ItemTradeTax(int Index)
-        {
-            // A line without a tax gives Nothing; that is no error.
-            List<iXML.Trade_Tax> taxes = LineItem(Index)?.Settlement.Taxes;
-            return taxes?.Count > 0 ? taxes[0] : null;
-        }
+        // A line without a tax gives Nothing; that is no error.
+        public iXML.Trade_Tax get_Trade_ItemTradeTax(int Index) => LineItem(Index)?.Settlement.Taxes.FirstOrDefault();
 
         public void set_Trade_ItemTradeTax(int Index, iXML.Trade_Tax value)
         {
             List<iXML.Trade_Tax> taxes = LineItem(Index)?.Settlement.Taxes;
-            if (taxes == null) return;
-            if (taxes.Count == 0) taxes.Add(value);
-            else taxes[0] = value;
+            if (taxes?.Count == 0) taxes.Add(value);
+            else taxes?[0] = value;
         }
 
         public iXML.AppliedTradeAllowanceCharge get_Trade_ItemAllowance(int ItemIndex, int AllowanceIndex) => GetFrom(ItemIndex, t => t.Settlement.AllowanceCharges, AllowanceIndex, "allowance or charge");
@@ -112,10 +102,7 @@ namespace AlviNia
 
         public void set_Trade_ItemTradeBillingPeriod(int Index, iXML.BillingPeriod value) => LineItem(Index)?.Settlement.BillingPeriod = value;
 
-        public int Add_Trade_ItemTradeNote(int ItemIndex, string Content, string ContentCode = "", string SubjectCode = "")
-        {
-            return AddTo(ItemIndex, t => t.Notes, new iXML.TradeItemNote { Content = Content, ContentCode = ContentCode, SubjectCode = SubjectCode });
-        }
+        public int Add_Trade_ItemTradeNote(int ItemIndex, string Content, string ContentCode = "", string SubjectCode = "") => AddTo(ItemIndex, t => t.Notes, new iXML.TradeItemNote { Content = Content, ContentCode = ContentCode, SubjectCode = SubjectCode });
 
         public iXML.TradeItemNote[] get_Trade_ItemTradeNotes(int Index) => LineItem(Index)?.Notes.ToArray();
 
@@ -143,20 +130,9 @@ namespace AlviNia
             else SetParty(t.Delivery.ShipTo, CompanyName, PostCode, City, Streetline1, Streetline2, CountryCode_2Letter_ISO, CustomerNo, VAT_No, Leitweg_ID, Streetline3, GlobalID, GlobalIDSchemeID);
         }
 
-        public void ItemWriteBillingPeriod(int ItemNo, string StartDateTime, string EndDateTime, string DateFormat = "102")
-        {
-            LineItem(ItemNo)?.Settlement.BillingPeriod = new iXML.BillingPeriod { StartDateTime = LineDate(StartDateTime, DateFormat), EndDateTime = LineDate(EndDateTime, DateFormat) };
-        }
+        public void ItemWriteBillingPeriod(int ItemNo, string StartDateTime, string EndDateTime, string DateFormat = "102") => LineItem(ItemNo)?.Settlement.BillingPeriod = new iXML.BillingPeriod { StartDateTime = Date(StartDateTime, DateFormat), EndDateTime = Date(EndDateTime, DateFormat) };
 
-        public int AddProduct_Comfort_Quick(string PositionID,
-           string ProductName, string ProductDescription, string ProductCode, string ProductNote,
-           double BilledQuantity, string QuantityUnit, double GrossPrice_Per_Unit, string CurrencyID,
-           double Discount_per_Unit, string DiscountText,
-           string TAXPercent = "",
-           string TaxTypeCode = "VAT",
-           string TaxExemptionReason = "",
-           string TAXCategoryCode = "",
-           string TotalAmount = "")
+        public int AddProduct_Comfort_Quick(string PositionID, string ProductName, string ProductDescription, string ProductCode, string ProductNote, double BilledQuantity, string QuantityUnit, double GrossPrice_Per_Unit, string CurrencyID, double Discount_per_Unit, string DiscountText, string TAXPercent = "", string TaxTypeCode = "VAT", string TaxExemptionReason = "", string TAXCategoryCode = "", string TotalAmount = "")
         {
             // Net price = gross price less the discount per unit; line total = quantity x net price.
             decimal net = Math.Round((decimal)GrossPrice_Per_Unit - (decimal)Discount_per_Unit, 2, MidpointRounding.AwayFromZero);
@@ -167,53 +143,13 @@ namespace AlviNia
                 net.ToString("0.00", c), CurrencyID, "", "", TaxTypeCode, TAXCategoryCode, TAXPercent, TaxExemptionReason, TotalAmount, CurrencyID);
         }
 
-        public int AddProduct_Comfort_Quick(string ProductName, string ProductDescription, string ProductCode, string ProductNote,
-           double BilledQuantity, string QuantityUnit, double GrossPrice_Per_Unit, string CurrencyID,
-           double Discount_per_Unit, string DiscountText,
-           string TAXPercent = "",
-           string TaxTypeCode = "VAT",
-           string TaxExemptionReason = "",
-           string TAXCategoryCode = "",
-           string TotalAmount = "")
-        {
-            return AddProduct_Comfort_Quick("", ProductName, ProductDescription, ProductCode, ProductNote, BilledQuantity, QuantityUnit, GrossPrice_Per_Unit, CurrencyID,
-                Discount_per_Unit, DiscountText, TAXPercent, TaxTypeCode, TaxExemptionReason, TAXCategoryCode, TotalAmount);
-        }
+        public int AddProduct_Comfort_Quick(string ProductName, string ProductDescription, string ProductCode, string ProductNote, double BilledQuantity, string QuantityUnit, double GrossPrice_Per_Unit, string CurrencyID, double Discount_per_Unit, string DiscountText, string TAXPercent = "", string TaxTypeCode = "VAT", string TaxExemptionReason = "", string TAXCategoryCode = "", string TotalAmount = "") => AddProduct_Comfort_Quick("", ProductName, ProductDescription, ProductCode, ProductNote, BilledQuantity, QuantityUnit, GrossPrice_Per_Unit, CurrencyID,
+            Discount_per_Unit, DiscountText, TAXPercent, TaxTypeCode, TaxExemptionReason, TAXCategoryCode, TotalAmount);
 
-        public int AddProduct_Comfort(
-                int PositionID,
-                string Note,
-                string SellerAssignedID,
-                string BilledQuantity,
-                string QuantityUnit,
-                string ProductName,
-                string ProductDescription,
-                string GrossPrice,
-                string GrossPriceCurrency,
-                string BasisQuantity,
-                string BasisQuantityUnitCode,
-                bool AllowanceChargeIndicator,
-                string AllowanceAmount,
-                string AllowanceAmountCurrencyID,
-                string AllowanceReason,
-                string NetPrice,
-                string NetPriceCurrencyID,
-                string NetPriceBasisQuantity,
-                string NetPriceBasisQauntityUnit,
-                string TaxTypeCode,
-                string TAXCategoryCode,
-                string TAXPercent,
-                string TaxExemptionReason,
-                string TotalAmount,
-                string TotalAmountCurrencyID,
-                string GlobalID = "",
-                string GlobalIDScheme = "")
-        {
-            return AddProduct_Comfort(PositionID.ToString(CultureInfo.InvariantCulture), Note, SellerAssignedID, BilledQuantity, QuantityUnit, ProductName, ProductDescription,
-                GrossPrice, GrossPriceCurrency, BasisQuantity, BasisQuantityUnitCode, AllowanceChargeIndicator, AllowanceAmount, AllowanceAmountCurrencyID, AllowanceReason,
-                NetPrice, NetPriceCurrencyID, NetPriceBasisQuantity, NetPriceBasisQauntityUnit, TaxTypeCode, TAXCategoryCode, TAXPercent, TaxExemptionReason,
-                TotalAmount, TotalAmountCurrencyID, GlobalID, GlobalIDScheme);
-        }
+        public int AddProduct_Comfort(int PositionID, string Note, string SellerAssignedID, string BilledQuantity, string QuantityUnit, string ProductName, string ProductDescription, string GrossPrice, string GrossPriceCurrency, string BasisQuantity, string BasisQuantityUnitCode, bool AllowanceChargeIndicator, string AllowanceAmount, string AllowanceAmountCurrencyID, string AllowanceReason, string NetPrice, string NetPriceCurrencyID, string NetPriceBasisQuantity, string NetPriceBasisQauntityUnit, string TaxTypeCode, string TAXCategoryCode, string TAXPercent, string TaxExemptionReason, string TotalAmount, string TotalAmountCurrencyID, string GlobalID = "", string GlobalIDScheme = "") => AddProduct_Comfort(PositionID.ToString(CultureInfo.InvariantCulture), Note, SellerAssignedID, BilledQuantity, QuantityUnit, ProductName, ProductDescription,
+            GrossPrice, GrossPriceCurrency, BasisQuantity, BasisQuantityUnitCode, AllowanceChargeIndicator, AllowanceAmount, AllowanceAmountCurrencyID, AllowanceReason,
+            NetPrice, NetPriceCurrencyID, NetPriceBasisQuantity, NetPriceBasisQauntityUnit, TaxTypeCode, TAXCategoryCode, TAXPercent, TaxExemptionReason,
+            TotalAmount, TotalAmountCurrencyID, GlobalID, GlobalIDScheme);
 
         public string get_TradeProductBuyerAssignedID(int PositionID) => get_Trade_ItemTradeBuyerAssignedID(PositionID);
 
@@ -223,19 +159,9 @@ namespace AlviNia
 
         public void set_TradeProductSellerAssignedID(int PositionID, string value) => set_Trade_ItemTradeSellerAssignedID(PositionID, value);
 
-        public void WriteItemTradeTax(int ItemIndex, string RateApplicablePercent, string CategoryCode, string Reason = "",
-              string ExemptionReasonCode = "", string CalculatedAmount = "", string TypeCode = "VAT")
-        {
-            set_Trade_ItemTradeTax(ItemIndex, new iXML.Trade_Tax { RateApplicablePercent = RateApplicablePercent, CategoryCode = CategoryCode, ExemptionReason = Reason, ExemptionReasonCode = ExemptionReasonCode, CalculatedAmount = CalculatedAmount, TypeCode = TypeCode });
-        }
+        public void WriteItemTradeTax(int ItemIndex, string RateApplicablePercent, string CategoryCode, string Reason = "", string ExemptionReasonCode = "", string CalculatedAmount = "", string TypeCode = "VAT") => set_Trade_ItemTradeTax(ItemIndex, new iXML.Trade_Tax { RateApplicablePercent = RateApplicablePercent, CategoryCode = CategoryCode, ExemptionReason = Reason, ExemptionReasonCode = ExemptionReasonCode, CalculatedAmount = CalculatedAmount, TypeCode = TypeCode });
 
-        public void GetItemTradeTax(int ItemIndex,
-            ref string RateApplicablePercent,
-            ref string CategoryCode,
-            [Optional, DefaultParameterValue("")] ref string Reason,
-            [Optional, DefaultParameterValue("")] ref string ExemptionReasonCode,
-            [Optional, DefaultParameterValue("")] ref string CalculatedAmount,
-            [Optional, DefaultParameterValue("")] ref string TypeCode)
+        public void GetItemTradeTax(int ItemIndex, ref string RateApplicablePercent, ref string CategoryCode, [Optional, DefaultParameterValue("")] ref string Reason, [Optional, DefaultParameterValue("")] ref string ExemptionReasonCode, [Optional, DefaultParameterValue("")] ref string CalculatedAmount, [Optional, DefaultParameterValue("")] ref string TypeCode)
         {
             iXML.Trade_Tax t = get_Trade_ItemTradeTax(ItemIndex) ?? new iXML.Trade_Tax { TypeCode = "" };
             RateApplicablePercent = t.RateApplicablePercent;
@@ -250,34 +176,7 @@ namespace AlviNia
 
         public void AddItemAllowanceBasisAmount(int Itemno, string AllowanceBasisAmount) => LastAllowanceCharge(Itemno)?.BasisAmount = AllowanceBasisAmount;
 
-        public int AddProduct_Comfort(
-           string PositionID,
-           string Note,
-           string SellerAssignedID,
-           string BilledQuantity,
-           string QuantityUnit,
-           string ProductName,
-           string ProductDescription,
-           string GrossPrice,
-           string GrossPriceCurrency,
-           string BasisQuantity,
-           string BasisQuantityUnitCode,
-           bool AllowanceChargeIndicator,
-           string AllowanceAmount,
-           string AllowanceAmountCurrencyID,
-           string AllowanceReason,
-           string NetPrice,
-           string NetPriceCurrencyID,
-           string NetPriceBasisQuantity,
-           string NetPriceBasisQauntityUnit,
-           string TaxTypeCode,
-           string TAXCategoryCode,
-           string TAXPercent,
-           string TaxExemptionReason,
-           string TotalAmount,
-           string TotalAmountCurrencyID,
-           string GlobalID = "",
-           string GlobalIDScheme = "")
+        public int AddProduct_Comfort(string PositionID, string Note, string SellerAssignedID, string BilledQuantity, string QuantityUnit, string ProductName, string ProductDescription, string GrossPrice, string GrossPriceCurrency, string BasisQuantity, string BasisQuantityUnitCode, bool AllowanceChargeIndicator, string AllowanceAmount, string AllowanceAmountCurrencyID, string AllowanceReason, string NetPrice, string NetPriceCurrencyID, string NetPriceBasisQuantity, string NetPriceBasisQauntityUnit, string TaxTypeCode, string TAXCategoryCode, string TAXPercent, string TaxExemptionReason, string TotalAmount, string TotalAmountCurrencyID, string GlobalID = "", string GlobalIDScheme = "")
         {
             if (Invoice == null)
             {
@@ -302,15 +201,7 @@ namespace AlviNia
             return Invoice.TradeItems.Count - 1;
         }
 
-        public int AddProduct_Basic(
-              string BilledQuantity,
-              string QuantityUnit,
-              string ProductName,
-              string ProductDescription = "",
-              string GrossPrice = "",
-              string NetPrice = "",
-              string NetPriceBasisQuantity = "",
-              string CurrencyID = "")
+        public int AddProduct_Basic(string BilledQuantity, string QuantityUnit, string ProductName, string ProductDescription = "", string GrossPrice = "", string NetPrice = "", string NetPriceBasisQuantity = "", string CurrencyID = "")
         {
             // The net price's basis quantity is counted in the billed unit.
             return AddProduct_Comfort("", "", "", BilledQuantity, QuantityUnit, ProductName, ProductDescription, GrossPrice, CurrencyID, "", "", false, "", "", "",
@@ -336,16 +227,9 @@ namespace AlviNia
             note.Content = string.Join("\n", lines);
         }
 
-        public string[] get_TradeItemNotes(int TradeItemIndex, int NoteIndex = 0)
-        {
-            iXML.TradeItemNote note = get_TradeItemNoteObject(TradeItemIndex, NoteIndex);
-            return note == null ? null : NoteLines(note);
-        }
+        public string[] get_TradeItemNotes(int TradeItemIndex, int NoteIndex = 0) => NoteLines(get_TradeItemNoteObject(TradeItemIndex, NoteIndex));
 
-        public iXML.TradeItemNote get_TradeItemNoteObject(int TradeItemIndex, int NoteIndex = 0)
-        {
-            return GetFrom(TradeItemIndex, t => t.Notes, NoteIndex, "note");
-        }
+        public iXML.TradeItemNote get_TradeItemNoteObject(int TradeItemIndex, int NoteIndex = 0) => GetFrom(TradeItemIndex, t => t.Notes, NoteIndex, "note");
 
         public int get_TradeItemAllowanceCount(int TradeItemIndex) => get_Trade_ItemAllowanceChargeCount(TradeItemIndex);
 
@@ -353,10 +237,7 @@ namespace AlviNia
 
         public int get_TradeItemNotesCount(int TradeItemIndex) => LineItem(TradeItemIndex)?.Notes.Count ?? 0;
 
-        public void AddItemIncludedTradeTax(int ItemIndex, string CalculatedAmount, string TypeCode, string CategoryCode, string RateApplicablePercent, string ExemptionReason = "", string ExemptionReasonCode = "")
-        {
-            AddTo(ItemIndex, t => t.Settlement.Taxes, new iXML.Trade_Tax { CalculatedAmount = CalculatedAmount, TypeCode = TypeCode, CategoryCode = CategoryCode, RateApplicablePercent = RateApplicablePercent, ExemptionReason = ExemptionReason, ExemptionReasonCode = ExemptionReasonCode });
-        }
+        public void AddItemIncludedTradeTax(int ItemIndex, string CalculatedAmount, string TypeCode, string CategoryCode, string RateApplicablePercent, string ExemptionReason = "", string ExemptionReasonCode = "") => AddTo(ItemIndex, t => t.Settlement.Taxes, new iXML.Trade_Tax { CalculatedAmount = CalculatedAmount, TypeCode = TypeCode, CategoryCode = CategoryCode, RateApplicablePercent = RateApplicablePercent, ExemptionReason = ExemptionReason, ExemptionReasonCode = ExemptionReasonCode });
 
         public void TradeItemTaxValues(int ItemNo, ref string ApplicablePercent, ref string CalculatedAmount, ref string TypeCode, ref string CategoryCode, ref string Reason)
         {
@@ -370,10 +251,7 @@ namespace AlviNia
 
         public void set_ActualDeliveryDateItem(int Position, iXML.DocumentDate value) => LineItem(Position)?.Delivery.ActualDeliveryDate = value;
 
-        public void setActualDeliveryDateItem(int Position, string DeliveryDateTimeString, string DeliveryDateFormat = "102")
-        {
-            set_ActualDeliveryDateItem(Position, LineDate(DeliveryDateTimeString, DeliveryDateFormat));
-        }
+        public void setActualDeliveryDateItem(int Position, string DeliveryDateTimeString, string DeliveryDateFormat = "102") => set_ActualDeliveryDateItem(Position, Date(DeliveryDateTimeString, DeliveryDateFormat));
 
         public InvoiceTradeItems.InvoiceTradeItem get_Invoice_TradeItem(int Index)
         {
@@ -404,27 +282,16 @@ namespace AlviNia
             ValueMeasureUnitCode = c.ValueMeasureUnitCode;
         }
 
-        public int addApplicableProductCharacteristics(int ProductIndex, string Description, string Value, string TypeCode = "", string ValueMeasure = "", string ValueMeasureUnitCode = "")
-        {
-            return AddTo(ProductIndex, t => t.Product.Characteristics, new iXML.ProductCharacteristic { Description = Description, Value = Value, TypeCode = TypeCode, ValueMeasure = ValueMeasure, ValueMeasureUnitCode = ValueMeasureUnitCode });
-        }
+        public int addApplicableProductCharacteristics(int ProductIndex, string Description, string Value, string TypeCode = "", string ValueMeasure = "", string ValueMeasureUnitCode = "") => AddTo(ProductIndex, t => t.Product.Characteristics, new iXML.ProductCharacteristic { Description = Description, Value = Value, TypeCode = TypeCode, ValueMeasure = ValueMeasure, ValueMeasureUnitCode = ValueMeasureUnitCode });
 
-        public bool Add_SpecifiedLineTradeSettlement_InvoiceReferencedDocument(int PositionNO,
-           string IssuerAssignedID,
-            string TypeCode,
-            string IssueDateTime = "",
-           string Document_DateFormat = "")
+        public bool Add_SpecifiedLineTradeSettlement_InvoiceReferencedDocument(int PositionNO, string IssuerAssignedID, string TypeCode, string IssueDateTime = "", string Document_DateFormat = "")
         {
             iXML.TradeItem t = LineItem(PositionNO);
-            t?.Settlement.InvoiceReferencedDocument = new iXML.DeliveryNoteReferencedDocument { IssuerAssignedID = IssuerAssignedID, TypeCode = TypeCode, IssueDateTime = LineDate(IssueDateTime, Document_DateFormat) };
+            t?.Settlement.InvoiceReferencedDocument = new iXML.DeliveryNoteReferencedDocument { IssuerAssignedID = IssuerAssignedID, TypeCode = TypeCode, IssueDateTime = Date(IssueDateTime, Document_DateFormat) };
             return t != null;
         }
 
-        public void get_SpecifiedLineTradeSettlement_InvoiceReferencedDocument(int PositionNO,
-            ref string IssuerAssignedID,
-            ref string TypeCode,
-            [Optional, DefaultParameterValue("")] ref string IssueDateTime,
-            [Optional, DefaultParameterValue("")] ref string Document_DateFormat)
+        public void get_SpecifiedLineTradeSettlement_InvoiceReferencedDocument(int PositionNO, ref string IssuerAssignedID, ref string TypeCode, [Optional, DefaultParameterValue("")] ref string IssueDateTime, [Optional, DefaultParameterValue("")] ref string Document_DateFormat)
         {
             iXML.DeliveryNoteReferencedDocument d = LineItem(PositionNO)?.Settlement.InvoiceReferencedDocument ?? new iXML.DeliveryNoteReferencedDocument();
             IssuerAssignedID = d.IssuerAssignedID;
@@ -433,11 +300,7 @@ namespace AlviNia
             Document_DateFormat = IssueDateTime == "" ? "" : d.IssueDateTime.Format;
         }
 
-        public void get_SpecifiedLineTradeSettlement_AdditionalReferencedDocument(int PositionNO,
-                  int ID,
-                        ref string TypeCode,
-                        [Optional, DefaultParameterValue("")] ref string IssuerAssignedID,
-                        [Optional, DefaultParameterValue("")] ref string ReferenceTypeCode)
+        public void get_SpecifiedLineTradeSettlement_AdditionalReferencedDocument(int PositionNO, int ID, ref string TypeCode, [Optional, DefaultParameterValue("")] ref string IssuerAssignedID, [Optional, DefaultParameterValue("")] ref string ReferenceTypeCode)
         {
             // ID is the index of the document on the line, as Add_SpecifiedLineTradeSettlement_AdditionalReferencedDocument counts them.
             iXML.DeliveryNoteReferencedDocument d = GetFrom(PositionNO, t => t.Settlement.AdditionalReferencedDocuments, ID, "additional referenced document") ?? new iXML.DeliveryNoteReferencedDocument();
@@ -446,34 +309,18 @@ namespace AlviNia
             ReferenceTypeCode = d.ReferenceTypeCode;
         }
 
-        public void Get_SpecifiedLineTradeSettlement_ReceivableSpecifiedTradeAccountingAccount(int PositionNO,
-               int ItemNo,
-               ref string ID,
-               [Optional, DefaultParameterValue("")] ref string TypeCode)
+        public void Get_SpecifiedLineTradeSettlement_ReceivableSpecifiedTradeAccountingAccount(int PositionNO, int ItemNo, ref string ID, [Optional, DefaultParameterValue("")] ref string TypeCode)
         {
             iXML.TradeAccountingAccount a = GetFrom(PositionNO, t => t.Settlement.ReceivableAccounts, ItemNo, "accounting account") ?? new iXML.TradeAccountingAccount();
             ID = a.ID;
             TypeCode = a.TypeCode;
         }
 
-        public bool Add_SpecifiedLineTradeSettlement_ReceivableSpecifiedTradeAccountingAccount(int PositionNO,
-           string ID,
-           string TypeCode = "")
-        {
-            return AddTo(PositionNO, t => t.Settlement.ReceivableAccounts, new iXML.TradeAccountingAccount { ID = ID, TypeCode = TypeCode }) >= 0;
-        }
+        public bool Add_SpecifiedLineTradeSettlement_ReceivableSpecifiedTradeAccountingAccount(int PositionNO, string ID, string TypeCode = "") => AddTo(PositionNO, t => t.Settlement.ReceivableAccounts, new iXML.TradeAccountingAccount { ID = ID, TypeCode = TypeCode }) >= 0;
 
-        public bool Add_SpecifiedLineTradeSettlement_AdditionalReferencedDocument(int PositionNO,
-            string TypeCode,
-            string IssuerAssignedID = "",
-            string ReferenceTypeCode = "")
-        {
-            return AddTo(PositionNO, t => t.Settlement.AdditionalReferencedDocuments, new iXML.DeliveryNoteReferencedDocument { TypeCode = TypeCode, IssuerAssignedID = IssuerAssignedID, ReferenceTypeCode = ReferenceTypeCode }) >= 0;
-        }
+        public bool Add_SpecifiedLineTradeSettlement_AdditionalReferencedDocument(int PositionNO, string TypeCode, string IssuerAssignedID = "", string ReferenceTypeCode = "") => AddTo(PositionNO, t => t.Settlement.AdditionalReferencedDocuments, new iXML.DeliveryNoteReferencedDocument { TypeCode = TypeCode, IssuerAssignedID = IssuerAssignedID, ReferenceTypeCode = ReferenceTypeCode }) >= 0;
 
-        public XmlElement get_SpecifiedTradeProduct(
-          XmlDocument xmlDoc,
-          iXML.TradeItem TradeItem)
+        public XmlElement get_SpecifiedTradeProduct(XmlDocument xmlDoc, iXML.TradeItem TradeItem)
         {
             XmlElement e = LinePart(xmlDoc, "ram:SpecifiedTradeProduct", TradeItem);
             if (e == null) return null;
@@ -518,13 +365,10 @@ namespace AlviNia
             return e;
         }
 
-        public XmlElement get_SpecifiedSupplyChainTradeDelivery(
-          XmlDocument xmlDoc,
-          iXML.TradeItem TradeItem,
-          [Optional, DefaultParameterValue(-1)] int ItemNo)
+        public XmlElement get_SpecifiedSupplyChainTradeDelivery(XmlDocument xmlDoc, iXML.TradeItem TradeItem, [Optional, DefaultParameterValue(-1)] int ItemNo)
         {
             // Without a TradeItem the invoice's line ItemNo is written.
-            TradeItem = TradeItem ?? LineItem(ItemNo);
+            TradeItem ??= LineItem(ItemNo);
             XmlElement e = LinePart(xmlDoc, "ram:SpecifiedLineTradeDelivery", TradeItem);
             if (e == null) return null;
             iXML.TradeDelivery d = TradeItem.Delivery;
@@ -535,13 +379,10 @@ namespace AlviNia
             return e;
         }
 
-        public XmlElement get_SpecifiedSupplyChainTradeAgreement(
-          XmlDocument xmlDoc,
-          iXML.TradeItem TradeItem,
-          [Optional, DefaultParameterValue(-1L)] long ItemNo)
+        public XmlElement get_SpecifiedSupplyChainTradeAgreement(XmlDocument xmlDoc, iXML.TradeItem TradeItem, [Optional, DefaultParameterValue(-1L)] long ItemNo)
         {
             // Without a TradeItem the invoice's line ItemNo is written.
-            TradeItem = TradeItem ?? LineItem(ItemNo);
+            TradeItem ??= LineItem(ItemNo);
             XmlElement e = LinePart(xmlDoc, "ram:SpecifiedLineTradeAgreement", TradeItem);
             if (e == null) return null;
             iXML.TradeAgreement a = TradeItem.Agreement;
@@ -552,8 +393,7 @@ namespace AlviNia
             return e;
         }
 
-        public XmlElement get_AssociatedDocumentLineDocument(
-            XmlDocument xmlDoc, iXML.TradeItem TradeItem)
+        public XmlElement get_AssociatedDocumentLineDocument(XmlDocument xmlDoc, iXML.TradeItem TradeItem)
         {
             XmlElement e = LinePart(xmlDoc, "ram:AssociatedDocumentLineDocument", TradeItem);
             if (e == null) return null;
@@ -591,9 +431,7 @@ namespace AlviNia
             return list?[list.Count - 1];
         }
 
-        static iXML.DocumentDate LineDate(string DateTimeString, string Format) => new iXML.DocumentDate { DateTimeString = DateTimeString, Format = Format == "" ? "102" : Format };
-
-        static string[] NoteLines(iXML.TradeItemNote note) => note.Content.Replace("\r\n", "\n").Split('\n');
+        static string[] NoteLines(iXML.TradeItemNote note) => note?.Content.Replace("\r\n", "\n").Split('\n');
 
         /// <summary>A part of a line, made in xmlDoc for the caller to place; null with LastError without document or line.</summary>
         XmlElement LinePart(XmlDocument xmlDoc, string name, iXML.TradeItem TradeItem)
