@@ -1,10 +1,6 @@
 using System;
-using System.Collections.Generic;
 using System.Globalization;
-using System.IO;
 using System.Runtime.InteropServices;
-using System.Runtime.Serialization;
-using System.Security.Cryptography.X509Certificates;
 using System.Xml;
 
 namespace AlviNia
@@ -30,21 +26,7 @@ namespace AlviNia
             Inv.Totals = new[] { NettoTotal, ChargeTotal, DiscountTotal, TaxableTotal, TaxTotal, RoundingAmount, Total, Prepaid, DuePayable };
         }
 
-        public void getTotals(ref string NettoTotal,
-            [Optional, System.Runtime.InteropServices.DefaultParameterValue("0.00")]
-          ref string Total,
-            [Optional, System.Runtime.InteropServices.DefaultParameterValue("0.00")]
-          ref string DuePayable,
-            [Optional, System.Runtime.InteropServices.DefaultParameterValue("0.00")]
-          ref string TaxableTotal,
-            [Optional, System.Runtime.InteropServices.DefaultParameterValue("0.00")]
-          ref string TaxTotal,
-            [Optional, System.Runtime.InteropServices.DefaultParameterValue("0.00")]
-          ref string DiscountTotal,
-            [Optional, System.Runtime.InteropServices.DefaultParameterValue("0.00")]
-          ref string Prepaid,
-            [Optional, System.Runtime.InteropServices.DefaultParameterValue("0.00")]
-          ref string RoundingAmount, [Optional, DefaultParameterValue("0.00")] ref string ChargeTotal, [Optional, DefaultParameterValue("")] ref string Currency)
+        public void getTotals(ref string NettoTotal, [Optional, DefaultParameterValue("0.00")] ref string Total, [Optional, DefaultParameterValue("0.00")] ref string DuePayable, [Optional, DefaultParameterValue("0.00")] ref string TaxableTotal, [Optional, DefaultParameterValue("0.00")] ref string TaxTotal, [Optional, DefaultParameterValue("0.00")] ref string DiscountTotal, [Optional, DefaultParameterValue("0.00")] ref string Prepaid, [Optional, DefaultParameterValue("0.00")] ref string RoundingAmount, [Optional, DefaultParameterValue("0.00")] ref string ChargeTotal, [Optional, DefaultParameterValue("")] ref string Currency)
         {
             iXML.ZUGFeRD inv = Inv;
             string[] t = inv.Totals;
@@ -61,10 +43,7 @@ namespace AlviNia
             Currency = Array.Find(inv.TotalCurrencies, c => !string.IsNullOrEmpty(c)) ?? inv.Currency;
         }
 
-        public void WriteTotals(double NettoTotal, double Total, double DuePayable, double TaxableTotal = (double)0.0, double TaxTotal = (double)0.0, double DiscountTotal = (double)0.0, double Prepaid = (double)0.0, double RoundingAmount = (double)0.0, double ChargeTotal = (double)0.0)
-        {
-            WriteTotals(Amount(NettoTotal), Amount(Total), Amount(DuePayable), Amount(TaxableTotal), Amount(TaxTotal), Amount(DiscountTotal), Amount(Prepaid), Amount(RoundingAmount), Amount(ChargeTotal));
-        }
+        public void WriteTotals(double NettoTotal, double Total, double DuePayable, double TaxableTotal = 0.0, double TaxTotal = 0.0, double DiscountTotal = 0.0, double Prepaid = 0.0, double RoundingAmount = 0.0, double ChargeTotal = 0.0) => WriteTotals(Amount(NettoTotal), Amount(Total), Amount(DuePayable), Amount(TaxableTotal), Amount(TaxTotal), Amount(DiscountTotal), Amount(Prepaid), Amount(RoundingAmount), Amount(ChargeTotal));
 
         public void GetBillingPeriod(ref string StartDateTime, ref string EndDateTime, [Optional, DefaultParameterValue("102")] ref string DateFormat)
         {
@@ -74,10 +53,7 @@ namespace AlviNia
             DateFormat = StartDateTime != "" ? p.StartDateTime.Format : p.EndDateTime.Format;
         }
 
-        public void WriteBillingPeriod(string StartDateTime, string EndDateTime, string DateFormat = "102")
-        {
-            Inv.BillingPeriod = new iXML.BillingPeriod { StartDateTime = Date(StartDateTime, DateFormat), EndDateTime = Date(EndDateTime, DateFormat) };
-        }
+        public void WriteBillingPeriod(string StartDateTime, string EndDateTime, string DateFormat = "102") => Inv.BillingPeriod = new iXML.BillingPeriod { StartDateTime = Date(StartDateTime, DateFormat), EndDateTime = Date(EndDateTime, DateFormat) };
 
         public iXML.PaymentMeans get_InvoicePaymentMeans(int Index) => Means(Index);
 
@@ -109,38 +85,17 @@ namespace AlviNia
 
         public string get_PaymentTermsDescription(int Index) => Terms(Index)?.Description ?? "";
 
-        public void set_PaymentTermsDescription(int Index, string value)
-        {
-            iXML.PaymentTerms t = Terms(Index);
-            if (t != null) t.Description = value;
-        }
+        public void set_PaymentTermsDescription(int Index, string value) => Terms(Index)?.Description = value;
 
         public string get_PaymentTermsDate(int Index) => Terms(Index)?.DueDate.DateTimeString ?? "";
 
-        public void set_PaymentTermsDate(int Index, string value)
-        {
-            iXML.PaymentTerms t = Terms(Index);
-            if (t != null) t.DueDate.DateTimeString = value;
-        }
+        public void set_PaymentTermsDate(int Index, string value) => Terms(Index)?.DueDate.DateTimeString = value;
 
         public int PaymentTermsCount() => Inv.PaymentTerms.Count;
 
         public void removeTradePaymentTerms() => Inv.PaymentTerms.Clear();
 
-        public void AddTradePaymentTerms(string Description, string DueDate = "", string DueDateFormat = "", string DirectDebitMandateID = "", string PeriodUnit = "", string Period = "", string DiscountPercent = "", string DiscountAmount = "", string BasisOfDiscountAmount = "")
-        {
-            Inv.PaymentTerms.Add(new iXML.PaymentTerms
-            {
-                Description = Description,
-                DueDate = Date(DueDate, DueDateFormat),
-                DirectDebitMandateID = DirectDebitMandateID,
-                PeriodUnit = PeriodUnit,
-                Period = Period,
-                CalculationPercent = DiscountPercent,
-                ActualDiscountAmount = DiscountAmount,
-                BasisAmount = BasisOfDiscountAmount
-            });
-        }
+        public void AddTradePaymentTerms(string Description, string DueDate = "", string DueDateFormat = "", string DirectDebitMandateID = "", string PeriodUnit = "", string Period = "", string DiscountPercent = "", string DiscountAmount = "", string BasisOfDiscountAmount = "") => Inv.PaymentTerms.Add(new iXML.PaymentTerms { Description = Description, DueDate = Date(DueDate, DueDateFormat), DirectDebitMandateID = DirectDebitMandateID, PeriodUnit = PeriodUnit, Period = Period, CalculationPercent = DiscountPercent, ActualDiscountAmount = DiscountAmount, BasisAmount = BasisOfDiscountAmount });
 
         public int LogisticsServiceChargesCount() => Inv.LogisticsCharges.Count;
 
@@ -155,68 +110,31 @@ namespace AlviNia
             ApplicablePercent = c.Tax.RateApplicablePercent;
         }
 
-        public void AddLogisticsServiceCharge(string Description, string AppliedAmount, string AppliedAmountCurrencyID, string TypeCode, string CategoryCode, string ApplicablePercent)
-        {
-            Inv.LogisticsCharges.Add(new iXML.LogisticsServiceCharge
-            {
-                Description = Description,
-                AppliedAmount = AppliedAmount,
-                AppliedAmountCurrencyID = AppliedAmountCurrencyID,
-                Tax = new iXML.Trade_Tax { TypeCode = TypeCode, CategoryCode = CategoryCode, RateApplicablePercent = ApplicablePercent }
-            });
-        }
+        public void AddLogisticsServiceCharge(string Description, string AppliedAmount, string AppliedAmountCurrencyID, string TypeCode, string CategoryCode, string ApplicablePercent) => Inv.LogisticsCharges.Add(new iXML.LogisticsServiceCharge { Description = Description, AppliedAmount = AppliedAmount, AppliedAmountCurrencyID = AppliedAmountCurrencyID, Tax = new iXML.Trade_Tax { TypeCode = TypeCode, CategoryCode = CategoryCode, RateApplicablePercent = ApplicablePercent } });
 
-        public void AddTradeAllowanceCharge(bool ChargeIndicator, string BasisAmount, string BasisAmountCurrencyID, string ActualAmount, string ActualAmountCurrencyID, string TypeCode, string CategoryCode,
-              string TAXRateApplicablePercent, string Reason = "", string CalculationPercent = "",
-              string ReasonCode = "", string SequenceNumeric = "")
+        public void AddTradeAllowanceCharge(bool ChargeIndicator, string BasisAmount, string BasisAmountCurrencyID, string ActualAmount, string ActualAmountCurrencyID, string TypeCode, string CategoryCode, string TAXRateApplicablePercent, string Reason = "", string CalculationPercent = "", string ReasonCode = "", string SequenceNumeric = "")
         {
             // CII writes the basis amount without a currency (EN 16931), so BasisAmountCurrencyID is not kept.
-            iXML.TradeAllowanceCharge a = new iXML.TradeAllowanceCharge
-            {
-                ChargeIndicator = ChargeIndicator,
-                SequenceNumeric = SequenceNumeric,
-                CalculationPercent = CalculationPercent,
-                BasisAmount = BasisAmount,
-                ActualAmount = ActualAmount,
-                Currency = ActualAmountCurrencyID,
-                ReasonCode = ReasonCode,
-                Reason = Reason
-            };
+            iXML.TradeAllowanceCharge a = new iXML.TradeAllowanceCharge { ChargeIndicator = ChargeIndicator, SequenceNumeric = SequenceNumeric, CalculationPercent = CalculationPercent, BasisAmount = BasisAmount, ActualAmount = ActualAmount, Currency = ActualAmountCurrencyID, ReasonCode = ReasonCode, Reason = Reason };
             a.Taxes.Add(new iXML.Trade_Tax { TypeCode = TypeCode, CategoryCode = CategoryCode, RateApplicablePercent = TAXRateApplicablePercent });
             Inv.AllowanceCharges.Add(a);
         }
 
         public string get_TradeTaxBasisAmount(long Index) => Tax(Index)?.BasisAmount ?? "";
 
-        public void set_TradeTaxBasisAmount(long Index, string value)
-        {
-            iXML.TradeTax t = Tax(Index);
-            if (t != null) t.BasisAmount = value;
-        }
+        public void set_TradeTaxBasisAmount(long Index, string value) => Tax(Index)?.BasisAmount = value;
 
         public string get_TradeTaxPercent(long Index) => Tax(Index)?.RateApplicablePercent ?? "";
 
-        public void set_TradeTaxPercent(long Index, string value)
-        {
-            iXML.TradeTax t = Tax(Index);
-            if (t != null) t.RateApplicablePercent = value;
-        }
+        public void set_TradeTaxPercent(long Index, string value) => Tax(Index)?.RateApplicablePercent = value;
 
         public string get_TradeTaxType(long Index) => Tax(Index)?.TypeCode ?? "";
 
-        public void set_TradeTaxType(long Index, string value)
-        {
-            iXML.TradeTax t = Tax(Index);
-            if (t != null) t.TypeCode = value;
-        }
+        public void set_TradeTaxType(long Index, string value) => Tax(Index)?.TypeCode = value;
 
         public string get_TradeTaxCategory(long Index) => Tax(Index)?.CategoryCode ?? "";
 
-        public void set_TradeTaxCategory(long Index, string value)
-        {
-            iXML.TradeTax t = Tax(Index);
-            if (t != null) t.CategoryCode = value;
-        }
+        public void set_TradeTaxCategory(long Index, string value) => Tax(Index)?.CategoryCode = value;
 
         public int SpecifiedAdvancePaymentCount() => Inv.AdvancePayments.Count;
 
@@ -246,33 +164,12 @@ namespace AlviNia
 
         public void AddSpecifiedAdvancePayment(string PaidAmount, string CalculatedTAXAmount, string ReceivedDate = "", string ReceivedDateFormat = "102", string TAXRatePercent = "", string TAXExemptionReason = "", string TAXTypeCode = "VAT", string TAXCategoryCode = "S", string InvoiceNumber = "", string TypeCode = "", string InvoiceDate = "", string InvoiceDateFormat = "")
         {
-            iXML.AdvancePayment p = new iXML.AdvancePayment
-            {
-                PaidAmount = PaidAmount,
-                ReceivedDate = Date(ReceivedDate, ReceivedDateFormat),
-                Invoice = new iXML.DeliveryNoteReferencedDocument { IssuerAssignedID = InvoiceNumber, TypeCode = TypeCode, IssueDateTime = Date(InvoiceDate, InvoiceDateFormat) }
-            };
+            iXML.AdvancePayment p = new iXML.AdvancePayment { PaidAmount = PaidAmount, ReceivedDate = Date(ReceivedDate, ReceivedDateFormat), Invoice = new iXML.DeliveryNoteReferencedDocument { IssuerAssignedID = InvoiceNumber, TypeCode = TypeCode, IssueDateTime = Date(InvoiceDate, InvoiceDateFormat) } };
             p.Taxes.Add(new iXML.Trade_Tax { CalculatedAmount = CalculatedTAXAmount, TypeCode = TAXTypeCode, ExemptionReason = TAXExemptionReason, CategoryCode = TAXCategoryCode, RateApplicablePercent = TAXRatePercent });
             Inv.AdvancePayments.Add(p);
         }
 
-        public void AddTradeTax(string CalculatedAmount, string CalculatedAmountCurrencyID, string BasisAmount, string BasisAmountCurrencyID, string TypeCode, string CategoryCode, string ApplicablePercent, string ExemptionReason = "", string TaxPointDate = "", string TaxPointDateFormat = "", string DueDateTypeCode = "", string ExemptionReasonCode = "")
-        {
-            Inv.Taxes.Add(new iXML.TradeTax
-            {
-                CalculatedAmount = CalculatedAmount,
-                CalculatedAmountCurrencyID = CalculatedAmountCurrencyID,
-                TypeCode = TypeCode,
-                ExemptionReason = ExemptionReason,
-                BasisAmount = BasisAmount,
-                BasisAmountCurrencyID = BasisAmountCurrencyID,
-                CategoryCode = CategoryCode,
-                ExemptionReasonCode = ExemptionReasonCode,
-                TaxPointDate = Date(TaxPointDate, TaxPointDateFormat),
-                DueDateTypeCode = DueDateTypeCode,
-                RateApplicablePercent = ApplicablePercent
-            });
-        }
+        public void AddTradeTax(string CalculatedAmount, string CalculatedAmountCurrencyID, string BasisAmount, string BasisAmountCurrencyID, string TypeCode, string CategoryCode, string ApplicablePercent, string ExemptionReason = "", string TaxPointDate = "", string TaxPointDateFormat = "", string DueDateTypeCode = "", string ExemptionReasonCode = "") => Inv.Taxes.Add(new iXML.TradeTax { CalculatedAmount = CalculatedAmount, CalculatedAmountCurrencyID = CalculatedAmountCurrencyID, TypeCode = TypeCode, ExemptionReason = ExemptionReason, BasisAmount = BasisAmount, BasisAmountCurrencyID = BasisAmountCurrencyID, CategoryCode = CategoryCode, ExemptionReasonCode = ExemptionReasonCode, TaxPointDate = Date(TaxPointDate, TaxPointDateFormat), DueDateTypeCode = DueDateTypeCode, RateApplicablePercent = ApplicablePercent });
 
         public void GetTradeAllowanceCharge(int Item, ref bool ChargeIndicator, ref string CalculationPercent, ref string BasisAmount, ref string BasisQuantity, ref string BasisQuantityUnitCode, ref string ActualAmount, ref string Reason, ref string ReasonCode, [Optional, DefaultParameterValue("")] ref string SequenceNumeric, [Optional, DefaultParameterValue("")] ref string Currency, [Optional, DefaultParameterValue(0)] ref int TaxCount)
         {
@@ -315,10 +212,7 @@ namespace AlviNia
             if (Tax(Item) != null) Inv.Taxes[Item] = value;
         }
 
-        public void AddPaymentMeans(iXML.Payment_Means Payment_Type, string Comment, string FinancialAccount_IBANID, string AccountName = "", string FinancialAccount_ProprietaryID = "", string BICID = "", string GermanBankleitzahlID = "", string BankName = "", bool isDirectDebit = false, string DirectDebitID = "", string DirectDebitAgencyID = "")
-        {
-            AddPaymentMeans(((int)Payment_Type).ToString(), Comment, FinancialAccount_IBANID, AccountName, FinancialAccount_ProprietaryID, BICID, GermanBankleitzahlID, BankName, isDirectDebit, DirectDebitID, DirectDebitAgencyID);
-        }
+        public void AddPaymentMeans(iXML.Payment_Means Payment_Type, string Comment, string FinancialAccount_IBANID, string AccountName = "", string FinancialAccount_ProprietaryID = "", string BICID = "", string GermanBankleitzahlID = "", string BankName = "", bool isDirectDebit = false, string DirectDebitID = "", string DirectDebitAgencyID = "") => AddPaymentMeans(((int)Payment_Type).ToString(), Comment, FinancialAccount_IBANID, AccountName, FinancialAccount_ProprietaryID, BICID, GermanBankleitzahlID, BankName, isDirectDebit, DirectDebitID, DirectDebitAgencyID);
 
         public void AddPaymentMeans(string Payment_Type, string Comment, string FinancialAccount_IBANID, string AccountName = "", string FinancialAccount_ProprietaryID = "", string BICID = "", string GermanBankleitzahlID = "", string BankName = "", bool isDirectDebit = false, string DirectDebitID = "", string DirectDebitAgencyID = "")
         {
@@ -338,37 +232,21 @@ namespace AlviNia
 
         public void AddPaymentMeansCard(string Payment_Type, string Comment, string CardNumber, string CardholderName) => Inv.Payments.Add(new iXML.PaymentMeans { TypeCode = Payment_Type, Information = Comment, CardID = CardNumber, CardholderName = CardholderName });
 
-        public void Set_Actual_DeliveryDate(string DeliveryDate, string DeliveryDateFormat = "102")
-        {
-            Inv.DeliveryDate = Date(DeliveryDate, DeliveryDateFormat);
-        }
+        public void Set_Actual_DeliveryDate(string DeliveryDate, string DeliveryDateFormat = "102") => Inv.DeliveryDate = Date(DeliveryDate, DeliveryDateFormat);
 
-        public void AddReceivableSpecifiedTradeAccountingAccount(string ID, string TypeCode = "")
-        {
-            Inv.ReceivableAccounts.Add(new iXML.TradeAccountingAccount { ID = ID, TypeCode = TypeCode });
-        }
+        public void AddReceivableSpecifiedTradeAccountingAccount(string ID, string TypeCode = "") => Inv.ReceivableAccounts.Add(new iXML.TradeAccountingAccount { ID = ID, TypeCode = TypeCode });
 
-        public void SetActualDeliveryDate(string OccurrenceDateTime,
-            string Format = "102")
-        {
-            Set_Actual_DeliveryDate(OccurrenceDateTime, Format);
-        }
+        public void SetActualDeliveryDate(string OccurrenceDateTime, string Format = "102") => Set_Actual_DeliveryDate(OccurrenceDateTime, Format);
 
-        public void GetActualDeliveryDate(ref string OccurrenceDateTime,
-            [Optional, DefaultParameterValue("102")] ref string Format)
+        public void GetActualDeliveryDate(ref string OccurrenceDateTime, [Optional, DefaultParameterValue("102")] ref string Format)
         {
             OccurrenceDateTime = Inv.DeliveryDate.DateTimeString;
             Format = Inv.DeliveryDate.Format;
         }
 
-        public void SetCompleteDate(string CompleteDateTime,
-            string Format = "102")
-        {
-            Inv.CompleteDate = Date(CompleteDateTime, Format);
-        }
+        public void SetCompleteDate(string CompleteDateTime, string Format = "102") => Inv.CompleteDate = Date(CompleteDateTime, Format);
 
-        public void GetCompleteDate(ref string CompleteDateTime,
-            [Optional, DefaultParameterValue("102")] ref string Format)
+        public void GetCompleteDate(ref string CompleteDateTime, [Optional, DefaultParameterValue("102")] ref string Format)
         {
             CompleteDateTime = Inv.CompleteDate.DateTimeString;
             Format = Inv.CompleteDate.Format;
@@ -378,11 +256,7 @@ namespace AlviNia
 
         iXML.PaymentMeans Means(int Index) => Item(Inv.Payments, Index, "payment means");
 
-        iXML.FinancialAccount Account(int Index, bool UseCreditor)
-        {
-            iXML.PaymentMeans m = Means(Index);
-            return m == null ? null : UseCreditor ? m.Creditor : m.Debtor;
-        }
+        iXML.FinancialAccount Account(int Index, bool UseCreditor) => Means(Index) is iXML.PaymentMeans m ? (UseCreditor ? m.Creditor : m.Debtor) : null;
 
         iXML.PaymentTerms Terms(int Index) => Item(Inv.PaymentTerms, Index, "payment term");
 
@@ -496,15 +370,7 @@ namespace AlviNia
             inv.CreditorReferenceID = Text(s, "ram:CreditorReferenceID");
             inv.CreditorReferenceAgencyID = Attr(s, "ram:CreditorReferenceID", "schemeAgencyID");
             foreach (XmlNode m in Nodes(s, "ram:SpecifiedTradeSettlementPaymentMeans"))
-                inv.Payments.Add(new iXML.PaymentMeans
-                {
-                    TypeCode = Text(m, "ram:TypeCode"),
-                    Information = Text(m, "ram:Information"),
-                    CardID = Text(m, "ram:ApplicableTradeSettlementFinancialCard/ram:ID"),
-                    CardholderName = Text(m, "ram:ApplicableTradeSettlementFinancialCard/ram:CardholderName"),
-                    Debtor = ReadAccount(m, false),
-                    Creditor = ReadAccount(m, true)
-                });
+                inv.Payments.Add(new iXML.PaymentMeans { TypeCode = Text(m, "ram:TypeCode"), Information = Text(m, "ram:Information"), CardID = Text(m, "ram:ApplicableTradeSettlementFinancialCard/ram:ID"), CardholderName = Text(m, "ram:ApplicableTradeSettlementFinancialCard/ram:CardholderName"), Debtor = ReadAccount(m, false), Creditor = ReadAccount(m, true) });
             foreach (XmlNode t in Nodes(s, "ram:ApplicableTradeTax")) inv.Taxes.Add(ReadTax<iXML.TradeTax>(t));
             inv.BillingPeriod = ReadPeriod(s, "ram:BillingSpecifiedPeriod");
             inv.CompleteDate = ReadDate(s, "ram:BillingSpecifiedPeriod/ram:CompleteDateTime");
@@ -513,18 +379,7 @@ namespace AlviNia
                 inv.LogisticsCharges.Add(new iXML.LogisticsServiceCharge { Description = Text(c, "ram:Description"), AppliedAmount = Text(c, "ram:AppliedAmount"), AppliedAmountCurrencyID = Attr(c, "ram:AppliedAmount", "currencyID"), Tax = ReadTax<iXML.Trade_Tax>(c.SelectSingleNode("ram:AppliedTradeTax", ns)) });
             const string D = "ram:ApplicableTradePaymentDiscountTerms/ram:";
             foreach (XmlNode t in Nodes(s, "ram:SpecifiedTradePaymentTerms"))
-                inv.PaymentTerms.Add(new iXML.PaymentTerms
-                {
-                    Description = Text(t, "ram:Description"),
-                    DueDate = ReadDate(t, "ram:DueDateDateTime"),
-                    DirectDebitMandateID = Text(t, "ram:DirectDebitMandateID"),
-                    BasisDateTime = ReadDate(t, D + "BasisDateTime"),
-                    Period = Text(t, D + "BasisPeriodMeasure"),
-                    PeriodUnit = Attr(t, D + "BasisPeriodMeasure", "unitCode"),
-                    BasisAmount = Text(t, D + "BasisAmount"),
-                    CalculationPercent = Text(t, D + "CalculationPercent"),
-                    ActualDiscountAmount = Text(t, D + "ActualDiscountAmount")
-                });
+                inv.PaymentTerms.Add(new iXML.PaymentTerms { Description = Text(t, "ram:Description"), DueDate = ReadDate(t, "ram:DueDateDateTime"), DirectDebitMandateID = Text(t, "ram:DirectDebitMandateID"), BasisDateTime = ReadDate(t, D + "BasisDateTime"), Period = Text(t, D + "BasisPeriodMeasure"), PeriodUnit = Attr(t, D + "BasisPeriodMeasure", "unitCode"), BasisAmount = Text(t, D + "BasisAmount"), CalculationPercent = Text(t, D + "CalculationPercent"), ActualDiscountAmount = Text(t, D + "ActualDiscountAmount") });
             for (int i = 0; i < inv.Totals.Length; i++)
             {
                 string total = "ram:SpecifiedTradeSettlementHeaderMonetarySummation/ram:" + (iXML.SummationType)i;
