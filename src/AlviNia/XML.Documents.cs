@@ -21,61 +21,47 @@ namespace AlviNia
     public partial class XML
     {
         /// <summary>A4 pages; long lines wrap; form feed: new page. Line_Distance: baseline to baseline, pt.</summary>
-        public bool Ascii2PDF(string AsciiText,
-            string OutputFile = "",
-            string Font_name = "",
-            double Font_Size = (double)0.0,
-            double Line_Distance = (double)0.0,
-            string LetterHeadPath = "",
-            bool LetterheadOnFirstPageOnly = false)
+        public bool Ascii2PDF(string AsciiText, string OutputFile = "", string Font_name = "", double Font_Size = 0.0, double Line_Distance = 0.0, string LetterHeadPath = "", bool LetterheadOnFirstPageOnly = false) => Attempt(false, () =>
         {
-            try
+            GlobalFontSettings.FontResolver ??= new FontFiles();
+            if (string.IsNullOrEmpty(OutputFile)) OutputFile = Path.Combine(TempFolder, "Ascii2PDF.pdf");
+            var font = new XFont(string.IsNullOrEmpty(Font_name) ? "Courier New" : Font_name, Font_Size > 0 ? Font_Size : 10);
+            double lineHeight = Line_Distance > 0 ? Line_Distance : font.GetHeight(), margin = 56.7; // 2 cm
+            XPdfForm head = string.IsNullOrEmpty(LetterHeadPath) ? null : XPdfForm.FromFile(LetterHeadPath);
+            var doc = new PdfDocument();
+            XGraphics gfx = null;
+            double y = 0;
+            void NewPage()
             {
-                GlobalFontSettings.FontResolver ??= new FontFiles();
-                if (string.IsNullOrEmpty(OutputFile)) OutputFile = Path.Combine(TempFolder, "Ascii2PDF.pdf");
-                var font = new XFont(string.IsNullOrEmpty(Font_name) ? "Courier New" : Font_name, Font_Size > 0 ? Font_Size : 10);
-                double lineHeight = Line_Distance > 0 ? Line_Distance : font.GetHeight(), margin = 56.7; // 2 cm
-                XPdfForm head = string.IsNullOrEmpty(LetterHeadPath) ? null : XPdfForm.FromFile(LetterHeadPath);
-                var doc = new PdfDocument();
-                XGraphics gfx = null;
-                double y = 0;
-                void NewPage()
+                gfx?.Dispose();
+                gfx = XGraphics.FromPdfPage(doc.AddPage(new PdfPage { Size = PdfSharp.PageSize.A4 }));
+                if (head != null && (!LetterheadOnFirstPageOnly || doc.PageCount == 1))
+                    gfx.DrawImage(head, 0, 0, gfx.PageSize.Width, gfx.PageSize.Height);
+                y = margin;
+            }
+            foreach (string sheet in (AsciiText ?? "").Replace("\r\n", "\n").Split('\f'))
+            {
+                NewPage();
+                foreach (string line in sheet.Split('\n'))
                 {
-                    gfx?.Dispose();
-                    gfx = XGraphics.FromPdfPage(doc.AddPage(new PdfPage { Size = PdfSharp.PageSize.A4 }));
-                    if (head != null && (!LetterheadOnFirstPageOnly || doc.PageCount == 1))
-                        gfx.DrawImage(head, 0, 0, gfx.PageSize.Width, gfx.PageSize.Height);
-                    y = margin;
-                }
-                foreach (string sheet in (AsciiText ?? "").Replace("\r\n", "\n").Split('\f'))
-                {
-                    NewPage();
-                    foreach (string line in sheet.Split('\n'))
+                    string rest = line.Replace("\t", "    ");
+                    do
                     {
-                        string rest = line.Replace("\t", "    ");
-                        do
-                        {
-                            int n = rest.Length; // the longest head that fits, cut at a space if there is one
-                            while (n > 1 && gfx.MeasureString(rest.Substring(0, n), font).Width > gfx.PageSize.Width - 2 * margin) n--;
-                            int space = n < rest.Length ? rest.LastIndexOf(' ', n - 1) : -1;
-                            if (space > 0) n = space;
-                            if (y + lineHeight > gfx.PageSize.Height - margin) NewPage();
-                            gfx.DrawString(rest.Substring(0, n), font, XBrushes.Black, margin, y, XStringFormats.TopLeft);
-                            y += lineHeight;
-                            rest = rest.Substring(n).TrimStart();
-                        } while (rest != "");
-                    }
+                        int n = rest.Length; // the longest head that fits, cut at a space if there is one
+                        while (n > 1 && gfx.MeasureString(rest.Substring(0, n), font).Width > gfx.PageSize.Width - 2 * margin) n--;
+                        int space = n < rest.Length ? rest.LastIndexOf(' ', n - 1) : -1;
+                        if (space > 0) n = space;
+                        if (y + lineHeight > gfx.PageSize.Height - margin) NewPage();
+                        gfx.DrawString(rest.Substring(0, n), font, XBrushes.Black, margin, y, XStringFormats.TopLeft);
+                        y += lineHeight;
+                        rest = rest.Substring(n).TrimStart();
+                    } while (rest != "");
                 }
-                gfx.Dispose();
-                doc.Save(OutputFile);
-                return true;
             }
-            catch (Exception ex)
-            {
-                LastError = ex.Message;
-                return false;
-            }
-        }
+            gfx.Dispose();
+            doc.Save(OutputFile);
+            return true;
+        });
 
         /// <summary>Finds the font file named as the family without spaces, else DejaVuSansMono.ttf, else a failsafe font.</summary>
         internal class FontFiles : IFontResolver
@@ -95,14 +81,7 @@ namespace AlviNia
         }
 
         /// <summary>Prints images of the pages StartPage to EndPage (-1: first / last).</summary>
-        public bool PrintPDFDocument(string FileName, string LicenseKey,
-            [Optional, DefaultParameterValue("")] ref string PrinterName,
-            [Optional, DefaultParameterValue(true)] bool AutoRotate,
-            [Optional, DefaultParameterValue(true)] bool AutoScaling,
-            [Optional, DefaultParameterValue("")] ref string PrintTitle,
-            string Password = "",
-            int StartPage = (int)-1,
-            int EndPage = (int)-1)
+        public bool PrintPDFDocument(string FileName, string LicenseKey, [Optional, DefaultParameterValue("")] ref string PrinterName, [Optional, DefaultParameterValue(true)] bool AutoRotate, [Optional, DefaultParameterValue(true)] bool AutoScaling, [Optional, DefaultParameterValue("")] ref string PrintTitle, string Password = "", int StartPage = -1, int EndPage = -1)
         {
             const int dpi = 200;
             try
@@ -150,13 +129,7 @@ namespace AlviNia
             "Line", "//ram:IncludedSupplyChainTradeLineItem", "Tax", Settlement + "/ram:ApplicableTradeTax" };
 
         /// <summary>Fills the invoice into a copy of the template; AdditionalAttachment goes in as a part.</summary>
-        public bool CreateDocFromXML(string XMLPath,
-            string OutputDocPath,
-            [Optional, DefaultParameterValue("")] ref string DocxTemplatePath,
-            string Licensekey = "",
-            bool DoOverWrite = true,
-            string AdditionalAttachment = "",
-            bool ConverDecimalDot2Comma = false)
+        public bool CreateDocFromXML(string XMLPath, string OutputDocPath, [Optional, DefaultParameterValue("")] ref string DocxTemplatePath, string Licensekey = "", bool DoOverWrite = true, string AdditionalAttachment = "", bool ConverDecimalDot2Comma = false)
         {
             try
             {
@@ -253,11 +226,7 @@ namespace AlviNia
         }
 
         /// <summary>Lays the .docx's paragraphs and table rows out as text through Ascii2PDF.</summary>
-        public bool ConvertDOCX2PDF(string Input_DOCX_Path,
-            [Optional, DefaultParameterValue("")] ref string Output_PDF_Path,
-            bool DoOverWrite = true,
-            string Licensekey = "",
-            bool ConverDecimalDot2Comma = false)
+        public bool ConvertDOCX2PDF(string Input_DOCX_Path, [Optional, DefaultParameterValue("")] ref string Output_PDF_Path, bool DoOverWrite = true, string Licensekey = "", bool ConverDecimalDot2Comma = false)
         {
             try
             {

@@ -87,32 +87,13 @@ namespace AlviNia
 
         public void MyHandler(object sender, UnhandledExceptionEventArgs args) => LastError = (args.ExceptionObject as Exception)?.Message ?? Convert.ToString(args.ExceptionObject);
 
-        public bool WriteAllBytes(string path, Byte[] bytes)
+        public bool WriteAllBytes(string path, Byte[] bytes) => Attempt(false, () =>
         {
-            try
-            {
-                File.WriteAllBytes(path, bytes);
-                return true;
-            }
-            catch (Exception ex)
-            {
-                LastError = ex.Message;
-                return false;
-            }
-        }
+            File.WriteAllBytes(path, bytes);
+            return true;
+        });
 
-        public byte[] ReadAllBytes(string path)
-        {
-            try
-            {
-                return File.ReadAllBytes(path);
-            }
-            catch (Exception ex)
-            {
-                LastError = ex.Message;
-                return null;
-            }
-        }
+        public byte[] ReadAllBytes(string path) => Attempt(null, () => File.ReadAllBytes(path));
 
         public string GetElectronicAddressSchemeNameFromValue(string value)
         {
@@ -145,17 +126,11 @@ namespace AlviNia
             return eas;
         }
 
-        public string TaxExemptionReasonCodeStr(iXML.TaxExemptionReasonCodes WhichCode)
-        {
-            // VATEX_EU_79_C is VATEX-EU-79-C.
-            return KnownCode(WhichCode, (iXML.TaxExemptionReasonCodes)(-1)) ? WhichCode.ToString().Replace('_', '-') : "";
-        }
+        // VATEX_EU_79_C is VATEX-EU-79-C.
+        public string TaxExemptionReasonCodeStr(iXML.TaxExemptionReasonCodes WhichCode) => KnownCode(WhichCode, (iXML.TaxExemptionReasonCodes)(-1)) ? WhichCode.ToString().Replace('_', '-') : "";
 
-        public string ElectronicAddressSchemeToString(iXML.ElectronicAddressSchemes eas)
-        {
-            // The code is the part of the name after the last '_' (EM has no number).
-            return KnownCode(eas, iXML.ElectronicAddressSchemes.Unknown) ? eas.ToString().Split('_').Last() : "";
-        }
+        // The code is the part of the name after the last '_' (EM has no number).
+        public string ElectronicAddressSchemeToString(iXML.ElectronicAddressSchemes eas) => KnownCode(eas, iXML.ElectronicAddressSchemes.Unknown) ? eas.ToString().Split('_').Last() : "";
 
         public int info()
         {
@@ -183,10 +158,7 @@ namespace AlviNia
             _ = TempFolder;
         }
 
-        public bool get_Licensed(string LicenseKey = "")
-        {
-            return is_Licensed(LicenseKey);
-        }
+        public bool get_Licensed(string LicenseKey = "") => is_Licensed(LicenseKey);
 
         public bool is_Licensed(string LicenseKey)
         {
@@ -205,7 +177,7 @@ namespace AlviNia
             Info.AddValue("Invoice", Invoice == null ? null : invoice.ToArray());
         }
 
-        public void EnableXmlSerializationCompileSwitch(int Level = (int)-1)
+        public void EnableXmlSerializationCompileSwitch(int Level = -1)
         {
             // Sets the framework's switch "XmlSerialization.Compilation" as its line in a config file
             // would: any level but 0 keeps the serializer files XmlSerializer generates in the temp folder.
@@ -230,10 +202,7 @@ namespace AlviNia
 
         public string convertFormsdateToCII(string FormDate) => CIIDate(FormDate, DateForms);
 
-        public byte[] SignXML(string XMLPath,
-            string CertHash,
-            [Optional, DefaultParameterValue(null)] ref XmlElement XMLData,
-            string Licensekey = "")
+        public byte[] SignXML(string XMLPath, string CertHash, [Optional, DefaultParameterValue(null)] ref XmlElement XMLData, string Licensekey = "")
         {
             // An enveloped XML signature (RSA-SHA256) over the whole file with the certificate of
             // that thumbprint from CurrentUser\My; XMLData gets the signature element.
@@ -321,11 +290,7 @@ namespace AlviNia
             return i < 0 ? iXML.VAT_Category.Unknown : (iXML.VAT_Category)i;
         }
 
-        public MemoryStream GetFileAsMemoryStream(ref string FileName)
-        {
-            byte[] bytes = ReadAllBytes(FileName);
-            return bytes == null ? null : new MemoryStream(bytes);
-        }
+        public MemoryStream GetFileAsMemoryStream(ref string FileName) => ReadAllBytes(FileName) is byte[] bytes ? new MemoryStream(bytes) : null;
 
         public byte[] GetStreamAsByteArray(ref Stream InputStream)
         {
@@ -334,11 +299,7 @@ namespace AlviNia
             {
                 if (InputStream.CanSeek)
                     InputStream.Position = 0;
-                using (var ms = new MemoryStream())
-                {
-                    InputStream.CopyTo(ms);
-                    return ms.ToArray();
-                }
+                return PdfFile.Bytes(InputStream);
             }
             catch (Exception ex)
             {
@@ -356,6 +317,13 @@ namespace AlviNia
                 Directory.CreateDirectory(dir);
                 return dir;
             }
+        }
+
+        /// <summary>Runs job; an exception becomes LastError and the failed value.</summary>
+        T Attempt<T>(T failed, Func<T> job)
+        {
+            try { return job(); }
+            catch (Exception ex) { LastError = ex.Message; return failed; }
         }
 
         bool KnownCode<T>(T value, T unknown)

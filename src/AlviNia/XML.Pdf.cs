@@ -4,8 +4,6 @@ using System.Globalization;
 using System.IO;
 using System.Linq;
 using System.Runtime.InteropServices;
-using System.Runtime.Serialization;
-using System.Security.Cryptography.X509Certificates;
 using System.Security;
 using System.Text;
 using System.Xml;
@@ -23,13 +21,6 @@ namespace AlviNia
         /// <summary>The attachments of the PDF that LoadPDF2Mem read (Index counts from 0).</summary>
         private List<iXML.PDFAttachment> loadedAttachments = new List<iXML.PDFAttachment>();
 
-        /// <summary>Runs a PDF job; an exception becomes LastError and the failed value.</summary>
-        private T PdfJob<T>(T failed, Func<T> job)
-        {
-            try { return job(); }
-            catch (Exception ex) { LastError = ex.Message; return failed; }
-        }
-
         /// <summary>Writes what make gives (null: it failed) to path, not over a file unless DoOverWrite.</summary>
         private bool PdfToFile(string path, bool DoOverWrite, Func<byte[]> make)
         {
@@ -38,7 +29,7 @@ namespace AlviNia
                 LastError = "The file exists and DoOverWrite is off: " + path;
                 return false;
             }
-            return PdfJob(false, () =>
+            return Attempt(false, () =>
             {
                 byte[] bytes = make();
                 if (bytes != null) File.WriteAllBytes(path, bytes);
@@ -55,34 +46,24 @@ namespace AlviNia
 
         public string ExtractXML(string InvoicePath)
         {
-            byte[] xml = PdfJob<byte[]>(null, () => PdfFile.InvoiceXml(File.ReadAllBytes(InvoicePath)));
+            byte[] xml = Attempt<byte[]>(null, () => PdfFile.InvoiceXml(File.ReadAllBytes(InvoicePath)));
             return xml == null ? "" : new StreamReader(new MemoryStream(xml)).ReadToEnd();
         }
 
         public void AddFile2Attach(string FilePath) => filesToAttach.Add(FilePath);
 
-        public iXML.PDFAttachment[] get_PDFAttachments(string InputPDFPath,
-            string OwnwerPass = "",
-            string Licensekey = "")
-        {
-            return PdfJob(null, () => PdfFile.Attachments(File.ReadAllBytes(InputPDFPath), OwnwerPass).ToArray());
-        }
+        public iXML.PDFAttachment[] get_PDFAttachments(string InputPDFPath, string OwnwerPass = "", string Licensekey = "") => Attempt(null, () => PdfFile.Attachments(File.ReadAllBytes(InputPDFPath), OwnwerPass).ToArray());
 
-        public string get_PDFMetaData_STR(string InputPDF,
-            string Licensekey = "")
+        public string get_PDFMetaData_STR(string InputPDF, string Licensekey = "") => Attempt("", () =>
         {
-            return PdfJob("", () =>
-            {
-                using (var doc = PdfReader.Open(InputPDF, PdfDocumentOpenMode.ReadOnly))
-                    return PdfFile.Xmp(doc) ?? throw new InvalidDataException("The PDF holds no XMP metadata.");
-            });
-        }
+            using (var doc = PdfReader.Open(InputPDF, PdfDocumentOpenMode.ReadOnly))
+                return PdfFile.Xmp(doc) ?? throw new InvalidDataException("The PDF holds no XMP metadata.");
+        });
 
-        public bool PDFAMetaProperties(string InputPDF, ref string ZUGFeRD_Version, ref string ZUGFeRD_Level, ref string ZUGFeRD_FileName,
-            [Optional, DefaultParameterValue("")] string Licensekey, [Optional, DefaultParameterValue("")] ref string ZUGFeRD_DocumentType, [Optional, DefaultParameterValue("")] ref string XMLMetaDataSTR)
+        public bool PDFAMetaProperties(string InputPDF, ref string ZUGFeRD_Version, ref string ZUGFeRD_Level, ref string ZUGFeRD_FileName, [Optional, DefaultParameterValue("")] string Licensekey, [Optional, DefaultParameterValue("")] ref string ZUGFeRD_DocumentType, [Optional, DefaultParameterValue("")] ref string XMLMetaDataSTR)
         {
             string xmp = get_PDFMetaData_STR(InputPDF);
-            string[] fx = xmp == "" ? null : PdfJob(null, () => PdfFile.FacturX(xmp) ?? throw new InvalidDataException("The XMP holds no Factur-X values."));
+            string[] fx = xmp == "" ? null : Attempt(null, () => PdfFile.FacturX(xmp) ?? throw new InvalidDataException("The XMP holds no Factur-X values."));
             if (fx == null) return false;
             ZUGFeRD_DocumentType = fx[0];
             ZUGFeRD_FileName = fx[1];
@@ -95,68 +76,39 @@ namespace AlviNia
         public XmlDocument get_PDFMetaData_XML(string InputPDF, string Licensekey = "")
         {
             string xmp = get_PDFMetaData_STR(InputPDF);
-            return xmp == "" ? null : PdfJob(null, () => PdfFile.LoadXml(xmp));
+            return xmp == "" ? null : Attempt(null, () => PdfFile.LoadXml(xmp));
         }
 
-        public SelravioPDF.NET.PDF.File_Attachment[] FileAttachments(string InputPDF,
-            string OwnwerPass = "",
-            bool ForceLiveCycleMode = false,
-            string Licensekey = "")
-        {
-            return get_PDFAttachments(InputPDF, OwnwerPass)?.Select(a => new SelravioPDF.NET.PDF.File_Attachment
-            { FileName = a.FileName, Description = a.Description, MimeType = a.MimeType, FileData = a.Data }).ToArray();
-        }
+        public SelravioPDF.NET.PDF.File_Attachment[] FileAttachments(string InputPDF, string OwnwerPass = "", bool ForceLiveCycleMode = false, string Licensekey = "") =>
+            get_PDFAttachments(InputPDF, OwnwerPass)?.Select(a => new SelravioPDF.NET.PDF.File_Attachment { FileName = a.FileName, Description = a.Description, MimeType = a.MimeType, FileData = a.Data }).ToArray();
 
-        public bool ExportZUGFeRDXML2Disk(string InputPDFPath, string OutputXMLPath,
-            string Licensekey = "",
-            bool DoOverwrite = false)
-        {
-            return PdfToFile(OutputXMLPath, DoOverwrite, () => PdfFile.InvoiceXml(File.ReadAllBytes(InputPDFPath)));
-        }
+        public bool ExportZUGFeRDXML2Disk(string InputPDFPath, string OutputXMLPath, string Licensekey = "", bool DoOverwrite = false) => PdfToFile(OutputXMLPath, DoOverwrite, () => PdfFile.InvoiceXml(File.ReadAllBytes(InputPDFPath)));
 
-        public byte[] GetZUGFeRD_XMLfromPDF(string InputPDF,
-            [Optional, DefaultParameterValue("")] string Licensekey,
-            [Optional, DefaultParameterValue(0)] ref int DataLenght)
+        public byte[] GetZUGFeRD_XMLfromPDF(string InputPDF, [Optional, DefaultParameterValue("")] string Licensekey, [Optional, DefaultParameterValue(0)] ref int DataLenght)
         {
-            byte[] xml = PdfJob<byte[]>(null, () => PdfFile.InvoiceXml(File.ReadAllBytes(InputPDF)));
+            byte[] xml = Attempt<byte[]>(null, () => PdfFile.InvoiceXml(File.ReadAllBytes(InputPDF)));
             DataLenght = xml?.Length ?? 0;
             return xml;
         }
 
-        public bool ConvertPDF2PDFA(string InputPDF,
-            string OutputPDF,
-            string Licensekey,
-            bool ConverDecimalDot2Comma = false)
-        {
-            // ConverDecimalDot2Comma concerns invoice text, which a PDF alone has not.
-            return PdfToFile(OutputPDF == "" ? InputPDF : OutputPDF, true, () => PdfFile.Change(File.ReadAllBytes(InputPDF), "", true, doc => null));
-        }
+        // ConverDecimalDot2Comma concerns invoice text, which a PDF alone has not.
+        public bool ConvertPDF2PDFA(string InputPDF, string OutputPDF, string Licensekey, bool ConverDecimalDot2Comma = false) => PdfToFile(OutputPDF == "" ? InputPDF : OutputPDF, true, () => PdfFile.Change(File.ReadAllBytes(InputPDF), "", true, doc => null));
 
-        public bool AddAttachments2PDF(string InputPDF, string[] AttachmentFileList, string OutPutPDF, bool DoOverWrite, string Licensekey)
+        public bool AddAttachments2PDF(string InputPDF, string[] AttachmentFileList, string OutPutPDF, bool DoOverWrite, string Licensekey) => PdfToFile(OutPutPDF, DoOverWrite, () => PdfFile.Change(File.ReadAllBytes(InputPDF), "", false, doc =>
         {
-            return PdfToFile(OutPutPDF, DoOverWrite, () => PdfFile.Change(File.ReadAllBytes(InputPDF), "", false, doc =>
-            {
-                foreach (string f in AttachmentFileList)
-                    PdfFile.Embed(doc, Path.GetFileName(f), File.ReadAllBytes(f), "Unspecified");
-                return null;
-            }));
-        }
+            foreach (string f in AttachmentFileList)
+                PdfFile.Embed(doc, Path.GetFileName(f), File.ReadAllBytes(f), "Unspecified");
+            return null;
+        }));
 
-        public byte[] GetZUGFeRD_XMLfromPDFStream(Stream InputPDFStream, string Licensekey = "")
-        {
-            return PdfJob(null, () => PdfFile.InvoiceXml(PdfFile.Bytes(InputPDFStream)));
-        }
+        public byte[] GetZUGFeRD_XMLfromPDFStream(Stream InputPDFStream, string Licensekey = "") => Attempt(null, () => PdfFile.InvoiceXml(PdfFile.Bytes(InputPDFStream)));
 
-        public Stream GetZUGFeRD_XMLStreamfromPDFStream(Stream InputPDFStream, string Licensekey = "")
-        {
-            byte[] xml = GetZUGFeRD_XMLfromPDFStream(InputPDFStream);
-            return xml == null ? null : new MemoryStream(xml);
-        }
+        public Stream GetZUGFeRD_XMLStreamfromPDFStream(Stream InputPDFStream, string Licensekey = "") => GetZUGFeRD_XMLfromPDFStream(InputPDFStream) is byte[] xml ? new MemoryStream(xml) : null;
 
         public bool MergeXMLStreamIntoPDFStream(Stream XMLData, Stream PDFInputStream, ref Stream PDFOutputStream, string AdditionalFile = "", string LicenseKey = "", string Author = "", string Title = "", string Subject = "", string Keywords = "")
         {
             Stream output = PDFOutputStream ?? new MemoryStream();
-            bool done = PdfJob(false, () =>
+            bool done = Attempt(false, () =>
             {
                 byte[] xml = PdfFile.Bytes(XMLData);
                 string[] fx = PdfFile.InvoiceValues(xml);
@@ -178,50 +130,32 @@ namespace AlviNia
             return done;
         }
 
-        public bool MergeXMLIntoTargetPDF(string XMLPath, string PDFInputPath, string PDFOutputPath, bool DoOverWrite = false, string AdditionalFile = "", string LicenseKey = "", string Author = "", string Title = "", string Subject = "", string Keywords = "")
+        public bool MergeXMLIntoTargetPDF(string XMLPath, string PDFInputPath, string PDFOutputPath, bool DoOverWrite = false, string AdditionalFile = "", string LicenseKey = "", string Author = "", string Title = "", string Subject = "", string Keywords = "") => PdfToFile(PDFOutputPath == "" ? PDFInputPath : PDFOutputPath, DoOverWrite, () =>
         {
-            return PdfToFile(PDFOutputPath == "" ? PDFInputPath : PDFOutputPath, DoOverWrite, () =>
-            {
-                Stream output = new MemoryStream();
-                using (var xml = File.OpenRead(XMLPath))
-                    return MergeXMLStreamIntoPDFStream(xml, new MemoryStream(File.ReadAllBytes(PDFInputPath)), ref output, AdditionalFile, LicenseKey, Author, Title, Subject, Keywords)
-                        ? ((MemoryStream)output).ToArray() : null;
-            });
-        }
+            Stream output = new MemoryStream();
+            using (var xml = File.OpenRead(XMLPath))
+                return MergeXMLStreamIntoPDFStream(xml, new MemoryStream(File.ReadAllBytes(PDFInputPath)), ref output, AdditionalFile, LicenseKey, Author, Title, Subject, Keywords)
+                    ? ((MemoryStream)output).ToArray() : null;
+        });
 
-        public bool MergeXMLIntoPDF(string XMLPath, string PDFInputPath, string PDFOutputPath, bool DoOverWrite = false, string AdditionalFile = "", string LicenseKey = "", string Author = "", string Title = "", string Subject = "", string Keywords = "")
-        {
-            return MergeXMLIntoTargetPDF(XMLPath, PDFInputPath, PDFOutputPath, DoOverWrite, AdditionalFile, LicenseKey, Author, Title, Subject, Keywords);
-        }
+        public bool MergeXMLIntoPDF(string XMLPath, string PDFInputPath, string PDFOutputPath, bool DoOverWrite = false, string AdditionalFile = "", string LicenseKey = "", string Author = "", string Title = "", string Subject = "", string Keywords = "") => MergeXMLIntoTargetPDF(XMLPath, PDFInputPath, PDFOutputPath, DoOverWrite, AdditionalFile, LicenseKey, Author, Title, Subject, Keywords);
 
-        public bool MergeXMLIntoPDFWait4PDF(string XMLPath, string PDFInputPath, string PDFOutputPath, bool DoOverWrite = false, int waitTimeInMilliseconds = 0, string AdditionalFile = "", string LicenseKey = "", string Author = "", string Title = "", string Subject = "", string Keywords = "")
-        {
-            return WaitForFile(PDFInputPath, waitTimeInMilliseconds)
-                && MergeXMLIntoTargetPDF(XMLPath, PDFInputPath, PDFOutputPath, DoOverWrite, AdditionalFile, LicenseKey, Author, Title, Subject, Keywords);
-        }
+        public bool MergeXMLIntoPDFWait4PDF(string XMLPath, string PDFInputPath, string PDFOutputPath, bool DoOverWrite = false, int waitTimeInMilliseconds = 0, string AdditionalFile = "", string LicenseKey = "", string Author = "", string Title = "", string Subject = "", string Keywords = "") => WaitForFile(PDFInputPath, waitTimeInMilliseconds)
+            && MergeXMLIntoTargetPDF(XMLPath, PDFInputPath, PDFOutputPath, DoOverWrite, AdditionalFile, LicenseKey, Author, Title, Subject, Keywords);
 
-        public byte[] ChangePDF_hashFingerPrint(byte[] InputBytes,
-            string PDFPassword = "",
-            string Licensekey = "")
-        {
-            // Opened for change, PDFsharp gives the document a new file identifier (its second /ID).
-            return PdfJob(null, () => PdfFile.Change(InputBytes, PDFPassword, false, doc => null));
-        }
+        // Opened for change, PDFsharp gives the document a new file identifier (its second /ID).
+        public byte[] ChangePDF_hashFingerPrint(byte[] InputBytes, string PDFPassword = "", string Licensekey = "") => Attempt(null, () => PdfFile.Change(InputBytes, PDFPassword, false, doc => null));
 
         public bool LoadPDF2Mem(string PDFFilePath, string OwnwerPass = "", string LicenseKey = "")
         {
-            List<iXML.PDFAttachment> list = PdfJob(null, () => PdfFile.Attachments(File.ReadAllBytes(PDFFilePath), OwnwerPass));
-            if (list == null) return false;
-            loadedAttachments = list;
-            return true;
+            List<iXML.PDFAttachment> list = Attempt(null, () => PdfFile.Attachments(File.ReadAllBytes(PDFFilePath), OwnwerPass));
+            loadedAttachments = list ?? loadedAttachments;
+            return list != null;
         }
 
         public void CloseAll() => loadedAttachments = new List<iXML.PDFAttachment>();
 
-        public int get_AttachmentCount(string InputPDF = "", string OwnwerPass = "", string LicenseKey = "")
-        {
-            return InputPDF != "" && !LoadPDF2Mem(InputPDF, OwnwerPass) ? 0 : loadedAttachments.Count;
-        }
+        public int get_AttachmentCount(string InputPDF = "", string OwnwerPass = "", string LicenseKey = "") => InputPDF != "" && !LoadPDF2Mem(InputPDF, OwnwerPass) ? 0 : loadedAttachments.Count;
 
         public byte[] get_AttachmentBytes(int Index) => LoadedAttachment(Index)?.Data;
 
@@ -230,8 +164,7 @@ namespace AlviNia
         public bool SaveAttachment(string TargetPath, int Index, bool DoOverWrite = false)
         {
             iXML.PDFAttachment a = LoadedAttachment(Index);
-            if (a == null) return false;
-            return PdfToFile(Directory.Exists(TargetPath) ? Path.Combine(TargetPath, a.FileName) : TargetPath, DoOverWrite, () => a.Data);
+            return a != null && PdfToFile(Directory.Exists(TargetPath) ? Path.Combine(TargetPath, a.FileName) : TargetPath, DoOverWrite, () => a.Data);
         }
     }
 
