@@ -66,7 +66,7 @@ namespace AlviNia
         /// <summary>Finds the font file named as the family without spaces, else DejaVuSansMono.ttf, else a failsafe font.</summary>
         internal class FontFiles : IFontResolver
         {
-            readonly FailsafeFontResolver failsafe = new FailsafeFontResolver();
+            readonly FailsafeFontResolver failsafe = new();
             readonly string[] files = new[] { Environment.GetFolderPath(Environment.SpecialFolder.Fonts), "/usr/share/fonts", "/usr/local/share/fonts" }
                 .Where(Directory.Exists).SelectMany(d => Directory.GetFiles(d, "*.?tf", SearchOption.AllDirectories)).ToArray();
 

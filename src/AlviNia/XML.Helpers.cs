@@ -41,7 +41,7 @@ namespace AlviNia
         /// <summary>Date forms a caller may hand in: CII, UBL and as typed in a form.</summary>
         static readonly string[] DateForms = { "yyyyMMdd", "yyyy-MM-dd", "dd.MM.yyyy", "d.M.yyyy", "dd.MM.yy", "d.M.yy", "dd/MM/yyyy", "d/M/yyyy" };
 
-        List<string> xsdErrors = new List<string>();
+        List<string> xsdErrors = new();
 
         /// <summary>Rebuilds an object that GetObjectData wrote, with its invoice.</summary>
         protected XML(SerializationInfo Info, StreamingContext Context)

@@ -54,7 +54,7 @@ namespace AlviNia
 
         public void getItemSpecifiedTradeAllowanceCharge(int ItemIndex, int ChargeIndex, ref bool isCharge, [Optional, DefaultParameterValue("")] ref string CalculationPercent, [Optional, DefaultParameterValue("")] ref string BasisAmount, [Optional, DefaultParameterValue("")] ref string ActualAmount, [Optional, DefaultParameterValue("")] ref string ReasonCode, [Optional, DefaultParameterValue("")] ref string Reason)
         {
-            iXML.AppliedTradeAllowanceCharge a = get_Trade_ItemAllowance(ItemIndex, ChargeIndex) ?? new iXML.AppliedTradeAllowanceCharge();
+            iXML.AppliedTradeAllowanceCharge a = get_Trade_ItemAllowance(ItemIndex, ChargeIndex) ?? new();
             isCharge = a.ChargeIndicator;
             CalculationPercent = a.CalculationPercent;
             BasisAmount = a.BasisAmount;
@@ -163,7 +163,7 @@ namespace AlviNia
 
         public void GetItemTradeTax(int ItemIndex, ref string RateApplicablePercent, ref string CategoryCode, [Optional, DefaultParameterValue("")] ref string Reason, [Optional, DefaultParameterValue("")] ref string ExemptionReasonCode, [Optional, DefaultParameterValue("")] ref string CalculatedAmount, [Optional, DefaultParameterValue("")] ref string TypeCode)
         {
-            iXML.Trade_Tax t = get_Trade_ItemTradeTax(ItemIndex) ?? new iXML.Trade_Tax { TypeCode = "" };
+            iXML.Trade_Tax t = get_Trade_ItemTradeTax(ItemIndex) ?? new() { TypeCode = "" };
             RateApplicablePercent = t.RateApplicablePercent;
             CategoryCode = t.CategoryCode;
             Reason = t.ExemptionReason;
@@ -184,7 +184,7 @@ namespace AlviNia
                 return -1;
             }
             // Without a position ID the line is numbered by its place (1, 2, ...).
-            InvoiceTradeItems.InvoiceTradeItem t = new InvoiceTradeItems.InvoiceTradeItem { LineID = PositionID == "" ? (Invoice.TradeItems.Count + 1).ToString(CultureInfo.InvariantCulture) : PositionID };
+            InvoiceTradeItems.InvoiceTradeItem t = new() { LineID = PositionID == "" ? (Invoice.TradeItems.Count + 1).ToString(CultureInfo.InvariantCulture) : PositionID };
             if (Note != "") t.Notes.Add(new iXML.TradeItemNote { Content = Note });
             t.Product = new iXML.TradeProduct { SellerAssignedID = SellerAssignedID, Name = ProductName, Description = ProductDescription, GlobalID = GlobalID, GlobalIDScheme = GlobalIDScheme };
             t.Delivery.BilledQuantity = BilledQuantity;
@@ -221,7 +221,7 @@ namespace AlviNia
             if (notes?.Count == NoteIndex) notes.Add(new iXML.TradeItemNote());
             iXML.TradeItemNote note = notes == null ? null : Item(notes, NoteIndex, "note");
             if (note == null) return;
-            List<string> lines = new List<string>(NoteLines(note));
+            List<string> lines = new(NoteLines(note));
             if (NoteLine == lines.Count) lines.Add(value);
             else if (Item(lines, NoteLine, "note line") != null) lines[NoteLine] = value;
             note.Content = string.Join("\n", lines);
@@ -274,7 +274,7 @@ namespace AlviNia
 
         public void getApplicableProductCharacteristics(int ProductIndex, int CharacteristicsIndex, ref string Description, ref string Value, [Optional, DefaultParameterValue("")] ref string TypeCode, [Optional, DefaultParameterValue("")] ref string ValueMeasure, [Optional, DefaultParameterValue("")] ref string ValueMeasureUnitCode)
         {
-            iXML.ProductCharacteristic c = GetFrom(ProductIndex, t => t.Product.Characteristics, CharacteristicsIndex, "product characteristic") ?? new iXML.ProductCharacteristic();
+            iXML.ProductCharacteristic c = GetFrom(ProductIndex, t => t.Product.Characteristics, CharacteristicsIndex, "product characteristic") ?? new();
             Description = c.Description;
             Value = c.Value;
             TypeCode = c.TypeCode;
@@ -303,7 +303,7 @@ namespace AlviNia
         public void get_SpecifiedLineTradeSettlement_AdditionalReferencedDocument(int PositionNO, int ID, ref string TypeCode, [Optional, DefaultParameterValue("")] ref string IssuerAssignedID, [Optional, DefaultParameterValue("")] ref string ReferenceTypeCode)
         {
             // ID is the index of the document on the line, as Add_SpecifiedLineTradeSettlement_AdditionalReferencedDocument counts them.
-            iXML.DeliveryNoteReferencedDocument d = GetFrom(PositionNO, t => t.Settlement.AdditionalReferencedDocuments, ID, "additional referenced document") ?? new iXML.DeliveryNoteReferencedDocument();
+            iXML.DeliveryNoteReferencedDocument d = GetFrom(PositionNO, t => t.Settlement.AdditionalReferencedDocuments, ID, "additional referenced document") ?? new();
             TypeCode = d.TypeCode;
             IssuerAssignedID = d.IssuerAssignedID;
             ReferenceTypeCode = d.ReferenceTypeCode;
@@ -311,7 +311,7 @@ namespace AlviNia
 
         public void Get_SpecifiedLineTradeSettlement_ReceivableSpecifiedTradeAccountingAccount(int PositionNO, int ItemNo, ref string ID, [Optional, DefaultParameterValue("")] ref string TypeCode)
         {
-            iXML.TradeAccountingAccount a = GetFrom(PositionNO, t => t.Settlement.ReceivableAccounts, ItemNo, "accounting account") ?? new iXML.TradeAccountingAccount();
+            iXML.TradeAccountingAccount a = GetFrom(PositionNO, t => t.Settlement.ReceivableAccounts, ItemNo, "accounting account") ?? new();
             ID = a.ID;
             TypeCode = a.TypeCode;
         }
@@ -467,7 +467,7 @@ namespace AlviNia
         iXML.TradePrice ReadPrice(XmlNode line, string path)
         {
             XmlNode e = line.SelectSingleNode(path, ns);
-            iXML.TradePrice p = new iXML.TradePrice { ChargeAmount = Text(e, "ram:ChargeAmount"), Currency = Attr(e, "ram:ChargeAmount", "currencyID"), BasisQuantity = Text(e, "ram:BasisQuantity"), BasisQuantityUnitCode = Attr(e, "ram:BasisQuantity", "unitCode") };
+            iXML.TradePrice p = new() { ChargeAmount = Text(e, "ram:ChargeAmount"), Currency = Attr(e, "ram:ChargeAmount", "currencyID"), BasisQuantity = Text(e, "ram:BasisQuantity"), BasisQuantityUnitCode = Attr(e, "ram:BasisQuantity", "unitCode") };
             foreach (XmlNode a in Nodes(e, "ram:AppliedTradeAllowanceCharge")) p.AllowanceCharges.Add(ReadAllowanceCharge<iXML.AppliedTradeAllowanceCharge>(a));
             return p;
         }
@@ -477,7 +477,7 @@ namespace AlviNia
             const string P = "ram:SpecifiedTradeProduct/", A = "ram:SpecifiedLineTradeAgreement/", D = "ram:SpecifiedLineTradeDelivery/", S = "ram:SpecifiedLineTradeSettlement/";
             foreach (XmlNode l in Nodes(transaction, "ram:IncludedSupplyChainTradeLineItem"))
             {
-                InvoiceTradeItems.InvoiceTradeItem t = new InvoiceTradeItems.InvoiceTradeItem { LineID = Text(l, "ram:AssociatedDocumentLineDocument/ram:LineID") };
+                InvoiceTradeItems.InvoiceTradeItem t = new() { LineID = Text(l, "ram:AssociatedDocumentLineDocument/ram:LineID") };
                 foreach (XmlNode n in Nodes(l, "ram:AssociatedDocumentLineDocument/ram:IncludedNote")) t.Notes.Add(ReadNote<iXML.TradeItemNote>(n));
                 iXML.TradeProduct p = t.Product;
                 p.GlobalID = Text(l, P + "ram:GlobalID");

@@ -16,10 +16,10 @@ namespace AlviNia
     public partial class XML
     {
         /// <summary>Files named through AddFile2Attach; the next merge embeds them.</summary>
-        private readonly List<string> filesToAttach = new List<string>();
+        private readonly List<string> filesToAttach = new();
 
         /// <summary>The attachments of the PDF that LoadPDF2Mem read (Index counts from 0).</summary>
-        private List<iXML.PDFAttachment> loadedAttachments = new List<iXML.PDFAttachment>();
+        private List<iXML.PDFAttachment> loadedAttachments = new();
 
         /// <summary>Writes what make gives (null: it failed) to path, not over a file unless DoOverWrite.</summary>
         private bool PdfToFile(string path, bool DoOverWrite, Func<byte[]> make)
@@ -195,7 +195,7 @@ namespace AlviNia
         /// <summary>The Factur-X values for an invoice XML, from its guideline ID.</summary>
         internal static string[] InvoiceValues(byte[] xml)
         {
-            XmlDocument d = new XmlDocument();
+            XmlDocument d = new();
             d.Load(new MemoryStream(xml));
             string g = d.SelectSingleNode("//*[local-name()='GuidelineSpecifiedDocumentContextParameter']/*[local-name()='ID']")?.InnerText.ToLowerInvariant()
                 ?? throw new InvalidDataException("The XML holds no guideline ID: it is no ZUGFeRD / XRechnung invoice.");

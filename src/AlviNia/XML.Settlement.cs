@@ -10,7 +10,7 @@ namespace AlviNia
         public void TradePaymentTerm(int Index, ref string Description, [Optional, DefaultParameterValue("")] ref string ActualDiscountAmount, [Optional, DefaultParameterValue("")] ref string CalculationPercent, [Optional, DefaultParameterValue("")] ref string DirectDebitMandateID, [Optional, DefaultParameterValue("")] ref string BasisDateTime, [Optional, DefaultParameterValue("")] ref string BasisPeriod, [Optional, DefaultParameterValue("")] ref string DueDate, string DiscountBasisAmount = "")
         {
             // DiscountBasisAmount is an input and cannot carry a value out; the terms object (PaymentTerms.BasisAmount) holds it.
-            iXML.PaymentTerms t = Terms(Index) ?? new iXML.PaymentTerms();
+            iXML.PaymentTerms t = Terms(Index) ?? new();
             Description = t.Description;
             ActualDiscountAmount = t.ActualDiscountAmount;
             CalculationPercent = t.CalculationPercent;
@@ -102,7 +102,7 @@ namespace AlviNia
         public void GetLogisticsServiceCharge(int Index, ref string Description, ref string AppliedAmount, ref string AppliedAmountCurrencyID, string TypeCode, ref string CategoryCode, ref string ApplicablePercent)
         {
             // TypeCode is an input of the interface, so the charge's tax type cannot be given back here.
-            iXML.LogisticsServiceCharge c = Item(Inv.LogisticsCharges, Index, "logistics service charge") ?? new iXML.LogisticsServiceCharge();
+            iXML.LogisticsServiceCharge c = Item(Inv.LogisticsCharges, Index, "logistics service charge") ?? new();
             Description = c.Description;
             AppliedAmount = c.AppliedAmount;
             AppliedAmountCurrencyID = c.AppliedAmountCurrencyID;
@@ -115,7 +115,7 @@ namespace AlviNia
         public void AddTradeAllowanceCharge(bool ChargeIndicator, string BasisAmount, string BasisAmountCurrencyID, string ActualAmount, string ActualAmountCurrencyID, string TypeCode, string CategoryCode, string TAXRateApplicablePercent, string Reason = "", string CalculationPercent = "", string ReasonCode = "", string SequenceNumeric = "")
         {
             // CII writes the basis amount without a currency (EN 16931), so BasisAmountCurrencyID is not kept.
-            iXML.TradeAllowanceCharge a = new iXML.TradeAllowanceCharge { ChargeIndicator = ChargeIndicator, SequenceNumeric = SequenceNumeric, CalculationPercent = CalculationPercent, BasisAmount = BasisAmount, ActualAmount = ActualAmount, Currency = ActualAmountCurrencyID, ReasonCode = ReasonCode, Reason = Reason };
+            iXML.TradeAllowanceCharge a = new() { ChargeIndicator = ChargeIndicator, SequenceNumeric = SequenceNumeric, CalculationPercent = CalculationPercent, BasisAmount = BasisAmount, ActualAmount = ActualAmount, Currency = ActualAmountCurrencyID, ReasonCode = ReasonCode, Reason = Reason };
             a.Taxes.Add(new iXML.Trade_Tax { TypeCode = TypeCode, CategoryCode = CategoryCode, RateApplicablePercent = TAXRateApplicablePercent });
             Inv.AllowanceCharges.Add(a);
         }
@@ -151,7 +151,7 @@ namespace AlviNia
 
         public void GetSpecifiedAdvancePayment(int index, ref string PaidAmount, [Optional, DefaultParameterValue(0)] ref int TaxCount, [Optional, DefaultParameterValue("")] ref string ReceivedDate, [Optional, DefaultParameterValue("102")] ref string ReceivedDateFormat, [Optional, DefaultParameterValue("")] ref string InvoiceNumber, [Optional, DefaultParameterValue("")] ref string TypeCode, [Optional, DefaultParameterValue("")] ref string InvoiceDate, [Optional, DefaultParameterValue("")] ref string InvoiceDateFormat)
         {
-            iXML.AdvancePayment p = Advance(index) ?? new iXML.AdvancePayment();
+            iXML.AdvancePayment p = Advance(index) ?? new();
             PaidAmount = p.PaidAmount;
             TaxCount = p.Taxes.Count;
             ReceivedDate = p.ReceivedDate.DateTimeString;
@@ -164,7 +164,7 @@ namespace AlviNia
 
         public void AddSpecifiedAdvancePayment(string PaidAmount, string CalculatedTAXAmount, string ReceivedDate = "", string ReceivedDateFormat = "102", string TAXRatePercent = "", string TAXExemptionReason = "", string TAXTypeCode = "VAT", string TAXCategoryCode = "S", string InvoiceNumber = "", string TypeCode = "", string InvoiceDate = "", string InvoiceDateFormat = "")
         {
-            iXML.AdvancePayment p = new iXML.AdvancePayment { PaidAmount = PaidAmount, ReceivedDate = Date(ReceivedDate, ReceivedDateFormat), Invoice = new iXML.DeliveryNoteReferencedDocument { IssuerAssignedID = InvoiceNumber, TypeCode = TypeCode, IssueDateTime = Date(InvoiceDate, InvoiceDateFormat) } };
+            iXML.AdvancePayment p = new() { PaidAmount = PaidAmount, ReceivedDate = Date(ReceivedDate, ReceivedDateFormat), Invoice = new iXML.DeliveryNoteReferencedDocument { IssuerAssignedID = InvoiceNumber, TypeCode = TypeCode, IssueDateTime = Date(InvoiceDate, InvoiceDateFormat) } };
             p.Taxes.Add(new iXML.Trade_Tax { CalculatedAmount = CalculatedTAXAmount, TypeCode = TAXTypeCode, ExemptionReason = TAXExemptionReason, CategoryCode = TAXCategoryCode, RateApplicablePercent = TAXRatePercent });
             Inv.AdvancePayments.Add(p);
         }
@@ -173,7 +173,7 @@ namespace AlviNia
 
         public void GetTradeAllowanceCharge(int Item, ref bool ChargeIndicator, ref string CalculationPercent, ref string BasisAmount, ref string BasisQuantity, ref string BasisQuantityUnitCode, ref string ActualAmount, ref string Reason, ref string ReasonCode, [Optional, DefaultParameterValue("")] ref string SequenceNumeric, [Optional, DefaultParameterValue("")] ref string Currency, [Optional, DefaultParameterValue(0)] ref int TaxCount)
         {
-            iXML.TradeAllowanceCharge a = Charge(Item) ?? new iXML.TradeAllowanceCharge();
+            iXML.TradeAllowanceCharge a = Charge(Item) ?? new();
             ChargeIndicator = a.ChargeIndicator;
             CalculationPercent = a.CalculationPercent;
             BasisAmount = a.BasisAmount;
@@ -218,8 +218,8 @@ namespace AlviNia
         {
             // A direct debit draws from the payer's (debtor's) account; DirectDebitID is the creditor identifier.
             iXML.ZUGFeRD inv = Inv;
-            iXML.PaymentMeans m = new iXML.PaymentMeans { TypeCode = Payment_Type, Information = Comment };
-            iXML.FinancialAccount a = new iXML.FinancialAccount { IBAN = FinancialAccount_IBANID, AccountName = AccountName, ProprietaryID = FinancialAccount_ProprietaryID, BIC = BICID, GermanBankleitzahlID = GermanBankleitzahlID, BankName = BankName };
+            iXML.PaymentMeans m = new() { TypeCode = Payment_Type, Information = Comment };
+            iXML.FinancialAccount a = new() { IBAN = FinancialAccount_IBANID, AccountName = AccountName, ProprietaryID = FinancialAccount_ProprietaryID, BIC = BICID, GermanBankleitzahlID = GermanBankleitzahlID, BankName = BankName };
             if (isDirectDebit) m.Debtor = a;
             else m.Creditor = a;
             inv.Payments.Add(m);
@@ -390,7 +390,7 @@ namespace AlviNia
                 inv.ReceivableAccounts.Add(new iXML.TradeAccountingAccount { ID = Text(a, "ram:ID"), TypeCode = Text(a, "ram:TypeCode") });
             foreach (XmlNode e in Nodes(s, "ram:SpecifiedAdvancePayment"))
             {
-                iXML.AdvancePayment p = new iXML.AdvancePayment { PaidAmount = Text(e, "ram:PaidAmount"), ReceivedDate = ReadDate(e, "ram:FormattedReceivedDateTime"), Invoice = ReadDocument<iXML.DeliveryNoteReferencedDocument>(e, "ram:InvoiceSpecifiedReferencedDocument") ?? new iXML.DeliveryNoteReferencedDocument() };
+                iXML.AdvancePayment p = new() { PaidAmount = Text(e, "ram:PaidAmount"), ReceivedDate = ReadDate(e, "ram:FormattedReceivedDateTime"), Invoice = ReadDocument<iXML.DeliveryNoteReferencedDocument>(e, "ram:InvoiceSpecifiedReferencedDocument") ?? new iXML.DeliveryNoteReferencedDocument() };
                 foreach (XmlNode t in Nodes(e, "ram:IncludedTradeTax")) p.Taxes.Add(ReadTax<iXML.Trade_Tax>(t));
                 inv.AdvancePayments.Add(p);
             }

@@ -12,18 +12,18 @@ namespace AlviNia
         public partial class ZUGFeRD
         {
             /// <summary>The lines; the members store them as InvoiceTradeItems.InvoiceTradeItem.</summary>
-            public List<TradeItem> TradeItems = new List<TradeItem>();
+            public List<TradeItem> TradeItems = new();
         }
 
         public partial class TradeItem
         {
             /// <summary>The position ID (AssociatedDocumentLineDocument/LineID).</summary>
             public string LineID = "";
-            public List<TradeItemNote> Notes = new List<TradeItemNote>();
-            public TradeProduct Product = new TradeProduct();
-            public TradeAgreement Agreement = new TradeAgreement();
-            public TradeDelivery Delivery = new TradeDelivery();
-            public TradeItemSettlement Settlement = new TradeItemSettlement();
+            public List<TradeItemNote> Notes = new();
+            public TradeProduct Product = new();
+            public TradeAgreement Agreement = new();
+            public TradeDelivery Delivery = new();
+            public TradeItemSettlement Settlement = new();
         }
 
         public partial class TradeProduct
@@ -34,8 +34,8 @@ namespace AlviNia
             public string BuyerAssignedID = "";
             public string Name = "";
             public string Description = "";
-            public List<ProductCharacteristic> Characteristics = new List<ProductCharacteristic>();
-            public List<ProductClassification> Classifications = new List<ProductClassification>();
+            public List<ProductCharacteristic> Characteristics = new();
+            public List<ProductClassification> Classifications = new();
             /// <summary>ISO 3166 code of the country of origin.</summary>
             public string OriginCountry = "";
         }
@@ -64,43 +64,43 @@ namespace AlviNia
             public string Currency = "";
             public string BasisQuantity = "";
             public string BasisQuantityUnitCode = "";
-            public List<AppliedTradeAllowanceCharge> AllowanceCharges = new List<AppliedTradeAllowanceCharge>();
+            public List<AppliedTradeAllowanceCharge> AllowanceCharges = new();
         }
 
         public partial class TradeAgreement
         {
             /// <summary>The buyer's order and its line (LineID) this line answers.</summary>
-            public DeliveryNoteReferencedDocument BuyerOrderReferencedDocument = new DeliveryNoteReferencedDocument();
+            public DeliveryNoteReferencedDocument BuyerOrderReferencedDocument = new();
             /// <summary>The line's referenced document (AdditionalReferencedDocument of the line's agreement), with URI, name and file.</summary>
-            public Attachment ReferencedDocument = new Attachment();
+            public Attachment ReferencedDocument = new();
             /// <summary>The gross price; its allowances and charges lead to the net price.</summary>
-            public TradePrice GrossPrice = new TradePrice();
-            public TradePrice NetPrice = new TradePrice();
+            public TradePrice GrossPrice = new();
+            public TradePrice NetPrice = new();
         }
 
         public partial class TradeDelivery
         {
             public string BilledQuantity = "";
             public string BilledQuantityUnitCode = "";
-            public TradeParty ShipTo = new TradeParty();
-            public DocumentDate ActualDeliveryDate = new DocumentDate();
-            public DeliveryNoteReferencedDocument DeliveryNoteReferencedDocument = new DeliveryNoteReferencedDocument();
+            public TradeParty ShipTo = new();
+            public DocumentDate ActualDeliveryDate = new();
+            public DeliveryNoteReferencedDocument DeliveryNoteReferencedDocument = new();
         }
 
         public partial class TradeItemSettlement
         {
             /// <summary>The line's taxes (ApplicableTradeTax); the first is the line's tax.</summary>
-            public List<Trade_Tax> Taxes = new List<Trade_Tax>();
-            public BillingPeriod BillingPeriod = new BillingPeriod();
+            public List<Trade_Tax> Taxes = new();
+            public BillingPeriod BillingPeriod = new();
             /// <summary>The line's allowances and charges (TradeAllowanceCharge objects).</summary>
-            public List<AppliedTradeAllowanceCharge> AllowanceCharges = new List<AppliedTradeAllowanceCharge>();
+            public List<AppliedTradeAllowanceCharge> AllowanceCharges = new();
             public string LineTotalAmount = "";
             public string LineTotalAmountCurrency = "";
             /// <summary>The earlier invoice (and its line) this line corrects.</summary>
-            public DeliveryNoteReferencedDocument InvoiceReferencedDocument = new DeliveryNoteReferencedDocument();
+            public DeliveryNoteReferencedDocument InvoiceReferencedDocument = new();
             /// <summary>Further documents of the line, e.g. TypeCode 130: the invoiced object.</summary>
-            public List<DeliveryNoteReferencedDocument> AdditionalReferencedDocuments = new List<DeliveryNoteReferencedDocument>();
-            public List<TradeAccountingAccount> ReceivableAccounts = new List<TradeAccountingAccount>();
+            public List<DeliveryNoteReferencedDocument> AdditionalReferencedDocuments = new();
+            public List<TradeAccountingAccount> ReceivableAccounts = new();
         }
     }
 }

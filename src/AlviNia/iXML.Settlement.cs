@@ -10,23 +10,23 @@ namespace AlviNia
     {
         public partial class ZUGFeRD
         {
-            public List<PaymentMeans> Payments = new List<PaymentMeans>();
+            public List<PaymentMeans> Payments = new();
             /// <summary>The SEPA creditor identifier of a direct debit, and the agency that gave it.</summary>
             public string CreditorReferenceID = "";
             public string CreditorReferenceAgencyID = "";
-            public List<TradeTax> Taxes = new List<TradeTax>();
-            public BillingPeriod BillingPeriod = new BillingPeriod();
+            public List<TradeTax> Taxes = new();
+            public BillingPeriod BillingPeriod = new();
             /// <summary>Written as the billing period's CompleteDateTime.</summary>
-            public DocumentDate CompleteDate = new DocumentDate();
-            public List<TradeAllowanceCharge> AllowanceCharges = new List<TradeAllowanceCharge>();
-            public List<LogisticsServiceCharge> LogisticsCharges = new List<LogisticsServiceCharge>();
-            public List<PaymentTerms> PaymentTerms = new List<PaymentTerms>();
+            public DocumentDate CompleteDate = new();
+            public List<TradeAllowanceCharge> AllowanceCharges = new();
+            public List<LogisticsServiceCharge> LogisticsCharges = new();
+            public List<PaymentTerms> PaymentTerms = new();
             /// <summary>The monetary summation's amounts and their currencies, by SummationType.</summary>
             public string[] Totals = { "", "", "", "", "", "", "", "", "" };
             public string[] TotalCurrencies = { "", "", "", "", "", "", "", "", "" };
-            public List<TradeAccountingAccount> ReceivableAccounts = new List<TradeAccountingAccount>();
-            public List<AdvancePayment> AdvancePayments = new List<AdvancePayment>();
-            public DocumentDate DeliveryDate = new DocumentDate();
+            public List<TradeAccountingAccount> ReceivableAccounts = new();
+            public List<AdvancePayment> AdvancePayments = new();
+            public DocumentDate DeliveryDate = new();
         }
 
         /// <summary>A payment means; TypeCode is its UNTDID 4461 code.</summary>
@@ -37,8 +37,8 @@ namespace AlviNia
             public string CardID = "";
             public string CardholderName = "";
             /// <summary>The payee's account (credit transfer) and the payer's (direct debit).</summary>
-            public FinancialAccount Creditor = new FinancialAccount();
-            public FinancialAccount Debtor = new FinancialAccount();
+            public FinancialAccount Creditor = new();
+            public FinancialAccount Debtor = new();
         }
 
         /// <summary>A bank account and its bank.</summary>
@@ -55,10 +55,10 @@ namespace AlviNia
         public class PaymentTerms
         {
             public string Description = "";
-            public DocumentDate DueDate = new DocumentDate();
+            public DocumentDate DueDate = new();
             public string DirectDebitMandateID = "";
             /// <summary>The discount terms: basis date, period and its unit, basis amount, percent and amount.</summary>
-            public DocumentDate BasisDateTime = new DocumentDate();
+            public DocumentDate BasisDateTime = new();
             public string Period = "";
             public string PeriodUnit = "";
             public string BasisAmount = "";
@@ -71,16 +71,16 @@ namespace AlviNia
             public string Description = "";
             public string AppliedAmount = "";
             public string AppliedAmountCurrencyID = "";
-            public Trade_Tax Tax = new Trade_Tax();
+            public Trade_Tax Tax = new();
         }
 
         public class AdvancePayment
         {
             public string PaidAmount = "";
-            public DocumentDate ReceivedDate = new DocumentDate();
-            public List<Trade_Tax> Taxes = new List<Trade_Tax>();
+            public DocumentDate ReceivedDate = new();
+            public List<Trade_Tax> Taxes = new();
             /// <summary>The invoice the payment was made against.</summary>
-            public DeliveryNoteReferencedDocument Invoice = new DeliveryNoteReferencedDocument();
+            public DeliveryNoteReferencedDocument Invoice = new();
         }
 
         /// <summary>The buyer's accounting account the invoice or a line is booked to.</summary>

@@ -12,7 +12,7 @@ namespace AlviNia.Tests;
 
 public class HelpersTests
 {
-    readonly XML x = new XML();
+    readonly XML x = new();
     readonly string dir = Directory.CreateDirectory(Path.GetTempPath() + Path.GetRandomFileName()).FullName + "/";
     const string Invoice = "<t:Invoice xmlns:t='urn:t'><ID>R-1</ID><Total>10.00</Total></t:Invoice>";
 

@@ -8,7 +8,7 @@ namespace AlviNia.Tests
     {
         static XML NewInvoice()
         {
-            XML x = new XML();
+            XML x = new();
             x.CreateInvoice("R-4");
             return x;
         }
@@ -17,7 +17,7 @@ namespace AlviNia.Tests
         {
             string path = Path.GetTempFileName();
             Assert.True(x.SaveXML(path, "", ref standard));
-            XML y = new XML();
+            XML y = new();
             Assert.True(y.FillZUGFeRD_Structure(path));
             return y;
         }

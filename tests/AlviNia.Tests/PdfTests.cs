@@ -8,7 +8,7 @@ namespace AlviNia.Tests
     public class PdfTests
     {
         readonly string dir = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "PdfTests" + Guid.NewGuid())).FullName;
-        readonly XML x = new XML();
+        readonly XML x = new();
 
         string Write(string name, string text)
         {

@@ -8,7 +8,7 @@ namespace AlviNia.Tests
     {
         static XML MakeInvoice()
         {
-            XML x = new XML();
+            XML x = new();
             x.CreateInvoice("R-5", "", "", "", "", "", "EUR");
             x.AddPaymentMeans(iXML.Payment_Means.SEPACreditTransfer, "", "DE02", "S", "", "BYLA");
             x.AddPaymentMeans("59", "", "DE75", "B", "", "SOGE", "", "Bank", true, "DE98ZZZ");
@@ -32,7 +32,7 @@ namespace AlviNia.Tests
                 string path = Path.GetTempFileName();
                 iXML.ZUGFeRDVersion standard = v;
                 Assert.True(MakeInvoice().SaveXML(path, "", ref standard));
-                XML y = new XML();
+                XML y = new();
                 Assert.True(y.FillZUGFeRD_Structure(path));
                 Assert.Equal(iXML.Payment_Means.SEPADirectDebit, y.get_InvoicePaymentMeansCode(1));
                 Assert.Equal(58, y.get_InvoicePaymentMeansCodeINT(0));
