@@ -7,71 +7,70 @@ using System.Threading;
 using PdfSharp.Pdf.IO;
 using Xunit;
 
-namespace AlviNia.Tests
+namespace AlviNia.Tests;
+
+public class DocumentsTests
 {
-    public class DocumentsTests
+    readonly XML x = new();
+    readonly string dir = Directory.CreateDirectory(Path.GetTempPath() + Guid.NewGuid()).FullName;
+    string template = "", pdf, printer = "", title = "";
+    static readonly string[] Values = { "RE-7", "Muster", "Widget", "Gadget" };
+
+    static string Text(string pdf, int page = 0) => Process.Start(new ProcessStartInfo("pdftotext", (page > 0 ? $"-f {page} -l {page} " : "") + pdf + " -")
+        { UseShellExecute = false, RedirectStandardOutput = true }).StandardOutput.ReadToEnd();
+
+    static string L(string n) => $"<IncludedSupplyChainTradeLineItem><SpecifiedTradeProduct><Name>{n}</Name></SpecifiedTradeProduct><SpecifiedLineTradeDelivery><BilledQuantity>2.5</BilledQuantity></SpecifiedLineTradeDelivery></IncludedSupplyChainTradeLineItem>";
+
+    string Docx(bool comma)
     {
-        readonly XML x = new();
-        readonly string dir = Directory.CreateDirectory(Path.GetTempPath() + Guid.NewGuid()).FullName;
-        string template = "", pdf, printer = "", title = "";
-        static readonly string[] Values = { "RE-7", "Muster", "Widget", "Gadget" };
+        File.WriteAllText(dir + "/i.xml", "<rsm:CrossIndustryInvoice xmlns:rsm='urn:un:unece:uncefact:data:standard:CrossIndustryInvoice:100' xmlns='urn:un:unece:uncefact:data:standard:ReusableAggregateBusinessInformationEntity:100'>"
+            + $"<rsm:ExchangedDocument><ID>RE-7</ID></rsm:ExchangedDocument><rsm:SupplyChainTradeTransaction>{L("Widget")}{L("Gadget")}<ApplicableHeaderTradeAgreement><SellerTradeParty><Name>Muster</Name></SellerTradeParty></ApplicableHeaderTradeAgreement>"
+            + "</rsm:SupplyChainTradeTransaction></rsm:CrossIndustryInvoice>");
+        Assert.True(x.CreateDocFromXML(dir + "/i.xml", dir + "/i.docx", ref template, "", true, "", comma));
+        return dir + "/i.docx";
+    }
 
-        static string Text(string pdf, int page = 0) => Process.Start(new ProcessStartInfo("pdftotext", (page > 0 ? $"-f {page} -l {page} " : "") + pdf + " -")
-            { UseShellExecute = false, RedirectStandardOutput = true }).StandardOutput.ReadToEnd();
+    [Fact]
+    public void TextPagesInOrderLetterheadOnFirstOnly()
+    {
+        string t = dir + "/t.pdf";
+        Assert.True(x.Ascii2PDF(new string('\n', 60) + "LOGO", dir + "/head.pdf"));
+        Assert.True(x.Ascii2PDF(string.Join("\n", Enumerable.Range(1, 120).Select(i => (i == 9 ? "\f" : "") + "line " + i)), t, "", 0, 0, dir + "/head.pdf", true));
+        Assert.Contains("LOGO", Text(t, 1));
+        Assert.DoesNotContain("LOGO", Text(t, 2));
+        Assert.Matches("^line 1\n(.|\n)*line 8\n(.|\n)*\fline 9\n(.|\n)*line 120\n", Text(t));
+    }
 
-        static string L(string n) => $"<IncludedSupplyChainTradeLineItem><SpecifiedTradeProduct><Name>{n}</Name></SpecifiedTradeProduct><SpecifiedLineTradeDelivery><BilledQuantity>2.5</BilledQuantity></SpecifiedLineTradeDelivery></IncludedSupplyChainTradeLineItem>";
+    [Fact]
+    public void InvoiceBecomesWordDocWithRowPerLine()
+    {
+        string xml = new StreamReader(ZipFile.OpenRead(Docx(true)).GetEntry("word/document.xml").Open()).ReadToEnd();
+        Assert.True(File.Exists(template));
+        foreach (string v in Values.Append("2,5")) Assert.Contains(v, xml);
+        Assert.DoesNotContain("{", xml);
+    }
 
-        string Docx(bool comma)
-        {
-            File.WriteAllText(dir + "/i.xml", "<rsm:CrossIndustryInvoice xmlns:rsm='urn:un:unece:uncefact:data:standard:CrossIndustryInvoice:100' xmlns='urn:un:unece:uncefact:data:standard:ReusableAggregateBusinessInformationEntity:100'>"
-                + $"<rsm:ExchangedDocument><ID>RE-7</ID></rsm:ExchangedDocument><rsm:SupplyChainTradeTransaction>{L("Widget")}{L("Gadget")}<ApplicableHeaderTradeAgreement><SellerTradeParty><Name>Muster</Name></SellerTradeParty></ApplicableHeaderTradeAgreement>"
-                + "</rsm:SupplyChainTradeTransaction></rsm:CrossIndustryInvoice>");
-            Assert.True(x.CreateDocFromXML(dir + "/i.xml", dir + "/i.docx", ref template, "", true, "", comma));
-            return dir + "/i.docx";
-        }
+    [Fact]
+    public void WordDocumentBecomesAPdf()
+    {
+        Assert.True(x.ConvertDOCX2PDF(Docx(false), ref pdf));
+        foreach (string v in Values.Append("2.5")) Assert.Contains(v, Text(dir + "/i.pdf"));
+    }
 
-        [Fact]
-        public void TextPagesInOrderLetterheadOnFirstOnly()
-        {
-            string t = dir + "/t.pdf";
-            Assert.True(x.Ascii2PDF(new string('\n', 60) + "LOGO", dir + "/head.pdf"));
-            Assert.True(x.Ascii2PDF(string.Join("\n", Enumerable.Range(1, 120).Select(i => (i == 9 ? "\f" : "") + "line " + i)), t, "", 0, 0, dir + "/head.pdf", true));
-            Assert.Contains("LOGO", Text(t, 1));
-            Assert.DoesNotContain("LOGO", Text(t, 2));
-            Assert.Matches("^line 1\n(.|\n)*line 8\n(.|\n)*\fline 9\n(.|\n)*line 120\n", Text(t));
-        }
-
-        [Fact]
-        public void InvoiceBecomesWordDocWithRowPerLine()
-        {
-            string xml = new StreamReader(ZipFile.OpenRead(Docx(true)).GetEntry("word/document.xml").Open()).ReadToEnd();
-            Assert.True(File.Exists(template));
-            foreach (string v in Values.Append("2,5")) Assert.Contains(v, xml);
-            Assert.DoesNotContain("{", xml);
-        }
-
-        [Fact]
-        public void WordDocumentBecomesAPdf()
-        {
-            Assert.True(x.ConvertDOCX2PDF(Docx(false), ref pdf));
-            foreach (string v in Values.Append("2.5")) Assert.Contains(v, Text(dir + "/i.pdf"));
-        }
-
-        [Fact]
-        public void PrintsPageRangeButNotOnAMissingPrinter()
-        {
-            string printed = Environment.GetEnvironmentVariable("HOME") + "/PDF";
-            string[] before = Directory.GetFiles(Directory.CreateDirectory(printed).FullName);
-            Assert.True(x.Ascii2PDF("1\f2\f3", dir + "/3.pdf"));
-            Assert.True(x.PrintPDFDocument(dir + "/3.pdf", "", ref printer, true, true, ref title, "", 2, 3));
-            Assert.Equal(("PDF", "3.pdf"), (printer, title));
-            int pages = 0;
-            for (int i = 0; i < 60 && pages == 0; i++, Thread.Sleep(500))
-                try { pages = PdfReader.Open(Directory.GetFiles(printed).Except(before).Single()).PageCount; } catch { }
-            Assert.Equal(2, pages);
-            printer = "NoSuchPrinter";
-            Assert.False(x.PrintPDFDocument(dir + "/3.pdf", "", ref printer, true, true, ref title));
-            Assert.Contains("NoSuchPrinter", x.LastError);
-        }
+    [Fact]
+    public void PrintsPageRangeButNotOnAMissingPrinter()
+    {
+        string printed = Environment.GetEnvironmentVariable("HOME") + "/PDF";
+        string[] before = Directory.GetFiles(Directory.CreateDirectory(printed).FullName);
+        Assert.True(x.Ascii2PDF("1\f2\f3", dir + "/3.pdf"));
+        Assert.True(x.PrintPDFDocument(dir + "/3.pdf", "", ref printer, true, true, ref title, "", 2, 3));
+        Assert.Equal(("PDF", "3.pdf"), (printer, title));
+        int pages = 0;
+        for (int i = 0; i < 60 && pages == 0; i++, Thread.Sleep(500))
+            try { pages = PdfReader.Open(Directory.GetFiles(printed).Except(before).Single()).PageCount; } catch { }
+        Assert.Equal(2, pages);
+        printer = "NoSuchPrinter";
+        Assert.False(x.PrintPDFDocument(dir + "/3.pdf", "", ref printer, true, true, ref title));
+        Assert.Contains("NoSuchPrinter", x.LastError);
     }
 }

@@ -3,92 +3,91 @@ using System.IO;
 using PdfSharp.Pdf;
 using Xunit;
 
-namespace AlviNia.Tests
+namespace AlviNia.Tests;
+
+public class PdfTests
 {
-    public class PdfTests
+    readonly string dir = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "PdfTests" + Guid.NewGuid())).FullName;
+    readonly XML x = new();
+
+    string Write(string name, string text)
     {
-        readonly string dir = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "PdfTests" + Guid.NewGuid())).FullName;
-        readonly XML x = new();
+        string path = Path.Combine(dir, name);
+        File.WriteAllText(path, text);
+        return path;
+    }
 
-        string Write(string name, string text)
+    string Pdf()
+    {
+        var doc = new PdfDocument();
+        doc.AddPage();
+        string path = Path.Combine(dir, "in.pdf");
+        doc.Save(path);
+        return path;
+    }
+
+    string Invoice(string guideline) => Write("invoice.xml",
+        "<?xml version=\"1.0\" encoding=\"UTF-8\"?>\n<rsm:CrossIndustryInvoice xmlns:rsm=\"urn:un:unece:uncefact:data:standard:CrossIndustryInvoice:100\" "
+        + "xmlns:ram=\"urn:un:unece:uncefact:data:standard:ReusableAggregateBusinessInformationEntity:100\"><rsm:ExchangedDocumentContext>"
+        + "<ram:GuidelineSpecifiedDocumentContextParameter><ram:ID>" + guideline + "</ram:ID></ram:GuidelineSpecifiedDocumentContextParameter>"
+        + "</rsm:ExchangedDocumentContext></rsm:CrossIndustryInvoice>\n");
+
+    [Fact]
+    public void MergedInvoiceComesBackUnchangedWithItsPdfAMetadata()
+    {
+        string xml = Invoice("urn:cen.eu:en16931:2017#compliant#urn:factur-x.eu:1p0:basic"), output = Path.Combine(dir, "out.pdf");
+        Assert.True(x.MergeXMLIntoPDF(xml, Pdf(), output, false, "", "", "Author", "Title"), x.LastError);
+        int length = 0;
+        Assert.Equal(File.ReadAllBytes(xml), x.GetZUGFeRD_XMLfromPDF(output, "", ref length));
+        Assert.Equal(new FileInfo(xml).Length, length);
+        string version = "", level = "", name = "", type = "", xmp = "";
+        Assert.True(x.PDFAMetaProperties(output, ref version, ref level, ref name, "", ref type, ref xmp), x.LastError);
+        Assert.Equal(new[] { "1.0", "BASIC", "factur-x.xml", "INVOICE" }, new[] { version, level, name, type });
+        Assert.Contains("<pdfaid:part>3</pdfaid:part>", xmp);
+    }
+
+    [Fact]
+    public void AddedAttachmentsAreCountedAndSavedBackByteForByte()
+    {
+        string a = Write("a.txt", "first"), b = Write("b.csv", "1;2"), output = Path.Combine(dir, "att.pdf");
+        Assert.True(x.AddAttachments2PDF(Pdf(), new[] { a, b }, output, false, ""), x.LastError);
+        Assert.Equal(2, x.get_AttachmentCount(output));
+        for (int i = 0; i < 2; i++)
         {
-            string path = Path.Combine(dir, name);
-            File.WriteAllText(path, text);
-            return path;
+            string name = x.get_AttachmentName(i), back = Path.Combine(dir, "back");
+            Assert.True(x.SaveAttachment(Directory.CreateDirectory(back).FullName, i), x.LastError);
+            Assert.Equal(File.ReadAllBytes(Path.Combine(dir, name)), File.ReadAllBytes(Path.Combine(back, name)));
         }
+        Assert.Equal("text/csv", x.get_PDFAttachments(output)[1].MimeType);
+    }
 
-        string Pdf()
-        {
-            var doc = new PdfDocument();
-            doc.AddPage();
-            string path = Path.Combine(dir, "in.pdf");
-            doc.Save(path);
-            return path;
-        }
+    [Fact]
+    public void XRechnungIsEmbeddedAsXrechnungXml()
+    {
+        string output = Path.Combine(dir, "xr.pdf");
+        Assert.True(x.MergeXMLIntoPDF(Invoice("urn:cen.eu:en16931:2017#compliant#urn:xeinkauf.de:kosit:xrechnung_3.0"), Pdf(), output));
+        iXML.PDFAttachment invoice = x.get_PDFAttachments(output)[0];
+        Assert.Equal(new[] { "xrechnung.xml", "text/xml", "Alternative" }, new[] { invoice.FileName, invoice.MimeType, invoice.AFRelationship });
+    }
 
-        string Invoice(string guideline) => Write("invoice.xml",
-            "<?xml version=\"1.0\" encoding=\"UTF-8\"?>\n<rsm:CrossIndustryInvoice xmlns:rsm=\"urn:un:unece:uncefact:data:standard:CrossIndustryInvoice:100\" "
-            + "xmlns:ram=\"urn:un:unece:uncefact:data:standard:ReusableAggregateBusinessInformationEntity:100\"><rsm:ExchangedDocumentContext>"
-            + "<ram:GuidelineSpecifiedDocumentContextParameter><ram:ID>" + guideline + "</ram:ID></ram:GuidelineSpecifiedDocumentContextParameter>"
-            + "</rsm:ExchangedDocumentContext></rsm:CrossIndustryInvoice>\n");
+    [Fact]
+    public void AnExistingOutputIsKeptUnlessDoOverWrite()
+    {
+        string output = Write("out.pdf", "keep"), xml = Invoice("urn:cen.eu:en16931:2017");
+        Assert.False(x.MergeXMLIntoPDF(xml, Pdf(), output));
+        Assert.Contains("DoOverWrite", x.LastError);
+        Assert.Equal("keep", File.ReadAllText(output));
+        Assert.True(x.MergeXMLIntoPDF(xml, Pdf(), output, true), x.LastError);
+    }
 
-        [Fact]
-        public void MergedInvoiceComesBackUnchangedWithItsPdfAMetadata()
-        {
-            string xml = Invoice("urn:cen.eu:en16931:2017#compliant#urn:factur-x.eu:1p0:basic"), output = Path.Combine(dir, "out.pdf");
-            Assert.True(x.MergeXMLIntoPDF(xml, Pdf(), output, false, "", "", "Author", "Title"), x.LastError);
-            int length = 0;
-            Assert.Equal(File.ReadAllBytes(xml), x.GetZUGFeRD_XMLfromPDF(output, "", ref length));
-            Assert.Equal(new FileInfo(xml).Length, length);
-            string version = "", level = "", name = "", type = "", xmp = "";
-            Assert.True(x.PDFAMetaProperties(output, ref version, ref level, ref name, "", ref type, ref xmp), x.LastError);
-            Assert.Equal(new[] { "1.0", "BASIC", "factur-x.xml", "INVOICE" }, new[] { version, level, name, type });
-            Assert.Contains("<pdfaid:part>3</pdfaid:part>", xmp);
-        }
-
-        [Fact]
-        public void AddedAttachmentsAreCountedAndSavedBackByteForByte()
-        {
-            string a = Write("a.txt", "first"), b = Write("b.csv", "1;2"), output = Path.Combine(dir, "att.pdf");
-            Assert.True(x.AddAttachments2PDF(Pdf(), new[] { a, b }, output, false, ""), x.LastError);
-            Assert.Equal(2, x.get_AttachmentCount(output));
-            for (int i = 0; i < 2; i++)
-            {
-                string name = x.get_AttachmentName(i), back = Path.Combine(dir, "back");
-                Assert.True(x.SaveAttachment(Directory.CreateDirectory(back).FullName, i), x.LastError);
-                Assert.Equal(File.ReadAllBytes(Path.Combine(dir, name)), File.ReadAllBytes(Path.Combine(back, name)));
-            }
-            Assert.Equal("text/csv", x.get_PDFAttachments(output)[1].MimeType);
-        }
-
-        [Fact]
-        public void XRechnungIsEmbeddedAsXrechnungXml()
-        {
-            string output = Path.Combine(dir, "xr.pdf");
-            Assert.True(x.MergeXMLIntoPDF(Invoice("urn:cen.eu:en16931:2017#compliant#urn:xeinkauf.de:kosit:xrechnung_3.0"), Pdf(), output));
-            iXML.PDFAttachment invoice = x.get_PDFAttachments(output)[0];
-            Assert.Equal(new[] { "xrechnung.xml", "text/xml", "Alternative" }, new[] { invoice.FileName, invoice.MimeType, invoice.AFRelationship });
-        }
-
-        [Fact]
-        public void AnExistingOutputIsKeptUnlessDoOverWrite()
-        {
-            string output = Write("out.pdf", "keep"), xml = Invoice("urn:cen.eu:en16931:2017");
-            Assert.False(x.MergeXMLIntoPDF(xml, Pdf(), output));
-            Assert.Contains("DoOverWrite", x.LastError);
-            Assert.Equal("keep", File.ReadAllText(output));
-            Assert.True(x.MergeXMLIntoPDF(xml, Pdf(), output, true), x.LastError);
-        }
-
-        [Fact]
-        public void APdfWithoutInvoiceOrNoPdfGivesNothing()
-        {
-            int length = 7;
-            Assert.Null(x.GetZUGFeRD_XMLfromPDF(Pdf(), "", ref length));
-            Assert.Equal(0, length);
-            Assert.Contains("no ZUGFeRD", x.LastError);
-            Assert.False(x.ExportZUGFeRDXML2Disk(Write("no.pdf", "no pdf"), Path.Combine(dir, "x.xml")));
-            Assert.False(File.Exists(Path.Combine(dir, "x.xml")));
-        }
+    [Fact]
+    public void APdfWithoutInvoiceOrNoPdfGivesNothing()
+    {
+        int length = 7;
+        Assert.Null(x.GetZUGFeRD_XMLfromPDF(Pdf(), "", ref length));
+        Assert.Equal(0, length);
+        Assert.Contains("no ZUGFeRD", x.LastError);
+        Assert.False(x.ExportZUGFeRDXML2Disk(Write("no.pdf", "no pdf"), Path.Combine(dir, "x.xml")));
+        Assert.False(File.Exists(Path.Combine(dir, "x.xml")));
     }
 }
