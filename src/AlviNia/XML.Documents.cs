@@ -205,13 +205,12 @@ public partial class XML
         }
     }
 
-    // the prefixes rsm, ram, udt (invoice) and w (Word) for XPath
+    /// <summary>The prefixes rsm, ram, udt (invoice) and w (Word) for XPath.</summary>
     static XmlNamespaceManager Prefixes(XmlDocument d)
     {
         var ns = new XmlNamespaceManager(d.NameTable);
-        foreach (string n in new[] { "rsm:CrossIndustryInvoice", "ram:ReusableAggregateBusinessInformationEntity", "udt:UnqualifiedDataType" })
-            ns.AddNamespace(n.Remove(3), "urn:un:unece:uncefact:data:standard:" + n.Substring(4) + ":100");
-        ns.AddNamespace("w", W);
+        foreach (var (prefix, uri) in new[] { ("rsm", RSM), ("ram", RAM), ("udt", UDT), ("w", W) })
+            ns.AddNamespace(prefix, uri);
         return ns;
     }
 

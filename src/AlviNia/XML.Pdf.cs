@@ -16,13 +16,13 @@ namespace AlviNia;
 public partial class XML
 {
     /// <summary>Files named through AddFile2Attach; the next merge embeds them.</summary>
-    private readonly List<string> filesToAttach = new();
+    readonly List<string> filesToAttach = new();
 
     /// <summary>The attachments of the PDF that LoadPDF2Mem read (Index counts from 0).</summary>
-    private List<iXML.PDFAttachment> loadedAttachments = new();
+    List<iXML.PDFAttachment> loadedAttachments = new();
 
     /// <summary>Writes what make gives (null: it failed) to path, not over a file unless DoOverWrite.</summary>
-    private bool PdfToFile(string path, bool DoOverWrite, Func<byte[]> make)
+    bool PdfToFile(string path, bool DoOverWrite, Func<byte[]> make)
     {
         if (File.Exists(path) && !DoOverWrite)
         {
@@ -37,7 +37,7 @@ public partial class XML
         });
     }
 
-    private iXML.PDFAttachment LoadedAttachment(int Index)
+    iXML.PDFAttachment LoadedAttachment(int Index)
     {
         if (Index >= 0 && Index < loadedAttachments.Count) return loadedAttachments[Index];
         LastError = "No attachment at index " + Index;
@@ -153,7 +153,7 @@ public partial class XML
         return list != null;
     }
 
-    public void CloseAll() => loadedAttachments = new List<iXML.PDFAttachment>();
+    public void CloseAll() => loadedAttachments = new();
 
     public int get_AttachmentCount(string InputPDF = "", string OwnwerPass = "", string LicenseKey = "") => InputPDF != "" && !LoadPDF2Mem(InputPDF, OwnwerPass) ? 0 : loadedAttachments.Count;
 
@@ -249,14 +249,7 @@ internal static class PdfFile
             {
                 PdfDictionary spec = Deref(f.Item2), ef = spec.Elements.GetDictionary("/EF");
                 PdfDictionary file = ef.Elements.GetDictionary("/UF") ?? ef.Elements.GetDictionary("/F");
-                return new iXML.PDFAttachment
-                {
-                    FileName = FileName(spec),
-                    Description = spec.Elements.GetString("/Desc"),
-                    MimeType = file.Elements.GetName("/Subtype").TrimStart('/'),
-                    AFRelationship = spec.Elements.GetName("/AFRelationship").TrimStart('/'),
-                    Data = file.Stream.UnfilteredValue
-                };
+                return new iXML.PDFAttachment { FileName = FileName(spec), Description = spec.Elements.GetString("/Desc"), MimeType = file.Elements.GetName("/Subtype").TrimStart('/'), AFRelationship = spec.Elements.GetName("/AFRelationship").TrimStart('/'), Data = file.Stream.UnfilteredValue };
             }).ToList();
     }
 
