@@ -28,7 +28,7 @@ public partial class XML
 
     public void WriteLineItemOriginTradeCountry(int Index, string ID) => LineItem(Index)?.Product.OriginCountry = ID;
 
-    public void addDesignatedProductClassification(int Index, string ClassCode, string listID, string listVersionID, string ClassName = "") => AddTo(Index, t => t.Product.Classifications, new iXML.ProductClassification { ClassCode = ClassCode, ListID = listID, ListVersionID = listVersionID, ClassName = ClassName });
+    public void addDesignatedProductClassification(int Index, string ClassCode, string listID, string listVersionID, string ClassName = "") => AddTo(Index, t => t.Product.Classifications, new() { ClassCode = ClassCode, ListID = listID, ListVersionID = listVersionID, ClassName = ClassName });
 
     public string get_Trade_ItemTradeDescription(int Index) => LineItem(Index)?.Product.Description ?? "";
 
@@ -102,11 +102,11 @@ public partial class XML
 
     public void set_Trade_ItemTradeBillingPeriod(int Index, iXML.BillingPeriod value) => LineItem(Index)?.Settlement.BillingPeriod = value;
 
-    public int Add_Trade_ItemTradeNote(int ItemIndex, string Content, string ContentCode = "", string SubjectCode = "") => AddTo(ItemIndex, t => t.Notes, new iXML.TradeItemNote { Content = Content, ContentCode = ContentCode, SubjectCode = SubjectCode });
+    public int Add_Trade_ItemTradeNote(int ItemIndex, string Content, string ContentCode = "", string SubjectCode = "") => AddTo(ItemIndex, t => t.Notes, new() { Content = Content, ContentCode = ContentCode, SubjectCode = SubjectCode });
 
     public iXML.TradeItemNote[] get_Trade_ItemTradeNotes(int Index) => LineItem(Index)?.Notes.ToArray();
 
-    public void set_Trade_ItemTradeNotes(int Index, iXML.TradeItemNote[] value) => LineItem(Index)?.Notes = new List<iXML.TradeItemNote>(value ?? new iXML.TradeItemNote[0]);
+    public void set_Trade_ItemTradeNotes(int Index, iXML.TradeItemNote[] value) => LineItem(Index)?.Notes = new(value ?? []);
 
     public iXML.TradeAgreement get_ItemTradeAgreement(int Index) => get_Trade_ItemTradeAgreement(Index);
 
@@ -130,7 +130,7 @@ public partial class XML
         else SetParty(t.Delivery.ShipTo, CompanyName, PostCode, City, Streetline1, Streetline2, CountryCode_2Letter_ISO, CustomerNo, VAT_No, Leitweg_ID, Streetline3, GlobalID, GlobalIDSchemeID);
     }
 
-    public void ItemWriteBillingPeriod(int ItemNo, string StartDateTime, string EndDateTime, string DateFormat = "102") => LineItem(ItemNo)?.Settlement.BillingPeriod = new iXML.BillingPeriod { StartDateTime = Date(StartDateTime, DateFormat), EndDateTime = Date(EndDateTime, DateFormat) };
+    public void ItemWriteBillingPeriod(int ItemNo, string StartDateTime, string EndDateTime, string DateFormat = "102") => LineItem(ItemNo)?.Settlement.BillingPeriod = new() { StartDateTime = Date(StartDateTime, DateFormat), EndDateTime = Date(EndDateTime, DateFormat) };
 
     public int AddProduct_Comfort_Quick(string PositionID, string ProductName, string ProductDescription, string ProductCode, string ProductNote, double BilledQuantity, string QuantityUnit, double GrossPrice_Per_Unit, string CurrencyID, double Discount_per_Unit, string DiscountText, string TAXPercent = "", string TaxTypeCode = "VAT", string TaxExemptionReason = "", string TAXCategoryCode = "", string TotalAmount = "")
     {
@@ -159,7 +159,7 @@ public partial class XML
 
     public void set_TradeProductSellerAssignedID(int PositionID, string value) => set_Trade_ItemTradeSellerAssignedID(PositionID, value);
 
-    public void WriteItemTradeTax(int ItemIndex, string RateApplicablePercent, string CategoryCode, string Reason = "", string ExemptionReasonCode = "", string CalculatedAmount = "", string TypeCode = "VAT") => set_Trade_ItemTradeTax(ItemIndex, new iXML.Trade_Tax { RateApplicablePercent = RateApplicablePercent, CategoryCode = CategoryCode, ExemptionReason = Reason, ExemptionReasonCode = ExemptionReasonCode, CalculatedAmount = CalculatedAmount, TypeCode = TypeCode });
+    public void WriteItemTradeTax(int ItemIndex, string RateApplicablePercent, string CategoryCode, string Reason = "", string ExemptionReasonCode = "", string CalculatedAmount = "", string TypeCode = "VAT") => set_Trade_ItemTradeTax(ItemIndex, new() { RateApplicablePercent = RateApplicablePercent, CategoryCode = CategoryCode, ExemptionReason = Reason, ExemptionReasonCode = ExemptionReasonCode, CalculatedAmount = CalculatedAmount, TypeCode = TypeCode });
 
     public void GetItemTradeTax(int ItemIndex, ref string RateApplicablePercent, ref string CategoryCode, [Optional, DefaultParameterValue("")] ref string Reason, [Optional, DefaultParameterValue("")] ref string ExemptionReasonCode, [Optional, DefaultParameterValue("")] ref string CalculatedAmount, [Optional, DefaultParameterValue("")] ref string TypeCode)
     {
@@ -185,16 +185,16 @@ public partial class XML
         }
         // Without a position ID the line is numbered by its place (1, 2, ...).
         InvoiceTradeItems.InvoiceTradeItem t = new() { LineID = PositionID == "" ? (Invoice.TradeItems.Count + 1).ToString(CultureInfo.InvariantCulture) : PositionID };
-        if (Note != "") t.Notes.Add(new iXML.TradeItemNote { Content = Note });
-        t.Product = new iXML.TradeProduct { SellerAssignedID = SellerAssignedID, Name = ProductName, Description = ProductDescription, GlobalID = GlobalID, GlobalIDScheme = GlobalIDScheme };
+        if (Note != "") t.Notes.Add(new() { Content = Note });
+        t.Product = new() { SellerAssignedID = SellerAssignedID, Name = ProductName, Description = ProductDescription, GlobalID = GlobalID, GlobalIDScheme = GlobalIDScheme };
         t.Delivery.BilledQuantity = BilledQuantity;
         t.Delivery.BilledQuantityUnitCode = QuantityUnit;
-        t.Agreement.GrossPrice = new iXML.TradePrice { ChargeAmount = GrossPrice, Currency = GrossPriceCurrency, BasisQuantity = BasisQuantity, BasisQuantityUnitCode = BasisQuantityUnitCode };
+        t.Agreement.GrossPrice = new() { ChargeAmount = GrossPrice, Currency = GrossPriceCurrency, BasisQuantity = BasisQuantity, BasisQuantityUnitCode = BasisQuantityUnitCode };
         if (AllowanceAmount != "")
-            t.Agreement.GrossPrice.AllowanceCharges.Add(new iXML.AppliedTradeAllowanceCharge { ChargeIndicator = AllowanceChargeIndicator, ActualAmount = AllowanceAmount, Currency = AllowanceAmountCurrencyID, Reason = AllowanceReason });
-        t.Agreement.NetPrice = new iXML.TradePrice { ChargeAmount = NetPrice, Currency = NetPriceCurrencyID, BasisQuantity = NetPriceBasisQuantity, BasisQuantityUnitCode = NetPriceBasisQauntityUnit };
+            t.Agreement.GrossPrice.AllowanceCharges.Add(new() { ChargeIndicator = AllowanceChargeIndicator, ActualAmount = AllowanceAmount, Currency = AllowanceAmountCurrencyID, Reason = AllowanceReason });
+        t.Agreement.NetPrice = new() { ChargeAmount = NetPrice, Currency = NetPriceCurrencyID, BasisQuantity = NetPriceBasisQuantity, BasisQuantityUnitCode = NetPriceBasisQauntityUnit };
         if (TAXCategoryCode + TAXPercent + TaxExemptionReason != "")
-            t.Settlement.Taxes.Add(new iXML.Trade_Tax { TypeCode = TaxTypeCode, CategoryCode = TAXCategoryCode, RateApplicablePercent = TAXPercent, ExemptionReason = TaxExemptionReason });
+            t.Settlement.Taxes.Add(new() { TypeCode = TaxTypeCode, CategoryCode = TAXCategoryCode, RateApplicablePercent = TAXPercent, ExemptionReason = TaxExemptionReason });
         t.Settlement.LineTotalAmount = TotalAmount;
         t.Settlement.LineTotalAmountCurrency = TotalAmountCurrencyID;
         Invoice.TradeItems.Add(t);
@@ -218,7 +218,7 @@ public partial class XML
     {
         // The next note or the next line after the last ones is added.
         List<iXML.TradeItemNote> notes = LineItem(TradeItemIndex)?.Notes;
-        if (notes?.Count == NoteIndex) notes.Add(new iXML.TradeItemNote());
+        if (notes?.Count == NoteIndex) notes.Add(new());
         iXML.TradeItemNote note = notes == null ? null : Item(notes, NoteIndex, "note");
         if (note == null) return;
         List<string> lines = new(NoteLines(note));
@@ -237,7 +237,7 @@ public partial class XML
 
     public int get_TradeItemNotesCount(int TradeItemIndex) => LineItem(TradeItemIndex)?.Notes.Count ?? 0;
 
-    public void AddItemIncludedTradeTax(int ItemIndex, string CalculatedAmount, string TypeCode, string CategoryCode, string RateApplicablePercent, string ExemptionReason = "", string ExemptionReasonCode = "") => AddTo(ItemIndex, t => t.Settlement.Taxes, new iXML.Trade_Tax { CalculatedAmount = CalculatedAmount, TypeCode = TypeCode, CategoryCode = CategoryCode, RateApplicablePercent = RateApplicablePercent, ExemptionReason = ExemptionReason, ExemptionReasonCode = ExemptionReasonCode });
+    public void AddItemIncludedTradeTax(int ItemIndex, string CalculatedAmount, string TypeCode, string CategoryCode, string RateApplicablePercent, string ExemptionReason = "", string ExemptionReasonCode = "") => AddTo(ItemIndex, t => t.Settlement.Taxes, new() { CalculatedAmount = CalculatedAmount, TypeCode = TypeCode, CategoryCode = CategoryCode, RateApplicablePercent = RateApplicablePercent, ExemptionReason = ExemptionReason, ExemptionReasonCode = ExemptionReasonCode });
 
     public void TradeItemTaxValues(int ItemNo, ref string ApplicablePercent, ref string CalculatedAmount, ref string TypeCode, ref string CategoryCode, ref string Reason)
     {
@@ -282,18 +282,18 @@ public partial class XML
         ValueMeasureUnitCode = c.ValueMeasureUnitCode;
     }
 
-    public int addApplicableProductCharacteristics(int ProductIndex, string Description, string Value, string TypeCode = "", string ValueMeasure = "", string ValueMeasureUnitCode = "") => AddTo(ProductIndex, t => t.Product.Characteristics, new iXML.ProductCharacteristic { Description = Description, Value = Value, TypeCode = TypeCode, ValueMeasure = ValueMeasure, ValueMeasureUnitCode = ValueMeasureUnitCode });
+    public int addApplicableProductCharacteristics(int ProductIndex, string Description, string Value, string TypeCode = "", string ValueMeasure = "", string ValueMeasureUnitCode = "") => AddTo(ProductIndex, t => t.Product.Characteristics, new() { Description = Description, Value = Value, TypeCode = TypeCode, ValueMeasure = ValueMeasure, ValueMeasureUnitCode = ValueMeasureUnitCode });
 
     public bool Add_SpecifiedLineTradeSettlement_InvoiceReferencedDocument(int PositionNO, string IssuerAssignedID, string TypeCode, string IssueDateTime = "", string Document_DateFormat = "")
     {
         iXML.TradeItem t = LineItem(PositionNO);
-        t?.Settlement.InvoiceReferencedDocument = new iXML.DeliveryNoteReferencedDocument { IssuerAssignedID = IssuerAssignedID, TypeCode = TypeCode, IssueDateTime = Date(IssueDateTime, Document_DateFormat) };
+        t?.Settlement.InvoiceReferencedDocument = new() { IssuerAssignedID = IssuerAssignedID, TypeCode = TypeCode, IssueDateTime = Date(IssueDateTime, Document_DateFormat) };
         return t != null;
     }
 
     public void get_SpecifiedLineTradeSettlement_InvoiceReferencedDocument(int PositionNO, ref string IssuerAssignedID, ref string TypeCode, [Optional, DefaultParameterValue("")] ref string IssueDateTime, [Optional, DefaultParameterValue("")] ref string Document_DateFormat)
     {
-        iXML.DeliveryNoteReferencedDocument d = LineItem(PositionNO)?.Settlement.InvoiceReferencedDocument ?? new iXML.DeliveryNoteReferencedDocument();
+        iXML.DeliveryNoteReferencedDocument d = LineItem(PositionNO)?.Settlement.InvoiceReferencedDocument ?? new();
         IssuerAssignedID = d.IssuerAssignedID;
         TypeCode = d.TypeCode;
         IssueDateTime = d.IssueDateTime.DateTimeString;
@@ -316,9 +316,9 @@ public partial class XML
         TypeCode = a.TypeCode;
     }
 
-    public bool Add_SpecifiedLineTradeSettlement_ReceivableSpecifiedTradeAccountingAccount(int PositionNO, string ID, string TypeCode = "") => AddTo(PositionNO, t => t.Settlement.ReceivableAccounts, new iXML.TradeAccountingAccount { ID = ID, TypeCode = TypeCode }) >= 0;
+    public bool Add_SpecifiedLineTradeSettlement_ReceivableSpecifiedTradeAccountingAccount(int PositionNO, string ID, string TypeCode = "") => AddTo(PositionNO, t => t.Settlement.ReceivableAccounts, new() { ID = ID, TypeCode = TypeCode }) >= 0;
 
-    public bool Add_SpecifiedLineTradeSettlement_AdditionalReferencedDocument(int PositionNO, string TypeCode, string IssuerAssignedID = "", string ReferenceTypeCode = "") => AddTo(PositionNO, t => t.Settlement.AdditionalReferencedDocuments, new iXML.DeliveryNoteReferencedDocument { TypeCode = TypeCode, IssuerAssignedID = IssuerAssignedID, ReferenceTypeCode = ReferenceTypeCode }) >= 0;
+    public bool Add_SpecifiedLineTradeSettlement_AdditionalReferencedDocument(int PositionNO, string TypeCode, string IssuerAssignedID = "", string ReferenceTypeCode = "") => AddTo(PositionNO, t => t.Settlement.AdditionalReferencedDocuments, new() { TypeCode = TypeCode, IssuerAssignedID = IssuerAssignedID, ReferenceTypeCode = ReferenceTypeCode }) >= 0;
 
     public XmlElement get_SpecifiedTradeProduct(XmlDocument xmlDoc, iXML.TradeItem TradeItem)
     {
@@ -487,9 +487,9 @@ public partial class XML
             p.Name = Text(l, P + "ram:Name");
             p.Description = Text(l, P + "ram:Description");
             foreach (XmlNode c in Nodes(l, P + "ram:ApplicableProductCharacteristic"))
-                p.Characteristics.Add(new iXML.ProductCharacteristic { TypeCode = Text(c, "ram:TypeCode"), Description = Text(c, "ram:Description"), ValueMeasure = Text(c, "ram:ValueMeasure"), ValueMeasureUnitCode = Attr(c, "ram:ValueMeasure", "unitCode"), Value = Text(c, "ram:Value") });
+                p.Characteristics.Add(new() { TypeCode = Text(c, "ram:TypeCode"), Description = Text(c, "ram:Description"), ValueMeasure = Text(c, "ram:ValueMeasure"), ValueMeasureUnitCode = Attr(c, "ram:ValueMeasure", "unitCode"), Value = Text(c, "ram:Value") });
             foreach (XmlNode k in Nodes(l, P + "ram:DesignatedProductClassification"))
-                p.Classifications.Add(new iXML.ProductClassification { ClassCode = Text(k, "ram:ClassCode"), ListID = Attr(k, "ram:ClassCode", "listID"), ListVersionID = Attr(k, "ram:ClassCode", "listVersionID"), ClassName = Text(k, "ram:ClassName") });
+                p.Classifications.Add(new() { ClassCode = Text(k, "ram:ClassCode"), ListID = Attr(k, "ram:ClassCode", "listID"), ListVersionID = Attr(k, "ram:ClassCode", "listVersionID"), ClassName = Text(k, "ram:ClassName") });
             p.OriginCountry = Text(l, P + "ram:OriginTradeCountry/ram:ID");
             iXML.TradeAgreement a = t.Agreement;
             a.BuyerOrderReferencedDocument = ReadDocument<iXML.DeliveryNoteReferencedDocument>(l, A + "ram:BuyerOrderReferencedDocument") ?? a.BuyerOrderReferencedDocument;
@@ -511,7 +511,7 @@ public partial class XML
             s.InvoiceReferencedDocument = ReadDocument<iXML.DeliveryNoteReferencedDocument>(l, S + "ram:InvoiceReferencedDocument") ?? s.InvoiceReferencedDocument;
             foreach (XmlNode x in Nodes(l, S + "ram:AdditionalReferencedDocument")) s.AdditionalReferencedDocuments.Add(ReadDocument<iXML.DeliveryNoteReferencedDocument>(x, "."));
             foreach (XmlNode x in Nodes(l, S + "ram:ReceivableSpecifiedTradeAccountingAccount"))
-                s.ReceivableAccounts.Add(new iXML.TradeAccountingAccount { ID = Text(x, "ram:ID"), TypeCode = Text(x, "ram:TypeCode") });
+                s.ReceivableAccounts.Add(new() { ID = Text(x, "ram:ID"), TypeCode = Text(x, "ram:TypeCode") });
             inv.TradeItems.Add(t);
         }
     }

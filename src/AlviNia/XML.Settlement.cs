@@ -53,7 +53,7 @@ public partial class XML
         DateFormat = StartDateTime != "" ? p.StartDateTime.Format : p.EndDateTime.Format;
     }
 
-    public void WriteBillingPeriod(string StartDateTime, string EndDateTime, string DateFormat = "102") => Inv.BillingPeriod = new iXML.BillingPeriod { StartDateTime = Date(StartDateTime, DateFormat), EndDateTime = Date(EndDateTime, DateFormat) };
+    public void WriteBillingPeriod(string StartDateTime, string EndDateTime, string DateFormat = "102") => Inv.BillingPeriod = new() { StartDateTime = Date(StartDateTime, DateFormat), EndDateTime = Date(EndDateTime, DateFormat) };
 
     public iXML.PaymentMeans get_InvoicePaymentMeans(int Index) => Means(Index);
 
@@ -95,7 +95,7 @@ public partial class XML
 
     public void removeTradePaymentTerms() => Inv.PaymentTerms.Clear();
 
-    public void AddTradePaymentTerms(string Description, string DueDate = "", string DueDateFormat = "", string DirectDebitMandateID = "", string PeriodUnit = "", string Period = "", string DiscountPercent = "", string DiscountAmount = "", string BasisOfDiscountAmount = "") => Inv.PaymentTerms.Add(new iXML.PaymentTerms { Description = Description, DueDate = Date(DueDate, DueDateFormat), DirectDebitMandateID = DirectDebitMandateID, PeriodUnit = PeriodUnit, Period = Period, CalculationPercent = DiscountPercent, ActualDiscountAmount = DiscountAmount, BasisAmount = BasisOfDiscountAmount });
+    public void AddTradePaymentTerms(string Description, string DueDate = "", string DueDateFormat = "", string DirectDebitMandateID = "", string PeriodUnit = "", string Period = "", string DiscountPercent = "", string DiscountAmount = "", string BasisOfDiscountAmount = "") => Inv.PaymentTerms.Add(new() { Description = Description, DueDate = Date(DueDate, DueDateFormat), DirectDebitMandateID = DirectDebitMandateID, PeriodUnit = PeriodUnit, Period = Period, CalculationPercent = DiscountPercent, ActualDiscountAmount = DiscountAmount, BasisAmount = BasisOfDiscountAmount });
 
     public int LogisticsServiceChargesCount() => Inv.LogisticsCharges.Count;
 
@@ -110,13 +110,13 @@ public partial class XML
         ApplicablePercent = c.Tax.RateApplicablePercent;
     }
 
-    public void AddLogisticsServiceCharge(string Description, string AppliedAmount, string AppliedAmountCurrencyID, string TypeCode, string CategoryCode, string ApplicablePercent) => Inv.LogisticsCharges.Add(new iXML.LogisticsServiceCharge { Description = Description, AppliedAmount = AppliedAmount, AppliedAmountCurrencyID = AppliedAmountCurrencyID, Tax = new iXML.Trade_Tax { TypeCode = TypeCode, CategoryCode = CategoryCode, RateApplicablePercent = ApplicablePercent } });
+    public void AddLogisticsServiceCharge(string Description, string AppliedAmount, string AppliedAmountCurrencyID, string TypeCode, string CategoryCode, string ApplicablePercent) => Inv.LogisticsCharges.Add(new() { Description = Description, AppliedAmount = AppliedAmount, AppliedAmountCurrencyID = AppliedAmountCurrencyID, Tax = new() { TypeCode = TypeCode, CategoryCode = CategoryCode, RateApplicablePercent = ApplicablePercent } });
 
     public void AddTradeAllowanceCharge(bool ChargeIndicator, string BasisAmount, string BasisAmountCurrencyID, string ActualAmount, string ActualAmountCurrencyID, string TypeCode, string CategoryCode, string TAXRateApplicablePercent, string Reason = "", string CalculationPercent = "", string ReasonCode = "", string SequenceNumeric = "")
     {
         // CII writes the basis amount without a currency (EN 16931), so BasisAmountCurrencyID is not kept.
         iXML.TradeAllowanceCharge a = new() { ChargeIndicator = ChargeIndicator, SequenceNumeric = SequenceNumeric, CalculationPercent = CalculationPercent, BasisAmount = BasisAmount, ActualAmount = ActualAmount, Currency = ActualAmountCurrencyID, ReasonCode = ReasonCode, Reason = Reason };
-        a.Taxes.Add(new iXML.Trade_Tax { TypeCode = TypeCode, CategoryCode = CategoryCode, RateApplicablePercent = TAXRateApplicablePercent });
+        a.Taxes.Add(new() { TypeCode = TypeCode, CategoryCode = CategoryCode, RateApplicablePercent = TAXRateApplicablePercent });
         Inv.AllowanceCharges.Add(a);
     }
 
@@ -141,7 +141,7 @@ public partial class XML
     public void GetSpecifiedAdvancePaymentTax(int index, int TaxIndex, ref string CalculatedAmount, [Optional, DefaultParameterValue("")] ref string TypeCode, [Optional, DefaultParameterValue("")] ref string ExemptionReason, [Optional, DefaultParameterValue("")] ref string CategoryCode, [Optional, DefaultParameterValue("")] ref string RateApplicablePercent)
     {
         iXML.AdvancePayment p = Advance(index);
-        iXML.Trade_Tax t = (p == null ? null : Item(p.Taxes, TaxIndex, "tax of advance payment " + index)) ?? new iXML.Trade_Tax { TypeCode = "" };
+        iXML.Trade_Tax t = (p == null ? null : Item(p.Taxes, TaxIndex, "tax of advance payment " + index)) ?? new() { TypeCode = "" };
         CalculatedAmount = t.CalculatedAmount;
         TypeCode = t.TypeCode;
         ExemptionReason = t.ExemptionReason;
@@ -164,12 +164,12 @@ public partial class XML
 
     public void AddSpecifiedAdvancePayment(string PaidAmount, string CalculatedTAXAmount, string ReceivedDate = "", string ReceivedDateFormat = "102", string TAXRatePercent = "", string TAXExemptionReason = "", string TAXTypeCode = "VAT", string TAXCategoryCode = "S", string InvoiceNumber = "", string TypeCode = "", string InvoiceDate = "", string InvoiceDateFormat = "")
     {
-        iXML.AdvancePayment p = new() { PaidAmount = PaidAmount, ReceivedDate = Date(ReceivedDate, ReceivedDateFormat), Invoice = new iXML.DeliveryNoteReferencedDocument { IssuerAssignedID = InvoiceNumber, TypeCode = TypeCode, IssueDateTime = Date(InvoiceDate, InvoiceDateFormat) } };
-        p.Taxes.Add(new iXML.Trade_Tax { CalculatedAmount = CalculatedTAXAmount, TypeCode = TAXTypeCode, ExemptionReason = TAXExemptionReason, CategoryCode = TAXCategoryCode, RateApplicablePercent = TAXRatePercent });
+        iXML.AdvancePayment p = new() { PaidAmount = PaidAmount, ReceivedDate = Date(ReceivedDate, ReceivedDateFormat), Invoice = new() { IssuerAssignedID = InvoiceNumber, TypeCode = TypeCode, IssueDateTime = Date(InvoiceDate, InvoiceDateFormat) } };
+        p.Taxes.Add(new() { CalculatedAmount = CalculatedTAXAmount, TypeCode = TAXTypeCode, ExemptionReason = TAXExemptionReason, CategoryCode = TAXCategoryCode, RateApplicablePercent = TAXRatePercent });
         Inv.AdvancePayments.Add(p);
     }
 
-    public void AddTradeTax(string CalculatedAmount, string CalculatedAmountCurrencyID, string BasisAmount, string BasisAmountCurrencyID, string TypeCode, string CategoryCode, string ApplicablePercent, string ExemptionReason = "", string TaxPointDate = "", string TaxPointDateFormat = "", string DueDateTypeCode = "", string ExemptionReasonCode = "") => Inv.Taxes.Add(new iXML.TradeTax { CalculatedAmount = CalculatedAmount, CalculatedAmountCurrencyID = CalculatedAmountCurrencyID, TypeCode = TypeCode, ExemptionReason = ExemptionReason, BasisAmount = BasisAmount, BasisAmountCurrencyID = BasisAmountCurrencyID, CategoryCode = CategoryCode, ExemptionReasonCode = ExemptionReasonCode, TaxPointDate = Date(TaxPointDate, TaxPointDateFormat), DueDateTypeCode = DueDateTypeCode, RateApplicablePercent = ApplicablePercent });
+    public void AddTradeTax(string CalculatedAmount, string CalculatedAmountCurrencyID, string BasisAmount, string BasisAmountCurrencyID, string TypeCode, string CategoryCode, string ApplicablePercent, string ExemptionReason = "", string TaxPointDate = "", string TaxPointDateFormat = "", string DueDateTypeCode = "", string ExemptionReasonCode = "") => Inv.Taxes.Add(new() { CalculatedAmount = CalculatedAmount, CalculatedAmountCurrencyID = CalculatedAmountCurrencyID, TypeCode = TypeCode, ExemptionReason = ExemptionReason, BasisAmount = BasisAmount, BasisAmountCurrencyID = BasisAmountCurrencyID, CategoryCode = CategoryCode, ExemptionReasonCode = ExemptionReasonCode, TaxPointDate = Date(TaxPointDate, TaxPointDateFormat), DueDateTypeCode = DueDateTypeCode, RateApplicablePercent = ApplicablePercent });
 
     public void GetTradeAllowanceCharge(int Item, ref bool ChargeIndicator, ref string CalculationPercent, ref string BasisAmount, ref string BasisQuantity, ref string BasisQuantityUnitCode, ref string ActualAmount, ref string Reason, ref string ReasonCode, [Optional, DefaultParameterValue("")] ref string SequenceNumeric, [Optional, DefaultParameterValue("")] ref string Currency, [Optional, DefaultParameterValue(0)] ref int TaxCount)
     {
@@ -190,7 +190,7 @@ public partial class XML
     public void GetTradeAllowanceChargeTax(int Item, int TaxItem, ref string TaxRate, ref string CategoryCode, ref string TypeCode, ref string TaxReason, ref string CalculatedAmount)
     {
         iXML.TradeAllowanceCharge a = Charge(Item);
-        iXML.Trade_Tax t = (a == null ? null : this.Item(a.Taxes, TaxItem, "tax of allowance or charge " + Item)) ?? new iXML.Trade_Tax { TypeCode = "" };
+        iXML.Trade_Tax t = (a == null ? null : this.Item(a.Taxes, TaxItem, "tax of allowance or charge " + Item)) ?? new() { TypeCode = "" };
         TaxRate = t.RateApplicablePercent;
         CategoryCode = t.CategoryCode;
         TypeCode = t.TypeCode;
@@ -230,11 +230,11 @@ public partial class XML
 
     public void AddPaymentMeansCard(iXML.Payment_Means Payment_Type, string Comment, string CardNumber, string CardholderName) => AddPaymentMeansCard(((int)Payment_Type).ToString(), Comment, CardNumber, CardholderName);
 
-    public void AddPaymentMeansCard(string Payment_Type, string Comment, string CardNumber, string CardholderName) => Inv.Payments.Add(new iXML.PaymentMeans { TypeCode = Payment_Type, Information = Comment, CardID = CardNumber, CardholderName = CardholderName });
+    public void AddPaymentMeansCard(string Payment_Type, string Comment, string CardNumber, string CardholderName) => Inv.Payments.Add(new() { TypeCode = Payment_Type, Information = Comment, CardID = CardNumber, CardholderName = CardholderName });
 
     public void Set_Actual_DeliveryDate(string DeliveryDate, string DeliveryDateFormat = "102") => Inv.DeliveryDate = Date(DeliveryDate, DeliveryDateFormat);
 
-    public void AddReceivableSpecifiedTradeAccountingAccount(string ID, string TypeCode = "") => Inv.ReceivableAccounts.Add(new iXML.TradeAccountingAccount { ID = ID, TypeCode = TypeCode });
+    public void AddReceivableSpecifiedTradeAccountingAccount(string ID, string TypeCode = "") => Inv.ReceivableAccounts.Add(new() { ID = ID, TypeCode = TypeCode });
 
     public void SetActualDeliveryDate(string OccurrenceDateTime, string Format = "102") => Set_Actual_DeliveryDate(OccurrenceDateTime, Format);
 
@@ -267,7 +267,7 @@ public partial class XML
     iXML.AdvancePayment Advance(int Index) => Item(Inv.AdvancePayments, Index, "advance payment");
 
     /// <summary>A date as set; a date without a format gets "102" (CCYYMMDD), the interface's default.</summary>
-    internal static iXML.DocumentDate Date(string value, string format) => new iXML.DocumentDate { DateTimeString = value ?? "", Format = string.IsNullOrEmpty(format) ? "102" : format };
+    internal static iXML.DocumentDate Date(string value, string format) => new() { DateTimeString = value ?? "", Format = string.IsNullOrEmpty(format) ? "102" : format };
 
     /// <summary>An amount as text: invariant culture, two decimals.</summary>
     internal static string Amount(double value) => value.ToString("0.00", CultureInfo.InvariantCulture);
@@ -360,7 +360,7 @@ public partial class XML
     iXML.FinancialAccount ReadAccount(XmlNode means, bool creditor)
     {
         string account = AccountElement(creditor, false) + "/ram:", bank = AccountElement(creditor, true) + "/ram:";
-        return new iXML.FinancialAccount { IBAN = Text(means, account + "IBANID"), AccountName = Text(means, account + "AccountName"), ProprietaryID = Text(means, account + "ProprietaryID"), BIC = Text(means, bank + "BICID"), GermanBankleitzahlID = Text(means, bank + "GermanBankleitzahlID"), BankName = Text(means, bank + "Name") };
+        return new() { IBAN = Text(means, account + "IBANID"), AccountName = Text(means, account + "AccountName"), ProprietaryID = Text(means, account + "ProprietaryID"), BIC = Text(means, bank + "BICID"), GermanBankleitzahlID = Text(means, bank + "GermanBankleitzahlID"), BankName = Text(means, bank + "Name") };
     }
 
     partial void ReadSettlement(XmlNode transaction, iXML.ZUGFeRD inv)
@@ -370,16 +370,16 @@ public partial class XML
         inv.CreditorReferenceID = Text(s, "ram:CreditorReferenceID");
         inv.CreditorReferenceAgencyID = Attr(s, "ram:CreditorReferenceID", "schemeAgencyID");
         foreach (XmlNode m in Nodes(s, "ram:SpecifiedTradeSettlementPaymentMeans"))
-            inv.Payments.Add(new iXML.PaymentMeans { TypeCode = Text(m, "ram:TypeCode"), Information = Text(m, "ram:Information"), CardID = Text(m, "ram:ApplicableTradeSettlementFinancialCard/ram:ID"), CardholderName = Text(m, "ram:ApplicableTradeSettlementFinancialCard/ram:CardholderName"), Debtor = ReadAccount(m, false), Creditor = ReadAccount(m, true) });
+            inv.Payments.Add(new() { TypeCode = Text(m, "ram:TypeCode"), Information = Text(m, "ram:Information"), CardID = Text(m, "ram:ApplicableTradeSettlementFinancialCard/ram:ID"), CardholderName = Text(m, "ram:ApplicableTradeSettlementFinancialCard/ram:CardholderName"), Debtor = ReadAccount(m, false), Creditor = ReadAccount(m, true) });
         foreach (XmlNode t in Nodes(s, "ram:ApplicableTradeTax")) inv.Taxes.Add(ReadTax<iXML.TradeTax>(t));
         inv.BillingPeriod = ReadPeriod(s, "ram:BillingSpecifiedPeriod");
         inv.CompleteDate = ReadDate(s, "ram:BillingSpecifiedPeriod/ram:CompleteDateTime");
         foreach (XmlNode a in Nodes(s, "ram:SpecifiedTradeAllowanceCharge")) inv.AllowanceCharges.Add(ReadAllowanceCharge<iXML.TradeAllowanceCharge>(a));
         foreach (XmlNode c in Nodes(s, "ram:SpecifiedLogisticsServiceCharge"))
-            inv.LogisticsCharges.Add(new iXML.LogisticsServiceCharge { Description = Text(c, "ram:Description"), AppliedAmount = Text(c, "ram:AppliedAmount"), AppliedAmountCurrencyID = Attr(c, "ram:AppliedAmount", "currencyID"), Tax = ReadTax<iXML.Trade_Tax>(c.SelectSingleNode("ram:AppliedTradeTax", ns)) });
+            inv.LogisticsCharges.Add(new() { Description = Text(c, "ram:Description"), AppliedAmount = Text(c, "ram:AppliedAmount"), AppliedAmountCurrencyID = Attr(c, "ram:AppliedAmount", "currencyID"), Tax = ReadTax<iXML.Trade_Tax>(c.SelectSingleNode("ram:AppliedTradeTax", ns)) });
         const string D = "ram:ApplicableTradePaymentDiscountTerms/ram:";
         foreach (XmlNode t in Nodes(s, "ram:SpecifiedTradePaymentTerms"))
-            inv.PaymentTerms.Add(new iXML.PaymentTerms { Description = Text(t, "ram:Description"), DueDate = ReadDate(t, "ram:DueDateDateTime"), DirectDebitMandateID = Text(t, "ram:DirectDebitMandateID"), BasisDateTime = ReadDate(t, D + "BasisDateTime"), Period = Text(t, D + "BasisPeriodMeasure"), PeriodUnit = Attr(t, D + "BasisPeriodMeasure", "unitCode"), BasisAmount = Text(t, D + "BasisAmount"), CalculationPercent = Text(t, D + "CalculationPercent"), ActualDiscountAmount = Text(t, D + "ActualDiscountAmount") });
+            inv.PaymentTerms.Add(new() { Description = Text(t, "ram:Description"), DueDate = ReadDate(t, "ram:DueDateDateTime"), DirectDebitMandateID = Text(t, "ram:DirectDebitMandateID"), BasisDateTime = ReadDate(t, D + "BasisDateTime"), Period = Text(t, D + "BasisPeriodMeasure"), PeriodUnit = Attr(t, D + "BasisPeriodMeasure", "unitCode"), BasisAmount = Text(t, D + "BasisAmount"), CalculationPercent = Text(t, D + "CalculationPercent"), ActualDiscountAmount = Text(t, D + "ActualDiscountAmount") });
         for (int i = 0; i < inv.Totals.Length; i++)
         {
             string total = "ram:SpecifiedTradeSettlementHeaderMonetarySummation/ram:" + (iXML.SummationType)i;
@@ -387,10 +387,10 @@ public partial class XML
             inv.TotalCurrencies[i] = Attr(s, total, "currencyID");
         }
         foreach (XmlNode a in Nodes(s, "ram:ReceivableSpecifiedTradeAccountingAccount"))
-            inv.ReceivableAccounts.Add(new iXML.TradeAccountingAccount { ID = Text(a, "ram:ID"), TypeCode = Text(a, "ram:TypeCode") });
+            inv.ReceivableAccounts.Add(new() { ID = Text(a, "ram:ID"), TypeCode = Text(a, "ram:TypeCode") });
         foreach (XmlNode e in Nodes(s, "ram:SpecifiedAdvancePayment"))
         {
-            iXML.AdvancePayment p = new() { PaidAmount = Text(e, "ram:PaidAmount"), ReceivedDate = ReadDate(e, "ram:FormattedReceivedDateTime"), Invoice = ReadDocument<iXML.DeliveryNoteReferencedDocument>(e, "ram:InvoiceSpecifiedReferencedDocument") ?? new iXML.DeliveryNoteReferencedDocument() };
+            iXML.AdvancePayment p = new() { PaidAmount = Text(e, "ram:PaidAmount"), ReceivedDate = ReadDate(e, "ram:FormattedReceivedDateTime"), Invoice = ReadDocument<iXML.DeliveryNoteReferencedDocument>(e, "ram:InvoiceSpecifiedReferencedDocument") ?? new() };
             foreach (XmlNode t in Nodes(e, "ram:IncludedTradeTax")) p.Taxes.Add(ReadTax<iXML.Trade_Tax>(t));
             inv.AdvancePayments.Add(p);
         }

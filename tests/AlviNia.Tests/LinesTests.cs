@@ -13,7 +13,7 @@ public class LinesTests
         return x;
     }
 
-    static XML SaveAndLoad(XML x, iXML.ZUGFeRDVersion standard)
+    internal static XML SaveAndLoad(XML x, iXML.ZUGFeRDVersion standard)
     {
         string path = Path.GetTempFileName();
         Assert.True(x.SaveXML(path, "", ref standard));

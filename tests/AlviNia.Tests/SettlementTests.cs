@@ -1,5 +1,4 @@
 using System.Globalization;
-using System.IO;
 using Xunit;
 
 namespace AlviNia.Tests;
@@ -29,11 +28,7 @@ public class SettlementTests
     {
         foreach (iXML.ZUGFeRDVersion v in new[] { iXML.ZUGFeRDVersion.xInvoice, iXML.ZUGFeRDVersion.Version2 })
         {
-            string path = Path.GetTempFileName();
-            iXML.ZUGFeRDVersion standard = v;
-            Assert.True(MakeInvoice().SaveXML(path, "", ref standard));
-            XML y = new();
-            Assert.True(y.FillZUGFeRD_Structure(path));
+            XML y = LinesTests.SaveAndLoad(MakeInvoice(), v);
             Assert.Equal(iXML.Payment_Means.SEPADirectDebit, y.get_InvoicePaymentMeansCode(1));
             Assert.Equal(58, y.get_InvoicePaymentMeansCodeINT(0));
             string a = "", b = "", c = "", d = "", e = "", f = "", g = "";
