@@ -228,12 +228,10 @@ public partial class XML
             signed.KeyInfo.AddClause(new KeyInfoX509Data(cert));
             signed.ComputeSignature();
             XMLData = (XmlElement)doc.DocumentElement.AppendChild(doc.ImportNode(signed.GetXml(), true));
-            using (var ms = new MemoryStream())
-            {
-                using (var writer = XmlWriter.Create(ms, new XmlWriterSettings { Encoding = new UTF8Encoding(false) }))
-                    doc.Save(writer);
-                return ms.ToArray();
-            }
+            var ms = new MemoryStream();
+            using (var writer = XmlWriter.Create(ms, new XmlWriterSettings { Encoding = new UTF8Encoding(false) }))
+                doc.Save(writer);
+            return ms.ToArray();
         }
         catch (Exception ex)
         {
@@ -275,7 +273,7 @@ public partial class XML
     public iXML.DocumentDate get_MakeDocumentDate(string DateStr)
     {
         string d = get_DateFormat(DateStr);
-        return d == "" ? null : new iXML.DocumentDate { DateTimeString = d, Format = "102" };
+        return d == "" ? null : Date(d, "102");
     }
 
     public string get_PaymentMeansCode(iXML.Payment_Means PaymentMeansType) => KnownCode(PaymentMeansType, (iXML.Payment_Means)0) ? ((int)PaymentMeansType).ToString() : "";
@@ -294,18 +292,13 @@ public partial class XML
 
     public byte[] GetStreamAsByteArray(ref Stream InputStream)
     {
-        // The whole stream, from its start when it can seek.
-        try
+        Stream input = InputStream;
+        return Attempt(null, () =>
         {
-            if (InputStream.CanSeek)
-                InputStream.Position = 0;
-            return PdfFile.Bytes(InputStream);
-        }
-        catch (Exception ex)
-        {
-            LastError = ex.Message;
-            return null;
-        }
+            if (input.CanSeek)
+                input.Position = 0;
+            return PdfFile.Bytes(input);
+        });
     }
 
     /// <summary>The folder for files the caller leaves unnamed; made when missing.</summary>

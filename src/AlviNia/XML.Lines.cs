@@ -367,7 +367,6 @@ public partial class XML
 
     public XmlElement get_SpecifiedSupplyChainTradeDelivery(XmlDocument xmlDoc, iXML.TradeItem TradeItem, [Optional, DefaultParameterValue(-1)] int ItemNo)
     {
-        // Without a TradeItem the invoice's line ItemNo is written.
         TradeItem ??= LineItem(ItemNo);
         XmlElement e = LinePart(xmlDoc, "ram:SpecifiedLineTradeDelivery", TradeItem);
         if (e == null) return null;
@@ -381,7 +380,6 @@ public partial class XML
 
     public XmlElement get_SpecifiedSupplyChainTradeAgreement(XmlDocument xmlDoc, iXML.TradeItem TradeItem, [Optional, DefaultParameterValue(-1L)] long ItemNo)
     {
-        // Without a TradeItem the invoice's line ItemNo is written.
         TradeItem ??= LineItem(ItemNo);
         XmlElement e = LinePart(xmlDoc, "ram:SpecifiedLineTradeAgreement", TradeItem);
         if (e == null) return null;

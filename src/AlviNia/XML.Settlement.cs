@@ -39,7 +39,6 @@ public partial class XML
         Total = t[6];
         Prepaid = t[7];
         DuePayable = t[8];
-        // The first currency given to a total, else the invoice's.
         Currency = Array.Find(inv.TotalCurrencies, c => !string.IsNullOrEmpty(c)) ?? inv.Currency;
     }
 
