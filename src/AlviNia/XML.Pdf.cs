@@ -212,11 +212,7 @@ internal static class PdfFile
         return v[0] == "" ? null : v;
     }
 
-    internal static string Xmp(PdfDocument doc)
-    {
-        byte[] x = doc.Internals.Catalog.Elements.GetDictionary("/Metadata")?.Stream?.UnfilteredValue;
-        return x == null ? null : Encoding.UTF8.GetString(x);
-    }
+    internal static string Xmp(PdfDocument doc) => doc.Internals.Catalog.Elements.GetDictionary("/Metadata")?.Stream?.UnfilteredValue is byte[] x ? Encoding.UTF8.GetString(x) : null;
 
     /// <summary>Name and file specification of the EmbeddedFiles name tree's files.</summary>
     static List<(string, PdfItem)> Files(PdfDocument doc)
@@ -303,14 +299,12 @@ internal static class PdfFile
     /// </summary>
     internal static byte[] Change(byte[] pdf, string password, bool pdfa, Func<PdfDocument, string[]> edit)
     {
-        using (var doc = PdfReader.Open(new MemoryStream(pdf), password, PdfDocumentOpenMode.Modify))
-        {
-            string xmp = Xmp(doc);
-            string[] fx = edit(doc) ?? (xmp == null ? null : FacturX(xmp));
-            pdfa |= xmp != null && Value(LoadXml(xmp), "part") != "";
-            if (pdfa) MakePdfA(doc);
-            return Save(doc, fx, pdfa);
-        }
+        using var doc = PdfReader.Open(new MemoryStream(pdf), password, PdfDocumentOpenMode.Modify);
+        string xmp = Xmp(doc);
+        string[] fx = edit(doc) ?? (xmp == null ? null : FacturX(xmp));
+        pdfa |= xmp != null && Value(LoadXml(xmp), "part") != "";
+        if (pdfa) MakePdfA(doc);
+        return Save(doc, fx, pdfa);
     }
 
     static string Iso(DateTime t) => t.ToString("yyyy-MM-dd'T'HH:mm:sszzz", CultureInfo.InvariantCulture);
