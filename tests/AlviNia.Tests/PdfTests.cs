@@ -7,12 +7,12 @@ namespace AlviNia.Tests;
 
 public class PdfTests
 {
-    readonly string dir = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "PdfTests" + Guid.NewGuid())).FullName;
+    readonly string dir = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "PdfTests" + Guid.NewGuid())).FullName + "/";
     readonly XML x = new();
 
     string Write(string name, string text)
     {
-        string path = Path.Combine(dir, name);
+        string path = dir + name;
         File.WriteAllText(path, text);
         return path;
     }
@@ -21,7 +21,7 @@ public class PdfTests
     {
         var doc = new PdfDocument();
         doc.AddPage();
-        string path = Path.Combine(dir, "in.pdf");
+        string path = dir + "in.pdf";
         doc.Save(path);
         return path;
     }
@@ -35,7 +35,7 @@ public class PdfTests
     [Fact]
     public void MergedInvoiceComesBackUnchangedWithItsPdfAMetadata()
     {
-        string xml = Invoice("urn:cen.eu:en16931:2017#compliant#urn:factur-x.eu:1p0:basic"), output = Path.Combine(dir, "out.pdf");
+        string xml = Invoice("urn:cen.eu:en16931:2017#compliant#urn:factur-x.eu:1p0:basic"), output = dir + "out.pdf";
         Assert.True(x.MergeXMLIntoPDF(xml, Pdf(), output, false, "", "", "Author", "Title"), x.LastError);
         int length = 0;
         Assert.Equal(File.ReadAllBytes(xml), x.GetZUGFeRD_XMLfromPDF(output, "", ref length));
@@ -49,14 +49,14 @@ public class PdfTests
     [Fact]
     public void AddedAttachmentsAreCountedAndSavedBackByteForByte()
     {
-        string a = Write("a.txt", "first"), b = Write("b.csv", "1;2"), output = Path.Combine(dir, "att.pdf");
+        string a = Write("a.txt", "first"), b = Write("b.csv", "1;2"), output = dir + "att.pdf";
         Assert.True(x.AddAttachments2PDF(Pdf(), new[] { a, b }, output, false, ""), x.LastError);
         Assert.Equal(2, x.get_AttachmentCount(output));
         for (int i = 0; i < 2; i++)
         {
-            string name = x.get_AttachmentName(i), back = Path.Combine(dir, "back");
+            string name = x.get_AttachmentName(i), back = dir + "back";
             Assert.True(x.SaveAttachment(Directory.CreateDirectory(back).FullName, i), x.LastError);
-            Assert.Equal(File.ReadAllBytes(Path.Combine(dir, name)), File.ReadAllBytes(Path.Combine(back, name)));
+            Assert.Equal(File.ReadAllBytes(dir + name), File.ReadAllBytes(Path.Combine(back, name)));
         }
         Assert.Equal("text/csv", x.get_PDFAttachments(output)[1].MimeType);
     }
@@ -64,7 +64,7 @@ public class PdfTests
     [Fact]
     public void XRechnungIsEmbeddedAsXrechnungXml()
     {
-        string output = Path.Combine(dir, "xr.pdf");
+        string output = dir + "xr.pdf";
         Assert.True(x.MergeXMLIntoPDF(Invoice("urn:cen.eu:en16931:2017#compliant#urn:xeinkauf.de:kosit:xrechnung_3.0"), Pdf(), output));
         iXML.PDFAttachment invoice = x.get_PDFAttachments(output)[0];
         Assert.Equal(new[] { "xrechnung.xml", "text/xml", "Alternative" }, new[] { invoice.FileName, invoice.MimeType, invoice.AFRelationship });
@@ -87,7 +87,7 @@ public class PdfTests
         Assert.Null(x.GetZUGFeRD_XMLfromPDF(Pdf(), "", ref length));
         Assert.Equal(0, length);
         Assert.Contains("no ZUGFeRD", x.LastError);
-        Assert.False(x.ExportZUGFeRDXML2Disk(Write("no.pdf", "no pdf"), Path.Combine(dir, "x.xml")));
-        Assert.False(File.Exists(Path.Combine(dir, "x.xml")));
+        Assert.False(x.ExportZUGFeRDXML2Disk(Write("no.pdf", "no pdf"), dir + "x.xml"));
+        Assert.False(File.Exists(dir + "x.xml"));
     }
 }
