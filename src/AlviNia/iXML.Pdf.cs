@@ -1,16 +1,15 @@
-namespace AlviNia
+namespace AlviNia;
+
+public partial interface iXML
 {
-    public partial interface iXML
+    /// <summary>A file embedded in a PDF (get_PDFAttachments, LoadPDF2Mem).</summary>
+    public partial class PDFAttachment
     {
-        /// <summary>A file embedded in a PDF (get_PDFAttachments, LoadPDF2Mem).</summary>
-        public partial class PDFAttachment
-        {
-            public string FileName = "";
-            public string Description = "";
-            public string MimeType = "";
-            /// <summary>Alternative, Source, Data, Supplement or Unspecified.</summary>
-            public string AFRelationship = "";
-            public byte[] Data;
-        }
+        public string FileName = "";
+        public string Description = "";
+        public string MimeType = "";
+        /// <summary>Alternative, Source, Data, Supplement or Unspecified.</summary>
+        public string AFRelationship = "";
+        public byte[] Data;
     }
 }

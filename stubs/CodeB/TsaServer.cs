@@ -13,50 +13,49 @@ using Org.BouncyCastle.Tsp;
 using Org.BouncyCastle.Utilities.Collections;
 using Org.BouncyCastle.X509;
 
-namespace CodeB
+namespace CodeB;
+
+public static class TsaServer
 {
-    public static class TsaServer
+    public static void Start(int port)
     {
-        public static void Start(int port)
+        var keys = new RsaKeyPairGenerator();
+        keys.Init(new KeyGenerationParameters(new SecureRandom(), 2048));
+        AsymmetricCipherKeyPair pair = keys.GenerateKeyPair();
+        var cg = new X509V3CertificateGenerator();
+        cg.SetSerialNumber(BigInteger.One);
+        cg.SetIssuerDN(new X509Name("CN=CodeB Test TSA"));
+        cg.SetSubjectDN(new X509Name("CN=CodeB Test TSA"));
+        cg.SetNotBefore(DateTime.UtcNow.AddDays(-1));
+        cg.SetNotAfter(DateTime.UtcNow.AddYears(1));
+        cg.SetPublicKey(pair.Public);
+        cg.AddExtension(X509Extensions.ExtendedKeyUsage, true, new ExtendedKeyUsage(KeyPurposeID.id_kp_timeStamping));
+        X509Certificate cert = cg.Generate(new Asn1SignatureFactory("SHA256WITHRSA", pair.Private));
+        var tokens = new TimeStampTokenGenerator(pair.Private, cert, TspAlgorithms.Sha256, "1.3.6.1.4.1.99999.1");
+        tokens.SetCertificates(CollectionUtilities.CreateStore(new[] { cert }));
+        var responses = new TimeStampResponseGenerator(tokens, TspAlgorithms.Allowed);
+        var listener = new HttpListener();
+        listener.Prefixes.Add("http://127.0.0.1:" + port + "/");
+        listener.Start();
+        long serial = 0;
+        new Thread(() =>
         {
-            var keys = new RsaKeyPairGenerator();
-            keys.Init(new KeyGenerationParameters(new SecureRandom(), 2048));
-            AsymmetricCipherKeyPair pair = keys.GenerateKeyPair();
-            var cg = new X509V3CertificateGenerator();
-            cg.SetSerialNumber(BigInteger.One);
-            cg.SetIssuerDN(new X509Name("CN=CodeB Test TSA"));
-            cg.SetSubjectDN(new X509Name("CN=CodeB Test TSA"));
-            cg.SetNotBefore(DateTime.UtcNow.AddDays(-1));
-            cg.SetNotAfter(DateTime.UtcNow.AddYears(1));
-            cg.SetPublicKey(pair.Public);
-            cg.AddExtension(X509Extensions.ExtendedKeyUsage, true, new ExtendedKeyUsage(KeyPurposeID.id_kp_timeStamping));
-            X509Certificate cert = cg.Generate(new Asn1SignatureFactory("SHA256WITHRSA", pair.Private));
-            var tokens = new TimeStampTokenGenerator(pair.Private, cert, TspAlgorithms.Sha256, "1.3.6.1.4.1.99999.1");
-            tokens.SetCertificates(CollectionUtilities.CreateStore(new[] { cert }));
-            var responses = new TimeStampResponseGenerator(tokens, TspAlgorithms.Allowed);
-            var listener = new HttpListener();
-            listener.Prefixes.Add("http://127.0.0.1:" + port + "/");
-            listener.Start();
-            long serial = 0;
-            new Thread(() =>
+            while (true)
             {
-                while (true)
+                HttpListenerContext ctx = listener.GetContext();
+                try
                 {
-                    HttpListenerContext ctx = listener.GetContext();
-                    try
-                    {
-                        byte[] reply = responses.Generate(new TimeStampRequest(ctx.Request.InputStream), BigInteger.ValueOf(++serial), DateTime.UtcNow).GetEncoded();
-                        ctx.Response.ContentType = "application/timestamp-reply";
-                        ctx.Response.OutputStream.Write(reply, 0, reply.Length);
-                    }
-                    catch (Exception)
-                    {
-                        ctx.Response.StatusCode = 400;
-                    }
-                    ctx.Response.Close();
+                    byte[] reply = responses.Generate(new TimeStampRequest(ctx.Request.InputStream), BigInteger.ValueOf(++serial), DateTime.UtcNow).GetEncoded();
+                    ctx.Response.ContentType = "application/timestamp-reply";
+                    ctx.Response.OutputStream.Write(reply, 0, reply.Length);
                 }
-            }) { IsBackground = true }.Start();
-            Console.WriteLine("TSA on http://127.0.0.1:" + port + "/");
-        }
+                catch (Exception)
+                {
+                    ctx.Response.StatusCode = 400;
+                }
+                ctx.Response.Close();
+            }
+        }) { IsBackground = true }.Start();
+        Console.WriteLine("TSA on http://127.0.0.1:" + port + "/");
     }
 }

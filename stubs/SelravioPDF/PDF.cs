@@ -3,17 +3,16 @@
 using System;
 using System.Security.Cryptography.X509Certificates;
 
-namespace SelravioPDF.NET
+namespace SelravioPDF.NET;
+
+public partial class PDF
 {
-    public partial class PDF
+    /// <summary>A file embedded in a PDF.</summary>
+    public class File_Attachment
     {
-        /// <summary>A file embedded in a PDF.</summary>
-        public class File_Attachment
-        {
-            public string FileName = "";
-            public string Description = "";
-            public string MimeType = "";
-            public byte[] FileData;
-        }
+        public string FileName = "";
+        public string Description = "";
+        public string MimeType = "";
+        public byte[] FileData;
     }
 }

@@ -1,15 +1,14 @@
 using Microsoft.VisualBasic;
 using Xunit;
 
-namespace AlviNia.Tests
+namespace AlviNia.Tests;
+
+public class XMLObjectTests
 {
-    public class XMLObjectTests
+    [Fact]
+    public void LateBoundCallerGetsTheClassByItsName()
     {
-        [Fact]
-        public void LateBoundCallerGetsTheClassByItsName()
-        {
-            object o = Interaction.CreateObject("AlviNia.XML");
-            Assert.IsType<XML>(o);
-        }
+        object o = Interaction.CreateObject("AlviNia.XML");
+        Assert.IsType<XML>(o);
     }
 }
