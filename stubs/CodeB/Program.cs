@@ -4,6 +4,13 @@
 //   CodeB.exe serve <port> <user> <password> [tsa-url]   the remote signing service
 using System;
 using System.Threading;
+using Org.BouncyCastle.Asn1.X509;
+using Org.BouncyCastle.Crypto;
+using Org.BouncyCastle.Crypto.Generators;
+using Org.BouncyCastle.Crypto.Operators;
+using Org.BouncyCastle.Math;
+using Org.BouncyCastle.Security;
+using Org.BouncyCastle.X509;
 
 namespace CodeB;
 
@@ -22,5 +29,23 @@ public static class Program
         }
         Thread.Sleep(Timeout.Infinite);
         return 0;
+    }
+
+    /// <summary>A self-signed RSA test certificate made at start, with its key; the usage, when given, is marked critical.</summary>
+    internal static X509Certificate TestCertificate(string name, out AsymmetricKeyParameter key, ExtendedKeyUsage usage = null)
+    {
+        var keys = new RsaKeyPairGenerator();
+        keys.Init(new KeyGenerationParameters(new SecureRandom(), 2048));
+        AsymmetricCipherKeyPair pair = keys.GenerateKeyPair();
+        var gen = new X509V3CertificateGenerator();
+        gen.SetSerialNumber(BigInteger.ValueOf(DateTime.UtcNow.Ticks));
+        gen.SetIssuerDN(new X509Name("CN=" + name));
+        gen.SetSubjectDN(new X509Name("CN=" + name));
+        gen.SetNotBefore(DateTime.UtcNow.AddDays(-1));
+        gen.SetNotAfter(DateTime.UtcNow.AddYears(1));
+        gen.SetPublicKey(pair.Public);
+        if (usage != null) gen.AddExtension(X509Extensions.ExtendedKeyUsage, true, usage);
+        key = pair.Private;
+        return gen.Generate(new Asn1SignatureFactory("SHA256WithRSA", key));
     }
 }

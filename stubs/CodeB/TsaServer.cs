@@ -5,10 +5,7 @@ using System.Net;
 using System.Threading;
 using Org.BouncyCastle.Asn1.X509;
 using Org.BouncyCastle.Crypto;
-using Org.BouncyCastle.Crypto.Generators;
-using Org.BouncyCastle.Crypto.Operators;
 using Org.BouncyCastle.Math;
-using Org.BouncyCastle.Security;
 using Org.BouncyCastle.Tsp;
 using Org.BouncyCastle.Utilities.Collections;
 using Org.BouncyCastle.X509;
@@ -19,19 +16,8 @@ public static class TsaServer
 {
     public static void Start(int port)
     {
-        var keys = new RsaKeyPairGenerator();
-        keys.Init(new KeyGenerationParameters(new SecureRandom(), 2048));
-        AsymmetricCipherKeyPair pair = keys.GenerateKeyPair();
-        var cg = new X509V3CertificateGenerator();
-        cg.SetSerialNumber(BigInteger.One);
-        cg.SetIssuerDN(new X509Name("CN=CodeB Test TSA"));
-        cg.SetSubjectDN(new X509Name("CN=CodeB Test TSA"));
-        cg.SetNotBefore(DateTime.UtcNow.AddDays(-1));
-        cg.SetNotAfter(DateTime.UtcNow.AddYears(1));
-        cg.SetPublicKey(pair.Public);
-        cg.AddExtension(X509Extensions.ExtendedKeyUsage, true, new ExtendedKeyUsage(KeyPurposeID.id_kp_timeStamping));
-        X509Certificate cert = cg.Generate(new Asn1SignatureFactory("SHA256WITHRSA", pair.Private));
-        var tokens = new TimeStampTokenGenerator(pair.Private, cert, TspAlgorithms.Sha256, "1.3.6.1.4.1.99999.1");
+        X509Certificate cert = Program.TestCertificate("CodeB Test TSA", out AsymmetricKeyParameter key, new ExtendedKeyUsage(KeyPurposeID.id_kp_timeStamping));
+        var tokens = new TimeStampTokenGenerator(key, cert, TspAlgorithms.Sha256, "1.3.6.1.4.1.99999.1");
         tokens.SetCertificates(CollectionUtilities.CreateStore(new[] { cert }));
         var responses = new TimeStampResponseGenerator(tokens, TspAlgorithms.Allowed);
         var listener = new HttpListener();

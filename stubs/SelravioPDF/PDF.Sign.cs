@@ -1,6 +1,7 @@
 // Stand-in for the maker's PDF library SelravioPDF.NET: the static signing call. PDFsharp writes
 // the signature field, BouncyCastle the CMS signature and its RFC 3161 time stamp.
 using System;
+using System.Collections.Generic;
 using System.IO;
 using System.Linq;
 using System.Net;
@@ -9,16 +10,25 @@ using System.Security.Cryptography.X509Certificates;
 using System.Threading.Tasks;
 using Org.BouncyCastle.Asn1;
 using Org.BouncyCastle.Asn1.Cms;
+using Org.BouncyCastle.Asn1.Ess;
 using Org.BouncyCastle.Asn1.Pkcs;
+using Org.BouncyCastle.Asn1.X509;
 using Org.BouncyCastle.Cms;
+using Org.BouncyCastle.Crypto;
+using Org.BouncyCastle.Crypto.Operators;
 using Org.BouncyCastle.Security;
 using Org.BouncyCastle.Tsp;
-using Org.BouncyCastle.Utilities.Collections;
+using Org.BouncyCastle.X509;
 using PdfSharp.Drawing;
 using PdfSharp.Pdf;
 using PdfSharp.Pdf.Annotations;
 using PdfSharp.Pdf.IO;
 using PdfSharp.Pdf.Signatures;
+using Attribute = Org.BouncyCastle.Asn1.Cms.Attribute;
+using AttributeTable = Org.BouncyCastle.Asn1.Cms.AttributeTable;
+using X509Certificate = Org.BouncyCastle.X509.X509Certificate;
+
+[assembly: System.Runtime.CompilerServices.InternalsVisibleTo("CodeB")]
 
 namespace SelravioPDF.NET;
 
@@ -50,7 +60,7 @@ public partial class PDF
             }
             // PDFsharp counts from the bottom; an empty rectangle is an invisible signature.
             bool visible = SignatureWidth > 0 && SignatureHeight > 0;
-            var signer = new Signer { Doc = doc, Cert = Usedx509, Image = SignatureImagePath, Contact = SignContact, CAdES = DoCAdES, Tsa = TSAURL, Size = signatureLength,
+            var signer = new Signer { Doc = doc, Cert = DotNetUtilities.FromX509Certificate(Usedx509), Key = DotNetUtilities.GetKeyPair(Usedx509.PrivateKey).Private, Image = SignatureImagePath, Contact = SignContact, CAdES = DoCAdES, Tsa = TSAURL, Size = signatureLength,
                 Digest = new[] { "SHA-1", "SHA-256", "SHA-384", "SHA-512" }[SignatureHashtype >= 1 && SignatureHashtype <= 4 ? SignatureHashtype - 1 : 1] };
             DigitalSignatureHandler.ForDocument(doc, signer, new DigitalSignatureOptions
             {
@@ -82,16 +92,21 @@ public partial class PDF
         return found ?? withKey.FirstOrDefault(c => c.NotBefore <= DateTime.Now && DateTime.Now <= c.NotAfter) ?? throw new CryptographicException("No valid certificate with a private key.");
     }
 
-    /// <summary>The CMS signature and the signature's image for PDFsharp.</summary>
-    class Signer : IDigitalSigner, IAnnotationAppearanceHandler
+    /// <summary>
+    /// The CMS signature and the signature's image for PDFsharp; CAdES with signing-certificate-v2
+    /// and no signing time; with a TSA URL an RFC 3161 signature time stamp. The CodeB stand-in
+    /// seals with it too.
+    /// </summary>
+    internal class Signer : IDigitalSigner, IAnnotationAppearanceHandler
     {
         internal PdfDocument Doc;
-        internal X509Certificate2 Cert;
-        internal string Digest, Tsa, Image, Contact;
+        internal X509Certificate Cert;
+        internal AsymmetricKeyParameter Key;
+        internal string Digest = "SHA-256", Tsa = "", Image = "", Contact = "";
         internal bool CAdES;
         internal int Size;
 
-        public string CertificateName { get { Complete(); return Cert.GetNameInfo(X509NameType.SimpleName, false); } }
+        public string CertificateName { get { Complete(); return Cert.SubjectDN.GetValueList(X509Name.CN).FirstOrDefault(); } }
 
         public Task<int> GetSignatureSizeAsync() => Task.FromResult(Size);
 
@@ -106,20 +121,30 @@ public partial class PDF
         void Complete()
         {
             var sig = Doc.Internals.GetAllObjects().OfType<PdfSignature2>().Last();
-            sig.Elements["/ContactInfo"] = new PdfString(Contact);
+            if (Contact != "") sig.Elements["/ContactInfo"] = new PdfString(Contact);
             if (CAdES) sig.Elements["/SubFilter"] = new PdfName("/ETSI.CAdES.detached");
         }
 
         public Task<byte[]> GetSignatureAsync(Stream stream)
         {
-            var cert = DotNetUtilities.FromX509Certificate(Cert);
-            var gen = new CmsSignedDataGenerator();
-            gen.AddSigner(DotNetUtilities.GetKeyPair(Cert.PrivateKey).Private, cert, DigestUtilities.GetObjectIdentifier(Digest).Id);
-            gen.AddCertificates(CollectionUtilities.CreateStore(new[] { cert }));
+            // Under Mono the stream of the signed ranges can't seek and starts at its end.
             stream.Position = 0;
-            CmsSignedData data = gen.Generate(new CmsProcessableInputStream(stream), false);
-            if (Tsa == "") return Task.FromResult(data.GetEncoded());
-            SignerInformation si = data.GetSignerInfos().GetSigners().First();
+            byte[] data = new BinaryReader(stream).ReadBytes((int)stream.Length);
+            var builder = new SignerInfoGeneratorBuilder();
+            if (CAdES)
+                builder.WithSignedAttributeGenerator(new PadesAttributes(new AttributeTable(new Asn1EncodableVector(new Attribute(PkcsObjectIdentifiers.IdAASigningCertificateV2,
+                    new DerSet(new SigningCertificateV2(new EssCertIDv2(DigestUtilities.CalculateDigest("SHA-256", Cert.GetEncoded())))))))));
+            var gen = new CmsSignedDataGenerator();
+            gen.AddSignerInfoGenerator(builder.Build(new Asn1SignatureFactory(Digest.Replace("-", "") + "WithRSA", Key), Cert));
+            gen.AddCertificate(Cert);
+            CmsSignedData signed = gen.Generate(new CmsProcessableByteArray(data), false);
+            return Task.FromResult((Tsa == "" ? signed : TimeStamp(signed)).GetEncoded("DER"));
+        }
+
+        /// <summary>Asks the time-stamp authority to stamp the signature value.</summary>
+        CmsSignedData TimeStamp(CmsSignedData signed)
+        {
+            SignerInformation si = signed.GetSignerInfos().GetSigners().First();
             var request = new TimeStampRequestGenerator();
             request.SetCertReq(true);
             TimeStampRequest tsq = request.Generate(TspAlgorithms.Sha256, DigestUtilities.CalculateDigest("SHA-256", si.GetSignature()));
@@ -127,9 +152,20 @@ public partial class PDF
             web.Headers[HttpRequestHeader.ContentType] = "application/timestamp-query";
             var tsr = new TimeStampResponse(web.UploadData(Tsa, tsq.GetEncoded()));
             tsr.Validate(tsq);
-            var token = (tsr.TimeStampToken ?? throw new CryptographicException("The time-stamp authority refused: " + tsr.GetStatusString())).GetEncoded();
-            si = SignerInformation.ReplaceUnsignedAttributes(si, new AttributeTable(new Asn1EncodableVector()).Add(PkcsObjectIdentifiers.IdAASignatureTimeStampToken, Asn1Object.FromByteArray(token)));
-            return Task.FromResult(CmsSignedData.ReplaceSigners(data, new SignerInformationStore(si)).GetEncoded());
+            TimeStampToken token = tsr.TimeStampToken ?? throw new CryptographicException("The time-stamp authority refused: " + tsr.GetStatusString());
+            si = SignerInformation.ReplaceUnsignedAttributes(si, new AttributeTable(new Asn1EncodableVector(new Attribute(PkcsObjectIdentifiers.IdAASignatureTimeStampToken, new DerSet(token.ToCmsSignedData().ContentInfo)))));
+            return CmsSignedData.ReplaceSigners(signed, new SignerInformationStore(si));
+        }
+    }
+
+    /// <summary>The standard signed attributes without the signing time, which PAdES leaves out.</summary>
+    class PadesAttributes(AttributeTable attrs) : DefaultSignedAttributeTableGenerator(attrs)
+    {
+        protected override IDictionary<DerObjectIdentifier, object> CreateStandardAttributeTable(IDictionary<CmsAttributeTableParameter, object> parameters)
+        {
+            var table = base.CreateStandardAttributeTable(parameters);
+            table.Remove(CmsAttributes.SigningTime);
+            return table;
         }
     }
 }
