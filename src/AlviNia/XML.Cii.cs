@@ -277,6 +277,7 @@ public partial class XML
         iXML.TradeParty p = new iXML.TradeParty();
         XmlNode e = node?.SelectSingleNode(path, ns);
         if (e == null) return p;
+        const string C = "ram:DefinedTradeContact/", A = "ram:PostalTradeAddress/";
         p.ID = Text(e, "ram:ID");
         foreach (XmlElement g in Nodes(e, "ram:GlobalID"))
         {
@@ -287,18 +288,18 @@ public partial class XML
         p.RoleCode = Text(e, "ram:RoleCode");
         p.LegalID = Text(e, "ram:SpecifiedLegalOrganization/ram:ID");
         p.LegalIDScheme = Attr(e, "ram:SpecifiedLegalOrganization/ram:ID", "schemeID");
-        p.PersonName = Text(e, "ram:DefinedTradeContact/ram:PersonName");
-        p.DepartmentName = Text(e, "ram:DefinedTradeContact/ram:DepartmentName");
-        p.Phone = Text(e, "ram:DefinedTradeContact/ram:TelephoneUniversalCommunication/ram:CompleteNumber");
-        p.Fax = Text(e, "ram:DefinedTradeContact/ram:FaxUniversalCommunication/ram:CompleteNumber");
-        p.Email = Text(e, "ram:DefinedTradeContact/ram:EmailURIUniversalCommunication/ram:URIID");
-        p.PostCode = Text(e, "ram:PostalTradeAddress/ram:PostcodeCode");
-        p.Street1 = Text(e, "ram:PostalTradeAddress/ram:LineOne");
-        p.Street2 = Text(e, "ram:PostalTradeAddress/ram:LineTwo");
-        p.Street3 = Text(e, "ram:PostalTradeAddress/ram:LineThree");
-        p.City = Text(e, "ram:PostalTradeAddress/ram:CityName");
-        p.Country = Text(e, "ram:PostalTradeAddress/ram:CountryID");
-        p.CountrySubDivision = Text(e, "ram:PostalTradeAddress/ram:CountrySubDivisionName");
+        p.PersonName = Text(e, C + "ram:PersonName");
+        p.DepartmentName = Text(e, C + "ram:DepartmentName");
+        p.Phone = Text(e, C + "ram:TelephoneUniversalCommunication/ram:CompleteNumber");
+        p.Fax = Text(e, C + "ram:FaxUniversalCommunication/ram:CompleteNumber");
+        p.Email = Text(e, C + "ram:EmailURIUniversalCommunication/ram:URIID");
+        p.PostCode = Text(e, A + "ram:PostcodeCode");
+        p.Street1 = Text(e, A + "ram:LineOne");
+        p.Street2 = Text(e, A + "ram:LineTwo");
+        p.Street3 = Text(e, A + "ram:LineThree");
+        p.City = Text(e, A + "ram:CityName");
+        p.Country = Text(e, A + "ram:CountryID");
+        p.CountrySubDivision = Text(e, A + "ram:CountrySubDivisionName");
         p.URI = Text(e, "ram:URIUniversalCommunication/ram:URIID");
         p.URIScheme = Attr(e, "ram:URIUniversalCommunication/ram:URIID", "schemeID");
         foreach (XmlNode t in Nodes(e, "ram:SpecifiedTaxRegistration/ram:ID"))

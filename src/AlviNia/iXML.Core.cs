@@ -11,58 +11,40 @@ public partial interface iXML
 {
     public partial class ZUGFeRD
     {
-        public string InvoiceID = "";
-        public string InvoiceName = "";
+        public string InvoiceID = "", InvoiceName = "";
         /// <summary>UNTDID 1001 document type: 380 commercial invoice.</summary>
         public string TypeCode = "380";
-        public DocumentDate InvoiceDate = new DocumentDate();
-        public string LanguageID = "";
-        public string Currency = "";
-        public List<DocumentNote> Notes = new List<DocumentNote>();
-        public TradeParty Seller = new TradeParty();
-        public TradeParty Buyer = new TradeParty();
-        public TradeParty Invoicee = new TradeParty();
-        public TradeParty ShipTo = new TradeParty();
-        public TradeParty ShipFrom = new TradeParty();
-        public TradeParty Payee = new TradeParty();
+        public DocumentDate InvoiceDate = new();
+        public string LanguageID = "", Currency = "";
+        public List<DocumentNote> Notes = new();
+        public TradeParty Seller = new();
+        public TradeParty Buyer = new();
+        public TradeParty Invoicee = new();
+        public TradeParty ShipTo = new();
+        public TradeParty ShipFrom = new();
+        public TradeParty Payee = new();
     }
 
     /// <summary>A party of the invoice: seller, buyer, invoicee, ship-to, ship-from or payee.</summary>
     public partial class TradeParty
     {
-        /// <summary>The party's ID: customer number or location ID.</summary>
-        public string ID = "";
-        public string GlobalID = "";
-        public string GlobalIDScheme = "";
-        /// <summary>Written as the buyer reference for the buyer, as a global ID with scheme 0204 for the others.</summary>
+        /// <summary>The party's ID (customer number or location ID), and its global ID with scheme.</summary>
+        public string ID = "", GlobalID = "", GlobalIDScheme = "";
+        /// <summary>Written as the buyer reference for the buyer in XRechnung, else as a global ID with scheme 0204.</summary>
         public string LeitwegID = "";
-        public string Name = "";
-        public string RoleCode = "";
-        public string LegalID = "";
-        public string LegalIDScheme = "";
-        public string PersonName = "";
-        public string DepartmentName = "";
-        public string Phone = "";
-        public string Fax = "";
-        public string Email = "";
-        public string PostCode = "";
-        public string Street1 = "";
-        public string Street2 = "";
-        public string Street3 = "";
-        public string City = "";
-        public string Country = "";
-        public string CountrySubDivision = "";
+        public string Name = "", RoleCode = "", LegalID = "", LegalIDScheme = "";
+        public string PersonName = "", DepartmentName = "", Phone = "", Fax = "", Email = "";
+        public string PostCode = "", Street1 = "", Street2 = "", Street3 = "", City = "";
+        public string Country = "", CountrySubDivision = "";
         /// <summary>The electronic address and its EAS scheme.</summary>
-        public string URI = "";
-        public string URIScheme = "";
-        public List<TaxRegistration> TaxRegistrations = new List<TaxRegistration>();
+        public string URI = "", URIScheme = "";
+        public List<TaxRegistration> TaxRegistrations = new();
     }
 
     /// <summary>A tax registration; Scheme VA is the VAT ID, FC the tax number.</summary>
     public class TaxRegistration
     {
-        public string ID = "";
-        public string Scheme = "";
+        public string ID = "", Scheme = "";
     }
 
     public partial class DocumentDate
@@ -74,9 +56,7 @@ public partial interface iXML
 
     public partial class DocumentNote
     {
-        public string Content = "";
-        public string SubjectCode = "";
-        public string ContentCode = "";
+        public string Content = "", SubjectCode = "", ContentCode = "";
     }
 
     public partial class TradeItemNote : DocumentNote { }
@@ -84,37 +64,25 @@ public partial interface iXML
     /// <summary>A document the invoice or a line refers to (order, contract, delivery note ...).</summary>
     public partial class DeliveryNoteReferencedDocument
     {
-        public string IssuerAssignedID = "";
-        public string LineID = "";
-        public string TypeCode = "";
-        public string ReferenceTypeCode = "";
-        public DocumentDate IssueDateTime = new DocumentDate();
+        public string IssuerAssignedID = "", LineID = "", TypeCode = "", ReferenceTypeCode = "";
+        public DocumentDate IssueDateTime = new();
     }
 
     /// <summary>A referenced document that may carry a URI, a name and a file.</summary>
     public partial class Attachment : DeliveryNoteReferencedDocument
     {
-        public string URIID = "";
-        public string Name = "";
-        public string MimeType = "";
-        public string FileName = "";
+        public string URIID = "", Name = "", MimeType = "", FileName = "";
         public byte[] Data;
     }
 
     /// <summary>A tax of a line (ApplicableTradeTax).</summary>
     public partial class Trade_Tax
     {
-        public string CalculatedAmount = "";
-        public string CalculatedAmountCurrencyID = "";
-        public string TypeCode = "VAT";
-        public string ExemptionReason = "";
-        public string BasisAmount = "";
-        public string BasisAmountCurrencyID = "";
-        public string CategoryCode = "";
-        public string ExemptionReasonCode = "";
-        public DocumentDate TaxPointDate = new DocumentDate();
-        public string DueDateTypeCode = "";
-        public string RateApplicablePercent = "";
+        public string CalculatedAmount = "", CalculatedAmountCurrencyID = "", TypeCode = "VAT";
+        public string ExemptionReason = "", BasisAmount = "", BasisAmountCurrencyID = "";
+        public string CategoryCode = "", ExemptionReasonCode = "";
+        public DocumentDate TaxPointDate = new();
+        public string DueDateTypeCode = "", RateApplicablePercent = "";
     }
 
     /// <summary>A tax of the document: the same data as a line's tax.</summary>
@@ -124,26 +92,20 @@ public partial interface iXML
     public partial class AppliedTradeAllowanceCharge
     {
         public bool ChargeIndicator;
-        public string SequenceNumeric = "";
-        public string CalculationPercent = "";
-        public string BasisAmount = "";
-        public string BasisQuantity = "";
-        public string BasisQuantityUnitCode = "";
-        public string ActualAmount = "";
-        public string Currency = "";
-        public string ReasonCode = "";
-        public string Reason = "";
+        public string SequenceNumeric = "", CalculationPercent = "", BasisAmount = "";
+        public string BasisQuantity = "", BasisQuantityUnitCode = "", ActualAmount = "";
+        public string Currency = "", ReasonCode = "", Reason = "";
     }
 
     /// <summary>An allowance or charge of the document or a line, with its taxes.</summary>
     public partial class TradeAllowanceCharge : AppliedTradeAllowanceCharge
     {
-        public List<Trade_Tax> Taxes = new List<Trade_Tax>();
+        public List<Trade_Tax> Taxes = new();
     }
 
     public partial class BillingPeriod
     {
-        public DocumentDate StartDateTime = new DocumentDate();
-        public DocumentDate EndDateTime = new DocumentDate();
+        public DocumentDate StartDateTime = new();
+        public DocumentDate EndDateTime = new();
     }
 }

@@ -28,12 +28,8 @@ public partial interface iXML
 
     public partial class TradeProduct
     {
-        public string GlobalID = "";
-        public string GlobalIDScheme = "";
-        public string SellerAssignedID = "";
-        public string BuyerAssignedID = "";
-        public string Name = "";
-        public string Description = "";
+        public string GlobalID = "", GlobalIDScheme = "", SellerAssignedID = "";
+        public string BuyerAssignedID = "", Name = "", Description = "";
         public List<ProductCharacteristic> Characteristics = new();
         public List<ProductClassification> Classifications = new();
         /// <summary>ISO 3166 code of the country of origin.</summary>
@@ -42,27 +38,19 @@ public partial interface iXML
 
     public class ProductCharacteristic
     {
-        public string TypeCode = "";
-        public string Description = "";
-        public string ValueMeasure = "";
-        public string ValueMeasureUnitCode = "";
+        public string TypeCode = "", Description = "", ValueMeasure = "", ValueMeasureUnitCode = "";
         public string Value = "";
     }
 
     public class ProductClassification
     {
-        public string ClassCode = "";
-        public string ListID = "";
-        public string ListVersionID = "";
-        public string ClassName = "";
+        public string ClassCode = "", ListID = "", ListVersionID = "", ClassName = "";
     }
 
     /// <summary>A price of a line: its amount per basis quantity, and allowances or charges on it.</summary>
     public class TradePrice
     {
-        public string ChargeAmount = "";
-        public string Currency = "";
-        public string BasisQuantity = "";
+        public string ChargeAmount = "", Currency = "", BasisQuantity = "";
         public string BasisQuantityUnitCode = "";
         public List<AppliedTradeAllowanceCharge> AllowanceCharges = new();
     }
@@ -80,8 +68,7 @@ public partial interface iXML
 
     public partial class TradeDelivery
     {
-        public string BilledQuantity = "";
-        public string BilledQuantityUnitCode = "";
+        public string BilledQuantity = "", BilledQuantityUnitCode = "";
         public TradeParty ShipTo = new();
         public DocumentDate ActualDeliveryDate = new();
         public DeliveryNoteReferencedDocument DeliveryNoteReferencedDocument = new();
@@ -94,8 +81,7 @@ public partial interface iXML
         public BillingPeriod BillingPeriod = new();
         /// <summary>The line's allowances and charges (TradeAllowanceCharge objects).</summary>
         public List<AppliedTradeAllowanceCharge> AllowanceCharges = new();
-        public string LineTotalAmount = "";
-        public string LineTotalAmountCurrency = "";
+        public string LineTotalAmount = "", LineTotalAmountCurrency = "";
         /// <summary>The earlier invoice (and its line) this line corrects.</summary>
         public DeliveryNoteReferencedDocument InvoiceReferencedDocument = new();
         /// <summary>Further documents of the line, e.g. TypeCode 130: the invoiced object.</summary>

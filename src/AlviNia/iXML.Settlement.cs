@@ -12,8 +12,7 @@ public partial interface iXML
     {
         public List<PaymentMeans> Payments = new();
         /// <summary>The SEPA creditor identifier of a direct debit, and the agency that gave it.</summary>
-        public string CreditorReferenceID = "";
-        public string CreditorReferenceAgencyID = "";
+        public string CreditorReferenceID = "", CreditorReferenceAgencyID = "";
         public List<TradeTax> Taxes = new();
         public BillingPeriod BillingPeriod = new();
         /// <summary>Written as the billing period's CompleteDateTime.</summary>
@@ -32,10 +31,7 @@ public partial interface iXML
     /// <summary>A payment means; TypeCode is its UNTDID 4461 code.</summary>
     public partial class PaymentMeans
     {
-        public string TypeCode = "";
-        public string Information = "";
-        public string CardID = "";
-        public string CardholderName = "";
+        public string TypeCode = "", Information = "", CardID = "", CardholderName = "";
         /// <summary>The payee's account (credit transfer) and the payer's (direct debit).</summary>
         public FinancialAccount Creditor = new();
         public FinancialAccount Debtor = new();
@@ -44,12 +40,8 @@ public partial interface iXML
     /// <summary>A bank account and its bank.</summary>
     public class FinancialAccount
     {
-        public string IBAN = "";
-        public string AccountName = "";
-        public string ProprietaryID = "";
-        public string BIC = "";
-        public string GermanBankleitzahlID = "";
-        public string BankName = "";
+        public string IBAN = "", AccountName = "", ProprietaryID = "", BIC = "";
+        public string GermanBankleitzahlID = "", BankName = "";
     }
 
     public class PaymentTerms
@@ -59,18 +51,13 @@ public partial interface iXML
         public string DirectDebitMandateID = "";
         /// <summary>The discount terms: basis date, period and its unit, basis amount, percent and amount.</summary>
         public DocumentDate BasisDateTime = new();
-        public string Period = "";
-        public string PeriodUnit = "";
-        public string BasisAmount = "";
-        public string CalculationPercent = "";
+        public string Period = "", PeriodUnit = "", BasisAmount = "", CalculationPercent = "";
         public string ActualDiscountAmount = "";
     }
 
     public class LogisticsServiceCharge
     {
-        public string Description = "";
-        public string AppliedAmount = "";
-        public string AppliedAmountCurrencyID = "";
+        public string Description = "", AppliedAmount = "", AppliedAmountCurrencyID = "";
         public Trade_Tax Tax = new();
     }
 
@@ -86,7 +73,6 @@ public partial interface iXML
     /// <summary>The buyer's accounting account the invoice or a line is booked to.</summary>
     public class TradeAccountingAccount
     {
-        public string ID = "";
-        public string TypeCode = "";
+        public string ID = "", TypeCode = "";
     }
 }
