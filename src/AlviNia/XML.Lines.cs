@@ -294,10 +294,8 @@ public partial class XML
     public void get_SpecifiedLineTradeSettlement_InvoiceReferencedDocument(int PositionNO, ref string IssuerAssignedID, ref string TypeCode, [Optional, DefaultParameterValue("")] ref string IssueDateTime, [Optional, DefaultParameterValue("")] ref string Document_DateFormat)
     {
         iXML.DeliveryNoteReferencedDocument d = LineItem(PositionNO)?.Settlement.InvoiceReferencedDocument ?? new();
-        IssuerAssignedID = d.IssuerAssignedID;
+        IssuerAssignedID = Out(d, ref IssueDateTime, ref Document_DateFormat);
         TypeCode = d.TypeCode;
-        IssueDateTime = d.IssueDateTime.DateTimeString;
-        Document_DateFormat = IssueDateTime == "" ? "" : d.IssueDateTime.Format;
     }
 
     public void get_SpecifiedLineTradeSettlement_AdditionalReferencedDocument(int PositionNO, int ID, ref string TypeCode, [Optional, DefaultParameterValue("")] ref string IssuerAssignedID, [Optional, DefaultParameterValue("")] ref string ReferenceTypeCode)

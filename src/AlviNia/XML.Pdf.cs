@@ -258,10 +258,8 @@ internal static class PdfFile
     /// <summary>Embeds a file (replacing one of that name) into the EmbeddedFiles name tree and /AF, as PDF/A-3 asks.</summary>
     internal static void Embed(PdfDocument doc, string name, byte[] data, string relationship)
     {
-        string[] mime = " .xml text/xml .pdf application/pdf .png image/png .jpg image/jpeg .csv text/csv".Split(' ');
-        int m = Array.IndexOf(mime, Path.GetExtension(name).ToLowerInvariant());
         var stream = new PdfEmbeddedFileStream(doc, new MemoryStream(data));
-        stream.Elements.SetName("/Subtype", "/" + (m > 0 ? mime[m + 1] : "application/octet-stream"));
+        stream.Elements.SetName("/Subtype", "/" + (name.EndsWith(".xml", StringComparison.OrdinalIgnoreCase) ? "text/xml" : XML.Mime(name)));
         var spec = new PdfFileSpecification(doc, stream, name);
         spec.Elements.SetName("/AFRelationship", "/" + relationship);
         doc.Internals.AddObject(spec);

@@ -22,7 +22,7 @@ public partial class XML
 
     public void AddSpecifiedProcuringProject(string ProjectID, string ProjectName = "") => (Inv.ProcuringProjectID, Inv.ProcuringProjectName) = (ProjectID, ProjectName);
 
-    public void AddSellerAssignedID(string SellerAssignedID, string DocumentDate = "", string DocumentDateFormat = "") => Inv.SellerOrderReferencedDocument = new iXML.DeliveryNoteReferencedDocument { IssuerAssignedID = SellerAssignedID, IssueDateTime = Date(DocumentDate, DocumentDateFormat) };
+    public void AddSellerAssignedID(string SellerAssignedID, string DocumentDate = "", string DocumentDateFormat = "") => Inv.SellerOrderReferencedDocument = new() { IssuerAssignedID = SellerAssignedID, IssueDateTime = Date(DocumentDate, DocumentDateFormat) };
 
     public void AddBuyerAssignedID(string BuyerAssignedID, string DocumentDate = "", string DocumentDateFormat = "") => Add_ReferencedDocument(Which.BuyerOrderReferencedDocument, -1, BuyerAssignedID, "", DocumentDate, DocumentDateFormat);
 
@@ -36,10 +36,7 @@ public partial class XML
 
     public int InvoiceReferencedDocuments() => Inv.InvoiceReferencedDocuments.Count;
 
-    public void GetInvoiceReferencedDocument(int Index, ref string InvoiceReferencedDocument,
-        ref string InvoiceReferencedDocumentDate,
-       [Optional, DefaultParameterValue("")] ref string InvoiceReferencedDocumentDateFormat,
-        [Optional, DefaultParameterValue("")] ref string TypeCode)
+    public void GetInvoiceReferencedDocument(int Index, ref string InvoiceReferencedDocument, ref string InvoiceReferencedDocumentDate, [Optional, DefaultParameterValue("")] ref string InvoiceReferencedDocumentDateFormat, [Optional, DefaultParameterValue("")] ref string TypeCode)
     {
         iXML.DeliveryNoteReferencedDocument d = Item(Inv.InvoiceReferencedDocuments, Index, "preceding invoice");
         InvoiceReferencedDocument = Out(d, ref InvoiceReferencedDocumentDate, ref InvoiceReferencedDocumentDateFormat);
@@ -48,56 +45,21 @@ public partial class XML
 
     public int AdditionalReferencedFileCount() => Files.Count;
 
-    public byte[] GetAdditionalReferencedFile(int Index, ref string ID, ref string FileName, ref string MimeType,
-			   ref string IssuerAssignedID,
-			   [Optional, DefaultParameterValue("")] ref string LineID,
-			   [Optional, DefaultParameterValue("")] ref string TypeCode,
-			   [Optional, DefaultParameterValue("")] ref string ReferenceTypeCode,
-			   [Optional, DefaultParameterValue("")] ref string Document_Date,
-			   [Optional, DefaultParameterValue("")] ref string Name)
+    public byte[] GetAdditionalReferencedFile(int Index, ref string ID, ref string FileName, ref string MimeType, ref string IssuerAssignedID, [Optional, DefaultParameterValue("")] ref string LineID, [Optional, DefaultParameterValue("")] ref string TypeCode, [Optional, DefaultParameterValue("")] ref string ReferenceTypeCode, [Optional, DefaultParameterValue("")] ref string Document_Date, [Optional, DefaultParameterValue("")] ref string Name)
     {
         string f = "";
         return Out(Item(Files, Index, "referenced file"), ref ID, ref FileName, ref MimeType, ref IssuerAssignedID, ref LineID, ref TypeCode, ref ReferenceTypeCode, ref Document_Date, ref f, ref Name);
     }
 
-    public byte[] GetLineItemReferencedDocument(int LineIndex, ref string URIID,
-          ref string FileName,
-          ref string MimeType,
-          ref string IssuerAssignedID,
-          [Optional, DefaultParameterValue("")] ref string LineID,
-          [Optional, DefaultParameterValue("")] ref string TypeCode,
-          [Optional, DefaultParameterValue("")] ref string ReferenceTypeCode,
-          [Optional, DefaultParameterValue("")] ref string Document_Date)
+    public byte[] GetLineItemReferencedDocument(int LineIndex, ref string URIID, ref string FileName, ref string MimeType, ref string IssuerAssignedID, [Optional, DefaultParameterValue("")] ref string LineID, [Optional, DefaultParameterValue("")] ref string TypeCode, [Optional, DefaultParameterValue("")] ref string ReferenceTypeCode, [Optional, DefaultParameterValue("")] ref string Document_Date)
     {
         string f = "";
         return Out(LineItem(LineIndex)?.Agreement.ReferencedDocument, ref URIID, ref FileName, ref MimeType, ref IssuerAssignedID, ref LineID, ref TypeCode, ref ReferenceTypeCode, ref Document_Date, ref f, ref f);
     }
 
-    public bool Add_ReferencedFileVBA(int ReferencedFileType,
-        int PositionNO,
-        string FilePath,
-        string IssuerAssignedID,
-        string URIID,
-        string LineID,
-        string TypeCode,
-        string Name,
-        string ReferenceTypeCode,
-        string IssueDateTime,
-        string Document_DateFormat,
-        string MimeType) => Add_ReferencedFile((iXML.WhichReferencedFile)ReferencedFileType, PositionNO, FilePath, IssuerAssignedID, URIID, LineID, TypeCode, Name, ReferenceTypeCode, IssueDateTime, Document_DateFormat, MimeType);
+    public bool Add_ReferencedFileVBA(int ReferencedFileType, int PositionNO, string FilePath, string IssuerAssignedID, string URIID, string LineID, string TypeCode, string Name, string ReferenceTypeCode, string IssueDateTime, string Document_DateFormat, string MimeType) => Add_ReferencedFile((iXML.WhichReferencedFile)ReferencedFileType, PositionNO, FilePath, IssuerAssignedID, URIID, LineID, TypeCode, Name, ReferenceTypeCode, IssueDateTime, Document_DateFormat, MimeType);
 
-    public bool Add_ReferencedFile(iXML.WhichReferencedFile ReferencedFileType,
-      long PositionNO,
-      string FilePath,
-      string IssuerAssignedID,
-      string URIID,
-      string LineID,
-      string TypeCode,
-      string Name = "",
-      string ReferenceTypeCode = "",
-      string IssueDateTime = "",
-      string Document_DateFormat = "",
-      string MimeType = "")
+    public bool Add_ReferencedFile(iXML.WhichReferencedFile ReferencedFileType, long PositionNO, string FilePath, string IssuerAssignedID, string URIID, string LineID, string TypeCode, string Name = "", string ReferenceTypeCode = "", string IssueDateTime = "", string Document_DateFormat = "", string MimeType = "")
     {
         bool line = ReferencedFileType == iXML.WhichReferencedFile.LineItemReferencedDocument;
         iXML.TradeItem t = line ? LineItem(PositionNO) : null;
@@ -108,41 +70,20 @@ public partial class XML
         return true;
     }
 
-    public bool Add_AdditionalReferencedFile(string FilePath,
-       string IssuerAssignedID,
-       string URIID,
-       string TypeCode = "916",
-       string Name = "",
-       string ReferenceTypeCode = "",
-       string IssueDateTime = "",
-       string Document_DateFormat = "",
-       string MimeType = "") => Add_ReferencedFile(iXML.WhichReferencedFile.AdditionalReferencedDocument, -1, FilePath, IssuerAssignedID, URIID, "", TypeCode, Name, ReferenceTypeCode, IssueDateTime, Document_DateFormat, MimeType);
+    public bool Add_AdditionalReferencedFile(string FilePath, string IssuerAssignedID, string URIID, string TypeCode = "916", string Name = "", string ReferenceTypeCode = "", string IssueDateTime = "", string Document_DateFormat = "", string MimeType = "") => Add_ReferencedFile(iXML.WhichReferencedFile.AdditionalReferencedDocument, -1, FilePath, IssuerAssignedID, URIID, "", TypeCode, Name, ReferenceTypeCode, IssueDateTime, Document_DateFormat, MimeType);
 
-    public bool Add_ReferencedDocumentVBA(int Doctype,
-        int PositionNo,
-        string IssuerAssignedID,
-        string ReferencedLineID,
-        string IssueDateTime,
-        string Document_DateFormat) => Add_ReferencedDocument((Which)Doctype, PositionNo, IssuerAssignedID, ReferencedLineID, IssueDateTime, Document_DateFormat);
+    public bool Add_ReferencedDocumentVBA(int Doctype, int PositionNo, string IssuerAssignedID, string ReferencedLineID, string IssueDateTime, string Document_DateFormat) => Add_ReferencedDocument((Which)Doctype, PositionNo, IssuerAssignedID, ReferencedLineID, IssueDateTime, Document_DateFormat);
 
-    public void Read_ReferencedDocument(iXML.WhichReferencedDocument Doctype, long PositionNo,
-        ref string IssuerAssignedID,
-        ref string ReferencedLineID,
-        [Optional, DefaultParameterValue("")] ref string IssueDateTime,
-        [Optional, DefaultParameterValue("")] ref string Document_DateFormat)
+    public void Read_ReferencedDocument(iXML.WhichReferencedDocument Doctype, long PositionNo, ref string IssuerAssignedID, ref string ReferencedLineID, [Optional, DefaultParameterValue("")] ref string IssueDateTime, [Optional, DefaultParameterValue("")] ref string Document_DateFormat)
     {
         iXML.DeliveryNoteReferencedDocument d = Slot(Doctype, PositionNo);
         IssuerAssignedID = Out(d, ref IssueDateTime, ref Document_DateFormat);
         ReferencedLineID = d?.LineID ?? "";
     }
 
-    public bool Add_ReferencedDocument(iXML.WhichReferencedDocument Doctype, long PositionNo,
-        string IssuerAssignedID,
-        string ReferencedLineID,
-       string IssueDateTime = "",
-        string Document_DateFormat = "")
+    public bool Add_ReferencedDocument(iXML.WhichReferencedDocument Doctype, long PositionNo, string IssuerAssignedID, string ReferencedLineID, string IssueDateTime = "", string Document_DateFormat = "")
     {
-        if (PositionNo < 0 && Doctype == Which.InvoiceReferencedDocument) Inv.InvoiceReferencedDocuments.Add(new iXML.DeliveryNoteReferencedDocument());
+        if (PositionNo < 0 && Doctype == Which.InvoiceReferencedDocument) Inv.InvoiceReferencedDocuments.Add(new());
         iXML.DeliveryNoteReferencedDocument d = Slot(Doctype, PositionNo);
         if (d != null) (d.IssuerAssignedID, d.LineID, d.IssueDateTime) = (IssuerAssignedID, ReferencedLineID, Date(IssueDateTime, Document_DateFormat));
         return d != null;
@@ -150,67 +91,30 @@ public partial class XML
 
     public int AdditionalReferencedDocumentCount() => Inv.AdditionalReferencedDocuments.Count;
 
-    public void ReadAdditionalReferencedDocument(int Index, ref string IssuerAssignedID, ref string URIID,
-      [Optional, DefaultParameterValue("")] ref string TypeCode,
-      [Optional, DefaultParameterValue("")] ref string Name,
-      [Optional, DefaultParameterValue("")] ref string MimeCode,
-      [Optional, DefaultParameterValue("")] ref string FileName,
-      [Optional, DefaultParameterValue("")] ref string IssueDateTime,
-      [Optional, DefaultParameterValue("")] ref string Document_DateFormat,
-      [Optional, DefaultParameterValue("")] ref string ReferenceTypeCode,
-      [Optional, DefaultParameterValue("")] ref string MimeType)
+    public void ReadAdditionalReferencedDocument(int Index, ref string IssuerAssignedID, ref string URIID, [Optional, DefaultParameterValue("")] ref string TypeCode, [Optional, DefaultParameterValue("")] ref string Name, [Optional, DefaultParameterValue("")] ref string MimeCode, [Optional, DefaultParameterValue("")] ref string FileName, [Optional, DefaultParameterValue("")] ref string IssueDateTime, [Optional, DefaultParameterValue("")] ref string Document_DateFormat, [Optional, DefaultParameterValue("")] ref string ReferenceTypeCode, [Optional, DefaultParameterValue("")] ref string MimeType)
     {
         string l = "";
         Out(Item(Inv.AdditionalReferencedDocuments, Index, "additional referenced document"), ref URIID, ref FileName, ref MimeType, ref IssuerAssignedID, ref l, ref TypeCode, ref ReferenceTypeCode, ref IssueDateTime, ref Document_DateFormat, ref Name);
         MimeCode = MimeType;
     }
 
-    public void Add_AdditionalReferencedDocument(
-       string IssuerAssignedID,
-       string URIID,
-        string TypeCode = "916",
-       string Name = "",
-       string MimeCode = "",
-       string FileName = "",
-       string IssueDateTime = "",
-       string Document_DateFormat = "",
-       string ReferenceTypeCode = "",
-       string MimeType = "") => Inv.AdditionalReferencedDocuments.Add(Document(IssuerAssignedID, URIID, "", TypeCode, Name, ReferenceTypeCode, IssueDateTime, Document_DateFormat, MimeCode == "" ? MimeType : MimeCode, FileName));
+    public void Add_AdditionalReferencedDocument(string IssuerAssignedID, string URIID, string TypeCode = "916", string Name = "", string MimeCode = "", string FileName = "", string IssueDateTime = "", string Document_DateFormat = "", string ReferenceTypeCode = "", string MimeType = "") => Inv.AdditionalReferencedDocuments.Add(Document(IssuerAssignedID, URIID, "", TypeCode, Name, ReferenceTypeCode, IssueDateTime, Document_DateFormat, MimeCode == "" ? MimeType : MimeCode, FileName));
 
-    public void AddInvoiceReferencedDocument(string IssuerAssignedID,
-      string ReferenceTypeCode,
-      string IssueDateTime = "",
-      string Document_DateFormat = "102")
-    {
-        // ReferenceTypeCode is the preceding invoice's type (UNTDID 1001): TypeCode.
-        Inv.InvoiceReferencedDocuments.Add(new iXML.DeliveryNoteReferencedDocument { IssuerAssignedID = IssuerAssignedID, TypeCode = ReferenceTypeCode, IssueDateTime = Date(IssueDateTime, Document_DateFormat) });
-    }
+    // ReferenceTypeCode is the preceding invoice's type (UNTDID 1001): TypeCode.
+    public void AddInvoiceReferencedDocument(string IssuerAssignedID, string ReferenceTypeCode, string IssueDateTime = "", string Document_DateFormat = "102") => Inv.InvoiceReferencedDocuments.Add(new() { IssuerAssignedID = IssuerAssignedID, TypeCode = ReferenceTypeCode, IssueDateTime = Date(IssueDateTime, Document_DateFormat) });
 
-    public void AddAdditionalReferencedDocument(
-       string ID,
-       string ReferenceTypeCode,
-       string IssueDateTime = "",
-       string Document_DateFormat = "",
-       string LineID = "")
-    {
-        // With a reference type code (UNTDID 1153): the invoiced object (130).
-        Inv.AdditionalReferencedDocuments.Add(Document(ID, "", LineID, ReferenceTypeCode == "" ? "916" : "130", "", ReferenceTypeCode, IssueDateTime, Document_DateFormat, "", ""));
-    }
+    // With a reference type code (UNTDID 1153): the invoiced object (130).
+    public void AddAdditionalReferencedDocument(string ID, string ReferenceTypeCode, string IssueDateTime = "", string Document_DateFormat = "", string LineID = "") => Inv.AdditionalReferencedDocuments.Add(Document(ID, "", LineID, ReferenceTypeCode == "" ? "916" : "130", "", ReferenceTypeCode, IssueDateTime, Document_DateFormat, "", ""));
 
-    public string getDespatchAdviceReferencedDocument([Optional, DefaultParameterValue("")] ref string FormattedIssueDateTime,
-        [Optional, DefaultParameterValue("")] ref string Format) => Out(Inv.DespatchAdviceReferencedDocument, ref FormattedIssueDateTime, ref Format);
+    public string getDespatchAdviceReferencedDocument([Optional, DefaultParameterValue("")] ref string FormattedIssueDateTime, [Optional, DefaultParameterValue("")] ref string Format) => Out(Inv.DespatchAdviceReferencedDocument, ref FormattedIssueDateTime, ref Format);
 
-    public void SetDespatchAdviceReferencedDocument(string IssuerAssignedID,
-       string FormattedIssueDateTime = "",
-       string Format = "") => Add_ReferencedDocument(Which.DespatchAdviceReferencedDocument, -1, IssuerAssignedID, "", FormattedIssueDateTime, Format);
+    public void SetDespatchAdviceReferencedDocument(string IssuerAssignedID, string FormattedIssueDateTime = "", string Format = "") => Add_ReferencedDocument(Which.DespatchAdviceReferencedDocument, -1, IssuerAssignedID, "", FormattedIssueDateTime, Format);
 
     public string getReceivingAdviceReferencedDocument([Optional, DefaultParameterValue("")] ref string FormattedIssueDateTime, [Optional, DefaultParameterValue("")] ref string Format) => Out(Inv.ReceivingAdviceReferencedDocument, ref FormattedIssueDateTime, ref Format);
 
     public string getDeliveryNoteReferencedDocument([Optional, DefaultParameterValue("")] ref string FormattedIssueDateTime, [Optional, DefaultParameterValue("")] ref string Format) => Out(Inv.DeliveryNoteReferencedDocument, ref FormattedIssueDateTime, ref Format);
 
-    public void SetReceivingAdviceReferencedDocument(string IssuerAssignedID,
-        string FormattedIssueDateTime = "",
-        string Format = "") => Add_ReferencedDocument(Which.ReceivingAdviceReferencedDocument, -1, IssuerAssignedID, "", FormattedIssueDateTime, Format);
+    public void SetReceivingAdviceReferencedDocument(string IssuerAssignedID, string FormattedIssueDateTime = "", string Format = "") => Add_ReferencedDocument(Which.ReceivingAdviceReferencedDocument, -1, IssuerAssignedID, "", FormattedIssueDateTime, Format);
 
     List<iXML.Attachment> Files => Inv.AdditionalReferencedDocuments.FindAll(a => a.Data != null);
 
@@ -230,7 +134,7 @@ public partial class XML
     /// <summary>The document's ID, and its date and format (empty without a date or document).</summary>
     static string Out(iXML.DeliveryNoteReferencedDocument d, ref string IssueDateTime, ref string Format)
     {
-        d = d ?? new iXML.DeliveryNoteReferencedDocument();
+        d ??= new();
         IssueDateTime = d.IssueDateTime.DateTimeString;
         Format = IssueDateTime == "" ? "" : d.IssueDateTime.Format;
         return d.IssuerAssignedID;
@@ -238,16 +142,16 @@ public partial class XML
 
     static byte[] Out(iXML.Attachment a, ref string URIID, ref string FileName, ref string MimeType, ref string ID, ref string LineID, ref string Type, ref string RefType, ref string IssueDate, ref string Format, ref string Name)
     {
-        a = a ?? new iXML.Attachment();
+        a ??= new();
         (URIID, FileName, MimeType, LineID, Type, RefType, Name) = (a.URIID, a.FileName, a.MimeType, a.LineID, a.TypeCode, a.ReferenceTypeCode, a.Name);
         ID = Out(a, ref IssueDate, ref Format);
         return a.Data;
     }
 
-    static iXML.Attachment Document(string IssuerAssignedID, string URIID, string LineID, string TypeCode, string Name, string ReferenceTypeCode, string IssueDateTime, string Format, string MimeType, string FileName) =>
-        new iXML.Attachment { IssuerAssignedID = IssuerAssignedID, URIID = URIID, LineID = LineID, TypeCode = TypeCode, Name = Name, ReferenceTypeCode = ReferenceTypeCode, IssueDateTime = Date(IssueDateTime, Format), MimeType = MimeType, FileName = FileName };
+    static iXML.Attachment Document(string IssuerAssignedID, string URIID, string LineID, string TypeCode, string Name, string ReferenceTypeCode, string IssueDateTime, string Format, string MimeType, string FileName) => new() { IssuerAssignedID = IssuerAssignedID, URIID = URIID, LineID = LineID, TypeCode = TypeCode, Name = Name, ReferenceTypeCode = ReferenceTypeCode, IssueDateTime = Date(IssueDateTime, Format), MimeType = MimeType, FileName = FileName };
 
-    static string Mime(string FilePath) => Path.GetExtension(FilePath)?.ToLowerInvariant() switch { ".pdf" => "application/pdf", ".png" => "image/png", ".jpg" or ".jpeg" => "image/jpeg", ".csv" => "text/csv", _ => "application/octet-stream" };
+    /// <summary>A file's MIME type, by its extension.</summary>
+    internal static string Mime(string FilePath) => Path.GetExtension(FilePath)?.ToLowerInvariant() switch { ".pdf" => "application/pdf", ".png" => "image/png", ".jpg" or ".jpeg" => "image/jpeg", ".csv" => "text/csv", _ => "application/octet-stream" };
 
     partial void WriteAgreementReferences(XmlElement agreement, iXML.ZUGFeRD inv)
     {
@@ -270,7 +174,7 @@ public partial class XML
     partial void ReadReferences(XmlNode transaction, iXML.ZUGFeRD inv)
     {
         // ram:* is the header's agreement, delivery or settlement.
-        iXML.DeliveryNoteReferencedDocument Ref(string name) => ReadDocument<iXML.DeliveryNoteReferencedDocument>(transaction, "ram:*/ram:" + name + "ReferencedDocument") ?? new iXML.DeliveryNoteReferencedDocument();
+        iXML.DeliveryNoteReferencedDocument Ref(string name) => ReadDocument<iXML.DeliveryNoteReferencedDocument>(transaction, "ram:*/ram:" + name + "ReferencedDocument") ?? new();
         inv.SellerOrderReferencedDocument = Ref("SellerOrder");
         inv.BuyerOrderReferencedDocument = Ref("BuyerOrder");
         inv.ContractReferencedDocument = Ref("Contract");
