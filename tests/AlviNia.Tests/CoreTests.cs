@@ -1,16 +1,13 @@
 using System.IO;
-using System.Xml;
 using Xunit;
 
 namespace AlviNia.Tests;
 
 public class CoreTests
 {
-    static string Temp(string name) => Path.Combine(Path.GetTempPath(), "alvinia-core-" + System.Guid.NewGuid().ToString("N") + name);
-
     static XML MakeInvoice()
     {
-        XML x = new XML();
+        XML x = new();
         x.CreateInvoice("R-1", "First note", "20240331", "", "Rechnung", "de", "EUR");
         x.WriteSeller("Seller GmbH", "10115", "Berlin", "Street 1", "Floor 2", "DE", "DE123456789");
         x.AddSellerTAX("12/345/67890", "FC");
@@ -27,15 +24,25 @@ public class CoreTests
         return x;
     }
 
+    /// <summary>The invoice saved in a new file; its path.</summary>
+    internal static string Save(XML x, iXML.ZUGFeRDVersion standard)
+    {
+        string path = Path.GetTempFileName();
+        Assert.True(x.SaveXML(path, "", ref standard));
+        return path;
+    }
+
+    internal static XML SaveAndLoad(XML x, iXML.ZUGFeRDVersion standard)
+    {
+        XML y = new();
+        Assert.True(y.FillZUGFeRD_Structure(Save(x, standard)));
+        return y;
+    }
+
     [Fact]
     public void InvoiceSavedAndLoadedGivesItsValuesBack()
     {
-        string path = Temp(".xml");
-        iXML.ZUGFeRDVersion standard = iXML.ZUGFeRDVersion.xInvoice;
-        Assert.True(MakeInvoice().SaveXML(path, "", ref standard));
-
-        XML y = new XML();
-        Assert.True(y.FillZUGFeRD_Structure(path));
+        XML y = SaveAndLoad(MakeInvoice(), iXML.ZUGFeRDVersion.xInvoice);
         Assert.Equal("DE987654321", y.get_VATNumber(true));
         Assert.Equal("12/345/67890", y.get_TAXNumber(false));
         Assert.Equal("4000001000005", y.get_SellerLegalID("0088"));
@@ -60,10 +67,7 @@ public class CoreTests
         XML x = MakeInvoice();
         foreach (iXML.ZUGFeRDVersion v in new[] { iXML.ZUGFeRDVersion.xInvoice, iXML.ZUGFeRDVersion.Version2 })
         {
-            string path = Temp(".xml");
-            iXML.ZUGFeRDVersion standard = v;
-            Assert.True(x.SaveXML(path, "", ref standard));
-            string xml = File.ReadAllText(path);
+            string path = Save(x, v), xml = File.ReadAllText(path);
             bool xr = v == iXML.ZUGFeRDVersion.xInvoice;
             Assert.Equal(xr, xml.Contains("xrechnung"));
             Assert.Equal(xr, xml.Contains("<ram:BuyerReference>04011000-12345-67</ram:BuyerReference>"));
@@ -75,16 +79,16 @@ public class CoreTests
     [Fact]
     public void FailuresReturnFalseWithAReason()
     {
-        XML x = new XML();
+        XML x = new();
         iXML.ZUGFeRDVersion standard = iXML.ZUGFeRDVersion.Version2;
-        Assert.False(x.SaveXML(Temp(".xml"), "", ref standard));
+        string path = Path.GetTempFileName();
+        Assert.False(x.SaveXML(path, "", ref standard));
         Assert.Contains("No invoice", x.LastError);
         x.CreateNewInvoice("R-2");
-        Assert.False(x.SaveXML(Path.Combine(Temp(""), "missing", "r.xml"), "", ref standard));
+        Assert.False(x.SaveXML(Path.Combine(path, "missing", "r.xml"), "", ref standard));
         Assert.NotEqual("", x.LastError);
-        string other = Temp(".xml");
-        File.WriteAllText(other, "<order/>");
-        Assert.Null(x.LoadXML(other));
+        File.WriteAllText(path, "<order/>");
+        Assert.Null(x.LoadXML(path));
         Assert.Contains("no Cross Industry Invoice", x.LastError);
     }
 }

@@ -7,7 +7,7 @@ public class CsvTests
 {
     static XML MakeInvoice()
     {
-        XML x = new XML();
+        XML x = new();
         x.CreateInvoice("R-8", "", "20240315", "", "", "", "EUR");
         x.WriteSeller("Seller GmbH", "10115", "Berlin", "Street 1", "", "DE", "DE123456789");
         x.WriteBuyer("Buyer AG", "80331", "Munich", "Square 2", "", "DE", "K-1");
@@ -20,12 +20,7 @@ public class CsvTests
         return x;
     }
 
-    static string Xml(XML x)
-    {
-        string f = Path.GetTempFileName();
-        Assert.True(x.Save_XMLDoc(f, ""));
-        return File.ReadAllText(f);
-    }
+    static string Xml(XML x) => File.ReadAllText(CoreTests.Save(x, iXML.ZUGFeRDVersion.Version2));
 
     [Fact]
     public void CsvFilesBringTheInvoiceBackAndAreNotOverwrittenUnasked()
@@ -37,7 +32,7 @@ public class CsvTests
         Assert.Contains("\"Bolt; \"\"M6\"\", zinc\";\"Box\nof 100\"", File.ReadAllText(p[2]));
         Assert.False(x.CreateCSV(ref p[0], ref p[1], ref p[2], ref p[3], ref p[4], false, ";"));
         Assert.Contains("exists", x.LastError);
-        XML y = new XML();
+        XML y = new();
         Assert.True(y.ImportCSV(ref p[0], ref p[1], ref p[2], ref p[3], ref p[4], ";"));
         Assert.Equal("Bolt; \"M6\", zinc", y.get_Trade_ItemTradeProductName(0));
         Assert.Equal(Xml(x), Xml(y));

@@ -1,5 +1,4 @@
 using System;
-using System.Diagnostics;
 using System.IO;
 using System.Reflection;
 using System.Runtime.Serialization.Formatters.Binary;
@@ -57,9 +56,8 @@ public class HelpersTests
     [Fact]
     public void SignedXmlVerifiesUntilChanged()
     {
-        Process.Start(new ProcessStartInfo("sh", $"-c 'exec >/dev/null 2>&1; cd {dir}; openssl req -x509 -newkey rsa:2048 -nodes -keyout k -out c -subj /CN=T; openssl pkcs12 -export " +
-            "-in c -inkey k -out p.pfx -passout pass:pw -certpbe PBE-SHA1-3DES -keypbe PBE-SHA1-3DES -macalg sha1; certmgr -importKey -c -p pw My p.pfx; certmgr -add -c -p pw My p.pfx'") { UseShellExecute = false }).WaitForExit();
-        var cert = new X509Certificate2(dir + "p.pfx", "pw");
+        SigningTests.TestCert(dir);
+        var cert = new X509Certificate2(dir + "c.pfx", "p");
         string input = Write("in.xml", Invoice), output = dir + "s.xml";
         bool signed = x.Sign_XML(input, output, cert.Thumbprint), again = x.Sign_XML(input, output, cert.Thumbprint);
         var store = new X509Store(StoreName.My, StoreLocation.CurrentUser);

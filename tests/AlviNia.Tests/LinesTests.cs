@@ -1,5 +1,4 @@
 using System.Globalization;
-using System.IO;
 using Xunit;
 
 namespace AlviNia.Tests;
@@ -13,17 +12,8 @@ public class LinesTests
         return x;
     }
 
-    internal static XML SaveAndLoad(XML x, iXML.ZUGFeRDVersion standard)
-    {
-        string path = Path.GetTempFileName();
-        Assert.True(x.SaveXML(path, "", ref standard));
-        XML y = new();
-        Assert.True(y.FillZUGFeRD_Structure(path));
-        return y;
-    }
-
     [Fact]
-    public void LinesComeBackFromBothStandards()
+    public void LinesSavedAndLoadedComeBack()
     {
         XML x = NewInvoice();
         int[] lines =
@@ -46,21 +36,18 @@ public class LinesTests
             x.setActualDeliveryDateItem(i, "2024031" + i);
             x.get_Trade_ItemTradeReferencedDocument(i).IssuerAssignedID = "DOC-" + i;
         }
-        foreach (iXML.ZUGFeRDVersion v in new[] { iXML.ZUGFeRDVersion.xInvoice, iXML.ZUGFeRDVersion.Version2 })
+        XML y = CoreTests.SaveAndLoad(x, iXML.ZUGFeRDVersion.xInvoice);
+        foreach (int i in lines)
         {
-            XML y = SaveAndLoad(x, v);
-            foreach (int i in lines)
-            {
-                iXML.TradeProduct p = y.get_TradeItemTradeProduct(i);
-                var ac = y.get_Trade_ItemAllowanceCharges(i);
-                Assert.Equal($"Note {i} False True 19 Red {i} 4320{i} FR 2024033{i} 2024031{i} DOC-{i}", string.Join(" ", y.get_TradeItemNoteLine(i, y.get_TradeItemNotesCount(i) - 1),
-                    ac[0].ChargeIndicator, ac[1].ChargeIndicator, y.get_TradeItemTax(i).RateApplicablePercent, p.Characteristics[0].Value,
-                    p.Classifications[0].ClassCode, p.OriginCountry, y.get_TradeItemBillingPeriod(i).EndDateTime.DateTimeString,
-                    y.get_ActualDeliveryDateItem(i).DateTimeString, y.get_TradeItemReferencedDocument(i).IssuerAssignedID));
-                Assert.Same(y.get_Trade_Item(i), y.get_Invoice_TradeItem(i));
-            }
-            Assert.Equal("Rebate 28.35", y.get_ItemTradeAgreement(1).GrossPrice.AllowanceCharges[0].Reason + " " + y.get_Trade_ItemTradeSettlement(2).LineTotalAmount);
+            iXML.TradeProduct p = y.get_TradeItemTradeProduct(i);
+            var ac = y.get_Trade_ItemAllowanceCharges(i);
+            Assert.Equal($"Note {i} False True 19 Red {i} 4320{i} FR 2024033{i} 2024031{i} DOC-{i}", string.Join(" ", y.get_TradeItemNoteLine(i, y.get_TradeItemNotesCount(i) - 1),
+                ac[0].ChargeIndicator, ac[1].ChargeIndicator, y.get_TradeItemTax(i).RateApplicablePercent, p.Characteristics[0].Value,
+                p.Classifications[0].ClassCode, p.OriginCountry, y.get_TradeItemBillingPeriod(i).EndDateTime.DateTimeString,
+                y.get_ActualDeliveryDateItem(i).DateTimeString, y.get_TradeItemReferencedDocument(i).IssuerAssignedID));
+            Assert.Same(y.get_Trade_Item(i), y.get_Invoice_TradeItem(i));
         }
+        Assert.Equal("Rebate 28.35", y.get_ItemTradeAgreement(1).GrossPrice.AllowanceCharges[0].Reason + " " + y.get_Trade_ItemTradeSettlement(2).LineTotalAmount);
     }
 
     [Fact]

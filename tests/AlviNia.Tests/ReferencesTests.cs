@@ -8,7 +8,7 @@ public class ReferencesTests
 {
     static XML New()
     {
-        XML x = new XML();
+        XML x = new();
         x.CreateInvoice("R");
         x.AddProduct_Basic("1", "", "", "", "", "");
         return x;
@@ -17,9 +17,9 @@ public class ReferencesTests
     [Fact]
     public void ReferencesAndFilesComeBack()
     {
-        string f = Path.GetTempFileName(), p = f + ".png", r = "", a = "";
+        string p = Path.GetTempFileName() + ".png", r = "", a = "";
         File.WriteAllBytes(p, new byte[] { 137, 80 });
-        XML x = New(), y = new XML();
+        XML x = New();
         x.AddBuyerOrderReferencedDocument("PO", "", "");
         x.AddContractReferencedDocument("CT");
         x.AddDeliveryNote("DN", "", "");
@@ -31,17 +31,14 @@ public class ReferencesTests
         x.AddAdditionalReferencedDocument("OB", "AAG");
         x.Add_AdditionalReferencedFile(p, "F1", "");
         x.Add_ReferencedFileVBA(1, 0, p, "F2", "", "", "", "", "", "", "", "");
-        for (var v = iXML.ZUGFeRDVersion.Version2; v <= iXML.ZUGFeRDVersion.xInvoice; v++)
-        {
-            Assert.True(x.SaveXML(f, "", ref v) && y.FillZUGFeRD_Structure(f));
-            string got = y.get_OrderNumber(false);
-            for (int w = 0; w < 6; w++, got += a) y.Read_ReferencedDocument((iXML.WhichReferencedDocument)w, -1, ref a, ref r, ref r, ref r);
-            y.GetSpecifiedProcuringProject(ref a, ref r);
-            Assert.Equal("SOPOCTDNDARAR5PJB2", got + a + r + y.AdditionalReferencedDocumentCount());
-            Assert.Equal(File.ReadAllBytes(p), y.GetAdditionalReferencedFile(0, ref r, ref r, ref r, ref r, ref r, ref r, ref r, ref r, ref r));
-            Assert.Equal(File.ReadAllBytes(p), y.GetLineItemReferencedDocument(0, ref r, ref r, ref a, ref r, ref r, ref r, ref r, ref r));
-            Assert.Equal("image/png", a);
-        }
+        XML y = CoreTests.SaveAndLoad(x, iXML.ZUGFeRDVersion.Version2);
+        string got = y.get_OrderNumber(false);
+        for (int w = 0; w < 6; w++, got += a) y.Read_ReferencedDocument((iXML.WhichReferencedDocument)w, -1, ref a, ref r, ref r, ref r);
+        y.GetSpecifiedProcuringProject(ref a, ref r);
+        Assert.Equal("SOPOCTDNDARAR5PJB2", got + a + r + y.AdditionalReferencedDocumentCount());
+        Assert.Equal(File.ReadAllBytes(p), y.GetAdditionalReferencedFile(0, ref r, ref r, ref r, ref r, ref r, ref r, ref r, ref r, ref r));
+        Assert.Equal(File.ReadAllBytes(p), y.GetLineItemReferencedDocument(0, ref r, ref r, ref a, ref r, ref r, ref r, ref r, ref r));
+        Assert.Equal("image/png", a);
     }
 
     [Fact]

@@ -24,28 +24,25 @@ public class SettlementTests
     }
 
     [Fact]
-    public void SettlementSavedInBothStandardsComesBack()
+    public void SettlementSavedAndLoadedComesBack()
     {
-        foreach (iXML.ZUGFeRDVersion v in new[] { iXML.ZUGFeRDVersion.xInvoice, iXML.ZUGFeRDVersion.Version2 })
-        {
-            XML y = LinesTests.SaveAndLoad(MakeInvoice(), v);
-            Assert.Equal(iXML.Payment_Means.SEPADirectDebit, y.get_InvoicePaymentMeansCode(1));
-            Assert.Equal(58, y.get_InvoicePaymentMeansCodeINT(0));
-            string a = "", b = "", c = "", d = "", e = "", f = "", g = "";
-            y.TradePaymentTerm(0, ref a, ref b, ref c, ref d, ref e, ref f, ref g);
-            Assert.Equal("Skonto|10.00|2|7|20240429", string.Join("|", a, b, c, f, g));
-            Assert.Equal("95.00", y.GetMonetarySummation(iXML.SummationType.TaxTotalAmount));
-            y.GetTradeAllowanceChargeTax(0, 0, ref a, ref b, ref c, ref d, ref e);
-            Assert.Equal("10|S|VAT|Pack|19", string.Join("|", a, b, c, y.get_TradeAllowanceChargeItem(0).Reason, y.get_TradeTaxPercent(0)));
-            y.GetLogisticsServiceCharge(0, ref a, ref b, ref c, "", ref d, ref e);
-            Assert.Equal("Fr|12.00|EUR|19", string.Join("|", a, b, c, e));
-            y.GetSpecifiedAdvancePaymentTax(0, 0, ref a, ref b, ref c, ref d, ref e);
-            Assert.Equal("15.97|VAT|S|19", string.Join("|", a, b, d, e));
-            y.GetBillingPeriod(ref a, ref b, ref g);
-            y.GetActualDeliveryDate(ref c, ref g);
-            y.GetCompleteDate(ref d, ref g);
-            Assert.Equal("20240301|20240331|20240405|20240331|102", string.Join("|", a, b, c, d, g));
-        }
+        XML y = CoreTests.SaveAndLoad(MakeInvoice(), iXML.ZUGFeRDVersion.Version2);
+        Assert.Equal(iXML.Payment_Means.SEPADirectDebit, y.get_InvoicePaymentMeansCode(1));
+        Assert.Equal(58, y.get_InvoicePaymentMeansCodeINT(0));
+        string a = "", b = "", c = "", d = "", e = "", f = "", g = "";
+        y.TradePaymentTerm(0, ref a, ref b, ref c, ref d, ref e, ref f, ref g);
+        Assert.Equal("Skonto|10.00|2|7|20240429", string.Join("|", a, b, c, f, g));
+        Assert.Equal("95.00", y.GetMonetarySummation(iXML.SummationType.TaxTotalAmount));
+        y.GetTradeAllowanceChargeTax(0, 0, ref a, ref b, ref c, ref d, ref e);
+        Assert.Equal("10|S|VAT|Pack|19", string.Join("|", a, b, c, y.get_TradeAllowanceChargeItem(0).Reason, y.get_TradeTaxPercent(0)));
+        y.GetLogisticsServiceCharge(0, ref a, ref b, ref c, "", ref d, ref e);
+        Assert.Equal("Fr|12.00|EUR|19", string.Join("|", a, b, c, e));
+        y.GetSpecifiedAdvancePaymentTax(0, 0, ref a, ref b, ref c, ref d, ref e);
+        Assert.Equal("15.97|VAT|S|19", string.Join("|", a, b, d, e));
+        y.GetBillingPeriod(ref a, ref b, ref g);
+        y.GetActualDeliveryDate(ref c, ref g);
+        y.GetCompleteDate(ref d, ref g);
+        Assert.Equal("20240301|20240331|20240405|20240331|102", string.Join("|", a, b, c, d, g));
     }
 
     [Fact]

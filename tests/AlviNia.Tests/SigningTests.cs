@@ -10,18 +10,20 @@ namespace AlviNia.Tests;
 public class SigningTests
 {
     static readonly string Dir = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())).FullName, Input = Dir + "/in.pdf", Serial;
-    readonly XML xml = new XML();
+    readonly XML xml = new();
     string error = "", mail = "";
     X509Certificate2 used;
 
     static SigningTests()
     {
-        // into the store Mono uses, below the ApplicationData folder
-        Serial = Run("bash", $"'{AppDomain.CurrentDomain.BaseDirectory}/../../../../testcert.sh' '{Dir}' '{Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData)}'").Trim();
+        Serial = TestCert(Dir);
         var doc = new PdfSharp.Pdf.PdfDocument();
         doc.AddPage();
         doc.Save(Input);
     }
+
+    /// <summary>A test certificate made in dir (c.pfx, password p) goes with its key into the store Mono uses, below the ApplicationData folder; its serial.</summary>
+    internal static string TestCert(string dir) => Run("bash", $"'{AppDomain.CurrentDomain.BaseDirectory}/../../../../testcert.sh' '{dir}' '{Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData)}'").Trim();
 
     static string Run(string file, string args) => Process.Start(new ProcessStartInfo(file, args) { UseShellExecute = false, RedirectStandardOutput = true }).StandardOutput.ReadToEnd();
 
