@@ -19,14 +19,14 @@ public class DocumentsTests
     static string Text(string pdf, int page = 0) => Process.Start(new ProcessStartInfo("pdftotext", (page > 0 ? $"-f {page} -l {page} " : "") + pdf + " -")
         { UseShellExecute = false, RedirectStandardOutput = true }).StandardOutput.ReadToEnd();
 
-    static string L(string n) => $"<IncludedSupplyChainTradeLineItem><SpecifiedTradeProduct><Name>{n}</Name></SpecifiedTradeProduct><SpecifiedLineTradeDelivery><BilledQuantity>2.5</BilledQuantity></SpecifiedLineTradeDelivery></IncludedSupplyChainTradeLineItem>";
-
     string Docx(bool comma)
     {
-        File.WriteAllText(dir + "/i.xml", "<rsm:CrossIndustryInvoice xmlns:rsm='urn:un:unece:uncefact:data:standard:CrossIndustryInvoice:100' xmlns='urn:un:unece:uncefact:data:standard:ReusableAggregateBusinessInformationEntity:100'>"
-            + $"<rsm:ExchangedDocument><ID>RE-7</ID></rsm:ExchangedDocument><rsm:SupplyChainTradeTransaction>{L("Widget")}{L("Gadget")}<ApplicableHeaderTradeAgreement><SellerTradeParty><Name>Muster</Name></SellerTradeParty></ApplicableHeaderTradeAgreement>"
-            + "</rsm:SupplyChainTradeTransaction></rsm:CrossIndustryInvoice>");
-        Assert.True(x.CreateDocFromXML(dir + "/i.xml", dir + "/i.docx", ref template, "", true, "", comma));
+        XML invoice = new();
+        invoice.CreateInvoice("RE-7");
+        invoice.WriteSeller("Muster", "", "", "");
+        invoice.AddProduct_Basic("2.5", "H87", "Widget");
+        invoice.AddProduct_Basic("2.5", "H87", "Gadget");
+        Assert.True(x.CreateDocFromXML(CoreTests.Save(invoice, iXML.ZUGFeRDVersion.Version2), dir + "/i.docx", ref template, "", true, "", comma));
         return dir + "/i.docx";
     }
 

@@ -26,23 +26,24 @@ public class PdfTests
         return path;
     }
 
-    string Invoice(string guideline) => Write("invoice.xml",
-        "<?xml version=\"1.0\" encoding=\"UTF-8\"?>\n<rsm:CrossIndustryInvoice xmlns:rsm=\"urn:un:unece:uncefact:data:standard:CrossIndustryInvoice:100\" "
-        + "xmlns:ram=\"urn:un:unece:uncefact:data:standard:ReusableAggregateBusinessInformationEntity:100\"><rsm:ExchangedDocumentContext>"
-        + "<ram:GuidelineSpecifiedDocumentContextParameter><ram:ID>" + guideline + "</ram:ID></ram:GuidelineSpecifiedDocumentContextParameter>"
-        + "</rsm:ExchangedDocumentContext></rsm:CrossIndustryInvoice>\n");
+    static string Invoice(iXML.ZUGFeRDVersion standard)
+    {
+        XML x = new();
+        x.CreateInvoice("R-1");
+        return CoreTests.Save(x, standard);
+    }
 
     [Fact]
     public void MergedInvoiceComesBackUnchangedWithItsPdfAMetadata()
     {
-        string xml = Invoice("urn:cen.eu:en16931:2017#compliant#urn:factur-x.eu:1p0:basic"), output = dir + "out.pdf";
+        string xml = Invoice(iXML.ZUGFeRDVersion.Version2), output = dir + "out.pdf";
         Assert.True(x.MergeXMLIntoPDF(xml, Pdf(), output, false, "", "", "Author", "Title"), x.LastError);
         int length = 0;
         Assert.Equal(File.ReadAllBytes(xml), x.GetZUGFeRD_XMLfromPDF(output, "", ref length));
         Assert.Equal(new FileInfo(xml).Length, length);
         string version = "", level = "", name = "", type = "", xmp = "";
         Assert.True(x.PDFAMetaProperties(output, ref version, ref level, ref name, "", ref type, ref xmp), x.LastError);
-        Assert.Equal(new[] { "1.0", "BASIC", "factur-x.xml", "INVOICE" }, new[] { version, level, name, type });
+        Assert.Equal(new[] { "1.0", "EN 16931", "factur-x.xml", "INVOICE" }, new[] { version, level, name, type });
         Assert.Contains("<pdfaid:part>3</pdfaid:part>", xmp);
     }
 
@@ -65,7 +66,7 @@ public class PdfTests
     public void XRechnungIsEmbeddedAsXrechnungXml()
     {
         string output = dir + "xr.pdf";
-        Assert.True(x.MergeXMLIntoPDF(Invoice("urn:cen.eu:en16931:2017#compliant#urn:xeinkauf.de:kosit:xrechnung_3.0"), Pdf(), output));
+        Assert.True(x.MergeXMLIntoPDF(Invoice(iXML.ZUGFeRDVersion.xInvoice), Pdf(), output));
         iXML.PDFAttachment invoice = x.get_PDFAttachments(output)[0];
         Assert.Equal(new[] { "xrechnung.xml", "text/xml", "Alternative" }, new[] { invoice.FileName, invoice.MimeType, invoice.AFRelationship });
     }
@@ -73,7 +74,7 @@ public class PdfTests
     [Fact]
     public void AnExistingOutputIsKeptUnlessDoOverWrite()
     {
-        string output = Write("out.pdf", "keep"), xml = Invoice("urn:cen.eu:en16931:2017");
+        string output = Write("out.pdf", "keep"), xml = Invoice(iXML.ZUGFeRDVersion.Version2);
         Assert.False(x.MergeXMLIntoPDF(xml, Pdf(), output));
         Assert.Contains("DoOverWrite", x.LastError);
         Assert.Equal("keep", File.ReadAllText(output));
