@@ -37,13 +37,14 @@ public partial class XML
     {
         string[] p = CsvPaths(ref SellerPath, ref BuyerPath, ref ItemsPath, ref TotalsPath, ref AllowancesPath);
         var v = new iXML.ZUGFeRD();
-        return TryDo(() =>
+        return Attempt(false, () =>
         {
             Encoding e = string.IsNullOrEmpty(ImportCharacterSet) ? Encoding.UTF8 : Encoding.GetEncoding(ImportCharacterSet);
             string[] q = p.Concat(new[] { deliverto, deliverfrom }).ToArray();
             for (int i = 0; i < q.Length; i++)
                 if (!string.IsNullOrEmpty(q[i])) Load(CsvFiles[i].Rows(v), CsvFiles[i].Cols, File.ReadAllText(q[i], e), SeperatorChar);
             Invoice = v;
+            return true;
         });
     }
 
@@ -136,12 +137,10 @@ public partial class XML
     {
         string f = overwrite ? null : paths.FirstOrDefault(File.Exists);
         if (Invoice == null || f != null) LastError = Invoice == null ? NoInvoice : "The file exists already: " + f;
-        return Invoice != null && f == null && TryDo(() => { for (int i = 0; i < paths.Length; i++) File.WriteAllText(paths[i], text(i), Encoding.UTF8); });
-    }
-
-    bool TryDo(Action a)
-    {
-        try { a(); return true; }
-        catch (Exception ex) { LastError = ex.Message; return false; }
+        return Invoice != null && f == null && Attempt(false, () =>
+        {
+            for (int i = 0; i < paths.Length; i++) File.WriteAllText(paths[i], text(i), Encoding.UTF8);
+            return true;
+        });
     }
 }

@@ -361,7 +361,7 @@ public partial class XML
     public bool ValidateXmlAgainstXsd(string xmlPath, string xsdPath, string schemaNamespace = null)
     {
         // Errors and warnings (an element the schema does not know) all count as failures.
-        xsdErrors = new List<string>();
+        xsdErrors = new();
         try
         {
             var settings = new XmlReaderSettings { ValidationType = ValidationType.Schema };
@@ -381,7 +381,7 @@ public partial class XML
         return xsdErrors.Count == 0;
     }
 
-    public List<string> GetXSDValidationErrors() => new List<string>(xsdErrors);
+    public List<string> GetXSDValidationErrors() => new(xsdErrors);
 
     public void Dispose()
     {

@@ -201,12 +201,9 @@ public partial class XML
         return Invoice.TradeItems.Count - 1;
     }
 
-    public int AddProduct_Basic(string BilledQuantity, string QuantityUnit, string ProductName, string ProductDescription = "", string GrossPrice = "", string NetPrice = "", string NetPriceBasisQuantity = "", string CurrencyID = "")
-    {
-        // The net price's basis quantity is counted in the billed unit.
-        return AddProduct_Comfort("", "", "", BilledQuantity, QuantityUnit, ProductName, ProductDescription, GrossPrice, CurrencyID, "", "", false, "", "", "",
-            NetPrice, CurrencyID, NetPriceBasisQuantity, QuantityUnit, "", "", "", "", "", "");
-    }
+    // The net price's basis quantity is counted in the billed unit.
+    public int AddProduct_Basic(string BilledQuantity, string QuantityUnit, string ProductName, string ProductDescription = "", string GrossPrice = "", string NetPrice = "", string NetPriceBasisQuantity = "", string CurrencyID = "") => AddProduct_Comfort("", "", "", BilledQuantity, QuantityUnit, ProductName, ProductDescription, GrossPrice, CurrencyID, "", "", false, "", "", "",
+        NetPrice, CurrencyID, NetPriceBasisQuantity, QuantityUnit, "", "", "", "", "", "");
 
     public string get_TradeItemNoteLine(int TradeItemIndex, [Optional, DefaultParameterValue(0)] int NoteIndex, [Optional, DefaultParameterValue(0)] int NoteLine)
     {
@@ -318,11 +315,9 @@ public partial class XML
 
     public bool Add_SpecifiedLineTradeSettlement_AdditionalReferencedDocument(int PositionNO, string TypeCode, string IssuerAssignedID = "", string ReferenceTypeCode = "") => AddTo(PositionNO, t => t.Settlement.AdditionalReferencedDocuments, new() { TypeCode = TypeCode, IssuerAssignedID = IssuerAssignedID, ReferenceTypeCode = ReferenceTypeCode }) >= 0;
 
-    public XmlElement get_SpecifiedTradeProduct(XmlDocument xmlDoc, iXML.TradeItem TradeItem)
+    public XmlElement get_SpecifiedTradeProduct(XmlDocument xmlDoc, iXML.TradeItem TradeItem) => LinePart(xmlDoc, "ram:SpecifiedTradeProduct", TradeItem, (e, line) =>
     {
-        XmlElement e = LinePart(xmlDoc, "ram:SpecifiedTradeProduct", TradeItem);
-        if (e == null) return null;
-        iXML.TradeProduct p = TradeItem.Product;
+        iXML.TradeProduct p = line.Product;
         Val(e, "ram:GlobalID", p.GlobalID, "schemeID", p.GlobalIDScheme);
         Val(e, "ram:SellerAssignedID", p.SellerAssignedID);
         Val(e, "ram:BuyerAssignedID", p.BuyerAssignedID);
@@ -344,14 +339,11 @@ public partial class XML
             Val(ke, "ram:ClassName", k.ClassName);
         }
         if (p.OriginCountry != "") Val(Add(e, "ram:OriginTradeCountry"), "ram:ID", p.OriginCountry);
-        return e;
-    }
+    });
 
-    public XmlElement get_SpecifiedSupplyChainTradeSettlement(XmlDocument xmlDoc, iXML.TradeItem TradeItem)
+    public XmlElement get_SpecifiedSupplyChainTradeSettlement(XmlDocument xmlDoc, iXML.TradeItem TradeItem) => LinePart(xmlDoc, "ram:SpecifiedLineTradeSettlement", TradeItem, (e, line) =>
     {
-        XmlElement e = LinePart(xmlDoc, "ram:SpecifiedLineTradeSettlement", TradeItem);
-        if (e == null) return null;
-        iXML.TradeItemSettlement s = TradeItem.Settlement;
+        iXML.TradeItemSettlement s = line.Settlement;
         foreach (iXML.Trade_Tax t in s.Taxes) AddTax(e, "ram:ApplicableTradeTax", t);
         AddPeriod(e, "ram:BillingSpecifiedPeriod", s.BillingPeriod);
         foreach (iXML.AppliedTradeAllowanceCharge a in s.AllowanceCharges) AddAllowanceCharge(e, "ram:SpecifiedTradeAllowanceCharge", a);
@@ -360,43 +352,31 @@ public partial class XML
         foreach (iXML.DeliveryNoteReferencedDocument d in s.AdditionalReferencedDocuments) AddDocument(e, "ram:AdditionalReferencedDocument", d);
         foreach (iXML.TradeAccountingAccount a in s.ReceivableAccounts)
             AddGroup(e, "ram:ReceivableSpecifiedTradeAccountingAccount", "ram:ID", a.ID, "ram:TypeCode", a.TypeCode);
-        return e;
-    }
+    });
 
-    public XmlElement get_SpecifiedSupplyChainTradeDelivery(XmlDocument xmlDoc, iXML.TradeItem TradeItem, [Optional, DefaultParameterValue(-1)] int ItemNo)
+    public XmlElement get_SpecifiedSupplyChainTradeDelivery(XmlDocument xmlDoc, iXML.TradeItem TradeItem, [Optional, DefaultParameterValue(-1)] int ItemNo) => LinePart(xmlDoc, "ram:SpecifiedLineTradeDelivery", TradeItem ?? LineItem(ItemNo), (e, line) =>
     {
-        TradeItem ??= LineItem(ItemNo);
-        XmlElement e = LinePart(xmlDoc, "ram:SpecifiedLineTradeDelivery", TradeItem);
-        if (e == null) return null;
-        iXML.TradeDelivery d = TradeItem.Delivery;
+        iXML.TradeDelivery d = line.Delivery;
         Val(e, "ram:BilledQuantity", d.BilledQuantity, "unitCode", d.BilledQuantityUnitCode);
         AddParty(e, "ram:ShipToTradeParty", d.ShipTo);
         if (d.ActualDeliveryDate.DateTimeString != "") AddDate(Add(e, "ram:ActualDeliverySupplyChainEvent"), "ram:OccurrenceDateTime", d.ActualDeliveryDate);
         AddDocument(e, "ram:DeliveryNoteReferencedDocument", d.DeliveryNoteReferencedDocument);
-        return e;
-    }
+    });
 
-    public XmlElement get_SpecifiedSupplyChainTradeAgreement(XmlDocument xmlDoc, iXML.TradeItem TradeItem, [Optional, DefaultParameterValue(-1L)] long ItemNo)
+    public XmlElement get_SpecifiedSupplyChainTradeAgreement(XmlDocument xmlDoc, iXML.TradeItem TradeItem, [Optional, DefaultParameterValue(-1L)] long ItemNo) => LinePart(xmlDoc, "ram:SpecifiedLineTradeAgreement", TradeItem ?? LineItem(ItemNo), (e, line) =>
     {
-        TradeItem ??= LineItem(ItemNo);
-        XmlElement e = LinePart(xmlDoc, "ram:SpecifiedLineTradeAgreement", TradeItem);
-        if (e == null) return null;
-        iXML.TradeAgreement a = TradeItem.Agreement;
+        iXML.TradeAgreement a = line.Agreement;
         AddDocument(e, "ram:BuyerOrderReferencedDocument", a.BuyerOrderReferencedDocument);
         AddDocument(e, "ram:AdditionalReferencedDocument", a.ReferencedDocument);
         AddPrice(e, "ram:GrossPriceProductTradePrice", a.GrossPrice);
         AddPrice(e, "ram:NetPriceProductTradePrice", a.NetPrice);
-        return e;
-    }
+    });
 
-    public XmlElement get_AssociatedDocumentLineDocument(XmlDocument xmlDoc, iXML.TradeItem TradeItem)
+    public XmlElement get_AssociatedDocumentLineDocument(XmlDocument xmlDoc, iXML.TradeItem TradeItem) => LinePart(xmlDoc, "ram:AssociatedDocumentLineDocument", TradeItem, (e, line) =>
     {
-        XmlElement e = LinePart(xmlDoc, "ram:AssociatedDocumentLineDocument", TradeItem);
-        if (e == null) return null;
-        Val(e, "ram:LineID", TradeItem.LineID);
-        foreach (iXML.TradeItemNote n in TradeItem.Notes) AddNote(e, n);
-        return e;
-    }
+        Val(e, "ram:LineID", line.LineID);
+        foreach (iXML.TradeItemNote n in line.Notes) AddNote(e, n);
+    });
 
     // ---------------------------------------------------------------- helpers
 
@@ -429,12 +409,13 @@ public partial class XML
 
     static string[] NoteLines(iXML.TradeItemNote note) => note?.Content.Replace("\r\n", "\n").Split('\n');
 
-    /// <summary>A part of a line, made in xmlDoc for the caller to place; null with LastError without document or line.</summary>
-    XmlElement LinePart(XmlDocument xmlDoc, string name, iXML.TradeItem TradeItem)
+    /// <summary>A part of a line, made in xmlDoc and filled with the line for the caller to place; null with LastError without document or line.</summary>
+    XmlElement LinePart(XmlDocument xmlDoc, string name, iXML.TradeItem TradeItem, Action<XmlElement, iXML.TradeItem> fill)
     {
-        if (xmlDoc != null && TradeItem != null) return xmlDoc.CreateElement(name, RAM);
-        LastError = "A line part needs an XmlDocument and a line item.";
-        return null;
+        XmlElement e = xmlDoc != null && TradeItem != null ? xmlDoc.CreateElement(name, RAM) : null;
+        if (e == null) LastError = "A line part needs an XmlDocument and a line item.";
+        else fill(e, TradeItem);
+        return e;
     }
 
     static void AddPrice(XmlNode parent, string name, iXML.TradePrice p)

@@ -20,25 +20,14 @@ public partial class XML
         DueDate = t.DueDate.DateTimeString;
     }
 
-    public void WriteTotals(string NettoTotal, string Total, string DuePayable, string TaxableTotal = "0.00", string TaxTotal = "0.00", string DiscountTotal = "0.00", string Prepaid = "0.00", string RoundingAmount = "0.00", string ChargeTotal = "0.00")
-    {
-        // In the order of iXML.SummationType.
-        Inv.Totals = new[] { NettoTotal, ChargeTotal, DiscountTotal, TaxableTotal, TaxTotal, RoundingAmount, Total, Prepaid, DuePayable };
-    }
+    // In the order of iXML.SummationType.
+    public void WriteTotals(string NettoTotal, string Total, string DuePayable, string TaxableTotal = "0.00", string TaxTotal = "0.00", string DiscountTotal = "0.00", string Prepaid = "0.00", string RoundingAmount = "0.00", string ChargeTotal = "0.00") => Inv.Totals = new[] { NettoTotal, ChargeTotal, DiscountTotal, TaxableTotal, TaxTotal, RoundingAmount, Total, Prepaid, DuePayable };
 
     public void getTotals(ref string NettoTotal, [Optional, DefaultParameterValue("0.00")] ref string Total, [Optional, DefaultParameterValue("0.00")] ref string DuePayable, [Optional, DefaultParameterValue("0.00")] ref string TaxableTotal, [Optional, DefaultParameterValue("0.00")] ref string TaxTotal, [Optional, DefaultParameterValue("0.00")] ref string DiscountTotal, [Optional, DefaultParameterValue("0.00")] ref string Prepaid, [Optional, DefaultParameterValue("0.00")] ref string RoundingAmount, [Optional, DefaultParameterValue("0.00")] ref string ChargeTotal, [Optional, DefaultParameterValue("")] ref string Currency)
     {
         iXML.ZUGFeRD inv = Inv;
         string[] t = inv.Totals;
-        NettoTotal = t[0];
-        ChargeTotal = t[1];
-        DiscountTotal = t[2];
-        TaxableTotal = t[3];
-        TaxTotal = t[4];
-        RoundingAmount = t[5];
-        Total = t[6];
-        Prepaid = t[7];
-        DuePayable = t[8];
+        (NettoTotal, ChargeTotal, DiscountTotal, TaxableTotal, TaxTotal, RoundingAmount, Total, Prepaid, DuePayable) = (t[0], t[1], t[2], t[3], t[4], t[5], t[6], t[7], t[8]);
         Currency = Array.Find(inv.TotalCurrencies, c => !string.IsNullOrEmpty(c)) ?? inv.Currency;
     }
 
@@ -237,19 +226,11 @@ public partial class XML
 
     public void SetActualDeliveryDate(string OccurrenceDateTime, string Format = "102") => Set_Actual_DeliveryDate(OccurrenceDateTime, Format);
 
-    public void GetActualDeliveryDate(ref string OccurrenceDateTime, [Optional, DefaultParameterValue("102")] ref string Format)
-    {
-        OccurrenceDateTime = Inv.DeliveryDate.DateTimeString;
-        Format = Inv.DeliveryDate.Format;
-    }
+    public void GetActualDeliveryDate(ref string OccurrenceDateTime, [Optional, DefaultParameterValue("102")] ref string Format) => (OccurrenceDateTime, Format) = (Inv.DeliveryDate.DateTimeString, Inv.DeliveryDate.Format);
 
     public void SetCompleteDate(string CompleteDateTime, string Format = "102") => Inv.CompleteDate = Date(CompleteDateTime, Format);
 
-    public void GetCompleteDate(ref string CompleteDateTime, [Optional, DefaultParameterValue("102")] ref string Format)
-    {
-        CompleteDateTime = Inv.CompleteDate.DateTimeString;
-        Format = Inv.CompleteDate.Format;
-    }
+    public void GetCompleteDate(ref string CompleteDateTime, [Optional, DefaultParameterValue("102")] ref string Format) => (CompleteDateTime, Format) = (Inv.CompleteDate.DateTimeString, Inv.CompleteDate.Format);
 
     // ---------------------------------------------------------------- items and values
 
@@ -276,10 +257,7 @@ public partial class XML
     /// <summary>The element of a payment means that holds the creditor's or debtor's account or bank.</summary>
     static string AccountElement(bool creditor, bool bank) => "ram:" + (creditor ? "Payee" : "Payer") + (bank ? "Specified" : "Party") + (creditor ? "Creditor" : "Debtor") + (bank ? "FinancialInstitution" : "FinancialAccount");
 
-    partial void WritePaymentReferences(XmlElement settlement, iXML.ZUGFeRD inv)
-    {
-        Val(settlement, "ram:CreditorReferenceID", inv.CreditorReferenceID, "schemeAgencyID", inv.CreditorReferenceAgencyID);
-    }
+    partial void WritePaymentReferences(XmlElement settlement, iXML.ZUGFeRD inv) => Val(settlement, "ram:CreditorReferenceID", inv.CreditorReferenceID, "schemeAgencyID", inv.CreditorReferenceAgencyID);
 
     partial void WriteDeliveryEvents(XmlElement delivery, iXML.ZUGFeRD inv)
     {
