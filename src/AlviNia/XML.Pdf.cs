@@ -148,8 +148,8 @@ public partial class XML
 
     public bool LoadPDF2Mem(string PDFFilePath, string OwnwerPass = "", string LicenseKey = "")
     {
-        List<iXML.PDFAttachment> list = Attempt(null, () => PdfFile.Attachments(File.ReadAllBytes(PDFFilePath), OwnwerPass));
-        loadedAttachments = list ?? loadedAttachments;
+        iXML.PDFAttachment[] list = get_PDFAttachments(PDFFilePath, OwnwerPass);
+        loadedAttachments = list?.ToList() ?? loadedAttachments;
         return list != null;
     }
 

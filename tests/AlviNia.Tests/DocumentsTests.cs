@@ -1,5 +1,4 @@
 using System;
-using System.Diagnostics;
 using System.IO;
 using System.IO.Compression;
 using System.Linq;
@@ -16,8 +15,7 @@ public class DocumentsTests
     string template = "", pdf, printer = "", title = "";
     static readonly string[] Values = { "RE-7", "Muster", "Widget", "Gadget" };
 
-    static string Text(string pdf, int page = 0) => Process.Start(new ProcessStartInfo("pdftotext", (page > 0 ? $"-f {page} -l {page} " : "") + pdf + " -")
-        { UseShellExecute = false, RedirectStandardOutput = true }).StandardOutput.ReadToEnd();
+    static string Text(string pdf, int page = 0) => SigningTests.Run("pdftotext", (page > 0 ? $"-f {page} -l {page} " : "") + pdf + " -");
 
     string Docx(bool comma)
     {

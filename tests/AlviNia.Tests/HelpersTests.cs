@@ -1,6 +1,5 @@
 using System;
 using System.IO;
-using System.Reflection;
 using System.Runtime.Serialization.Formatters.Binary;
 using System.Security.Cryptography.X509Certificates;
 using System.Security.Cryptography.Xml;
@@ -77,7 +76,7 @@ public class HelpersTests
     [Fact]
     public void SerializedObjectKeepsItsInvoice()
     {
-        typeof(XML).GetField("Invoice", BindingFlags.NonPublic | BindingFlags.Instance).SetValue(x, new iXML.ZUGFeRD());
+        x.CreateInvoice("R-1");
         var f = new BinaryFormatter();
         Func<object, MemoryStream> save = o => { var m = new MemoryStream(); f.Serialize(m, o); m.Position = 0; return m; };
         var ms = save(x);

@@ -25,7 +25,7 @@ public class SigningTests
     /// <summary>A test certificate made in dir (c.pfx, password p) goes with its key into the store Mono uses, below the ApplicationData folder; its serial.</summary>
     internal static string TestCert(string dir) => Run("bash", $"'{AppDomain.CurrentDomain.BaseDirectory}/../../../../testcert.sh' '{dir}' '{Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData)}'").Trim();
 
-    static string Run(string file, string args) => Process.Start(new ProcessStartInfo(file, args) { UseShellExecute = false, RedirectStandardOutput = true }).StandardOutput.ReadToEnd();
+    internal static string Run(string file, string args) => Process.Start(new ProcessStartInfo(file, args) { UseShellExecute = false, RedirectStandardOutput = true }).StandardOutput.ReadToEnd();
 
     bool SignXml(string input, string serial, string output = "") => xml.SignPDF(input, "", serial, OutputPDFPath: output, StopIfCertNotFound: true, LastErrorSTR: ref error, CertificateEmailAddress: ref mail, Usedx509: ref used);
 
