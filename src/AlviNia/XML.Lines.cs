@@ -299,16 +299,13 @@ public partial class XML
     {
         // ID is the index of the document on the line, as Add_SpecifiedLineTradeSettlement_AdditionalReferencedDocument counts them.
         iXML.DeliveryNoteReferencedDocument d = GetFrom(PositionNO, t => t.Settlement.AdditionalReferencedDocuments, ID, "additional referenced document") ?? new();
-        TypeCode = d.TypeCode;
-        IssuerAssignedID = d.IssuerAssignedID;
-        ReferenceTypeCode = d.ReferenceTypeCode;
+        (TypeCode, IssuerAssignedID, ReferenceTypeCode) = (d.TypeCode, d.IssuerAssignedID, d.ReferenceTypeCode);
     }
 
     public void Get_SpecifiedLineTradeSettlement_ReceivableSpecifiedTradeAccountingAccount(int PositionNO, int ItemNo, ref string ID, [Optional, DefaultParameterValue("")] ref string TypeCode)
     {
         iXML.TradeAccountingAccount a = GetFrom(PositionNO, t => t.Settlement.ReceivableAccounts, ItemNo, "accounting account") ?? new();
-        ID = a.ID;
-        TypeCode = a.TypeCode;
+        (ID, TypeCode) = (a.ID, a.TypeCode);
     }
 
     public bool Add_SpecifiedLineTradeSettlement_ReceivableSpecifiedTradeAccountingAccount(int PositionNO, string ID, string TypeCode = "") => AddTo(PositionNO, t => t.Settlement.ReceivableAccounts, new() { ID = ID, TypeCode = TypeCode }) >= 0;

@@ -46,7 +46,7 @@ public partial class XML
 
     public string ExtractXML(string InvoicePath)
     {
-        byte[] xml = Attempt<byte[]>(null, () => PdfFile.InvoiceXml(File.ReadAllBytes(InvoicePath)));
+        byte[] xml = Attempt(null, () => PdfFile.InvoiceXml(File.ReadAllBytes(InvoicePath)));
         return xml == null ? "" : new StreamReader(new MemoryStream(xml)).ReadToEnd();
     }
 
@@ -65,10 +65,7 @@ public partial class XML
         string xmp = get_PDFMetaData_STR(InputPDF);
         string[] fx = xmp == "" ? null : Attempt(null, () => PdfFile.FacturX(xmp) ?? throw new InvalidDataException("The XMP holds no Factur-X values."));
         if (fx == null) return false;
-        ZUGFeRD_DocumentType = fx[0];
-        ZUGFeRD_FileName = fx[1];
-        ZUGFeRD_Version = fx[2];
-        ZUGFeRD_Level = fx[3];
+        (ZUGFeRD_DocumentType, ZUGFeRD_FileName, ZUGFeRD_Version, ZUGFeRD_Level) = (fx[0], fx[1], fx[2], fx[3]);
         XMLMetaDataSTR = xmp;
         return true;
     }
@@ -86,7 +83,7 @@ public partial class XML
 
     public byte[] GetZUGFeRD_XMLfromPDF(string InputPDF, [Optional, DefaultParameterValue("")] string Licensekey, [Optional, DefaultParameterValue(0)] ref int DataLenght)
     {
-        byte[] xml = Attempt<byte[]>(null, () => PdfFile.InvoiceXml(File.ReadAllBytes(InputPDF)));
+        byte[] xml = Attempt(null, () => PdfFile.InvoiceXml(File.ReadAllBytes(InputPDF)));
         DataLenght = xml?.Length ?? 0;
         return xml;
     }

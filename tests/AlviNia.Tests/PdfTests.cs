@@ -1,4 +1,3 @@
-using System;
 using System.IO;
 using PdfSharp.Pdf;
 using Xunit;
@@ -7,7 +6,7 @@ namespace AlviNia.Tests;
 
 public class PdfTests
 {
-    readonly string dir = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "PdfTests" + Guid.NewGuid())).FullName + "/";
+    readonly string dir = Directory.CreateDirectory(Path.GetTempPath() + Path.GetRandomFileName()).FullName + "/";
     readonly XML x = new();
 
     string Write(string name, string text)
