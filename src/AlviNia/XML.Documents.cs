@@ -141,8 +141,7 @@ public partial class XML
             {
                 DocxTemplatePath = Path.Combine(TempFolder, "InvoiceTemplate.docx");
                 using (Stream s = typeof(XML).Assembly.GetManifestResourceStream("AlviNia.InvoiceTemplate.docx"))
-                using (FileStream f = File.Create(DocxTemplatePath))
-                    s.CopyTo(f);
+                    File.WriteAllBytes(DocxTemplatePath, PdfFile.Bytes(s));
             }
             if (string.IsNullOrEmpty(OutputDocPath)) OutputDocPath = Path.ChangeExtension(XMLPath, ".docx");
             if (!DoOverWrite && File.Exists(OutputDocPath)) throw new IOException("File exists: " + OutputDocPath);

@@ -248,8 +248,7 @@ public partial class XML
             return false;
         }
         XmlElement signature = null;
-        byte[] bytes = SignXML(XMLInputPath, CertHash, ref signature, LicenseKey);
-        return bytes != null && WriteAllBytes(XMLOutPutPath, bytes);
+        return SignXML(XMLInputPath, CertHash, ref signature, LicenseKey) is byte[] bytes && WriteAllBytes(XMLOutPutPath, bytes);
     }
 
     public string get_DateFormat(string DateSTR, string DateFormatSTR = "102")

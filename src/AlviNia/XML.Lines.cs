@@ -205,11 +205,7 @@ public partial class XML
     public int AddProduct_Basic(string BilledQuantity, string QuantityUnit, string ProductName, string ProductDescription = "", string GrossPrice = "", string NetPrice = "", string NetPriceBasisQuantity = "", string CurrencyID = "") => AddProduct_Comfort("", "", "", BilledQuantity, QuantityUnit, ProductName, ProductDescription, GrossPrice, CurrencyID, "", "", false, "", "", "",
         NetPrice, CurrencyID, NetPriceBasisQuantity, QuantityUnit, "", "", "", "", "", "");
 
-    public string get_TradeItemNoteLine(int TradeItemIndex, [Optional, DefaultParameterValue(0)] int NoteIndex, [Optional, DefaultParameterValue(0)] int NoteLine)
-    {
-        string[] lines = get_TradeItemNotes(TradeItemIndex, NoteIndex);
-        return lines == null ? "" : Item(lines, NoteLine, "note line") ?? "";
-    }
+    public string get_TradeItemNoteLine(int TradeItemIndex, [Optional, DefaultParameterValue(0)] int NoteIndex, [Optional, DefaultParameterValue(0)] int NoteLine) => get_TradeItemNotes(TradeItemIndex, NoteIndex) is string[] lines ? Item(lines, NoteLine, "note line") ?? "" : "";
 
     public void set_TradeItemNoteLine(int TradeItemIndex, [Optional, DefaultParameterValue(0)] int NoteIndex, [Optional, DefaultParameterValue(0)] int NoteLine, string value)
     {
@@ -250,12 +246,8 @@ public partial class XML
 
     public void setActualDeliveryDateItem(int Position, string DeliveryDateTimeString, string DeliveryDateFormat = "102") => set_ActualDeliveryDateItem(Position, Date(DeliveryDateTimeString, DeliveryDateFormat));
 
-    public InvoiceTradeItems.InvoiceTradeItem get_Invoice_TradeItem(int Index)
-    {
-        // A plain TradeItem put in the list is replaced by an InvoiceTradeItem sharing its parts.
-        iXML.TradeItem t = LineItem(Index);
-        return t == null ? null : (InvoiceTradeItems.InvoiceTradeItem)(Invoice.TradeItems[Index] = InvoiceTradeItems.InvoiceTradeItem.Of(t));
-    }
+    // A plain TradeItem put in the list is replaced by an InvoiceTradeItem sharing its parts.
+    public InvoiceTradeItems.InvoiceTradeItem get_Invoice_TradeItem(int Index) => LineItem(Index) is iXML.TradeItem t ? (InvoiceTradeItems.InvoiceTradeItem)(Invoice.TradeItems[Index] = InvoiceTradeItems.InvoiceTradeItem.Of(t)) : null;
 
     public void set_Invoice_TradeItem(int Index, InvoiceTradeItems.InvoiceTradeItem value) => set_Trade_Item(Index, value);
 
@@ -390,11 +382,7 @@ public partial class XML
     }
 
     /// <summary>Entry Entry of a list of line Index, or null with LastError.</summary>
-    T GetFrom<T>(long Index, Func<iXML.TradeItem, List<T>> list, long Entry, string what) where T : class
-    {
-        iXML.TradeItem t = LineItem(Index);
-        return t == null ? null : Item(list(t), Entry, what);
-    }
+    T GetFrom<T>(long Index, Func<iXML.TradeItem, List<T>> list, long Entry, string what) where T : class => LineItem(Index) is iXML.TradeItem t ? Item(list(t), Entry, what) : null;
 
     /// <summary>The line's last allowance or charge; a new allowance when it has none.</summary>
     iXML.AppliedTradeAllowanceCharge LastAllowanceCharge(int Itemno)

@@ -44,11 +44,7 @@ public partial class XML
         return null;
     }
 
-    public string ExtractXML(string InvoicePath)
-    {
-        byte[] xml = Attempt(null, () => PdfFile.InvoiceXml(File.ReadAllBytes(InvoicePath)));
-        return xml == null ? "" : new StreamReader(new MemoryStream(xml)).ReadToEnd();
-    }
+    public string ExtractXML(string InvoicePath) => Attempt(null, () => PdfFile.InvoiceXml(File.ReadAllBytes(InvoicePath))) is byte[] xml ? new StreamReader(new MemoryStream(xml)).ReadToEnd() : "";
 
     public void AddFile2Attach(string FilePath) => filesToAttach.Add(FilePath);
 
