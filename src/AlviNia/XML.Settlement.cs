@@ -128,8 +128,7 @@ public partial class XML
 
     public void GetSpecifiedAdvancePaymentTax(int index, int TaxIndex, ref string CalculatedAmount, [Optional, DefaultParameterValue("")] ref string TypeCode, [Optional, DefaultParameterValue("")] ref string ExemptionReason, [Optional, DefaultParameterValue("")] ref string CategoryCode, [Optional, DefaultParameterValue("")] ref string RateApplicablePercent)
     {
-        iXML.AdvancePayment p = Advance(index);
-        iXML.Trade_Tax t = (p == null ? null : Item(p.Taxes, TaxIndex, "tax of advance payment " + index)) ?? new() { TypeCode = "" };
+        iXML.Trade_Tax t = (Advance(index) is iXML.AdvancePayment p ? Item(p.Taxes, TaxIndex, "tax of advance payment " + index) : null) ?? new() { TypeCode = "" };
         CalculatedAmount = t.CalculatedAmount;
         TypeCode = t.TypeCode;
         ExemptionReason = t.ExemptionReason;
@@ -177,8 +176,7 @@ public partial class XML
 
     public void GetTradeAllowanceChargeTax(int Item, int TaxItem, ref string TaxRate, ref string CategoryCode, ref string TypeCode, ref string TaxReason, ref string CalculatedAmount)
     {
-        iXML.TradeAllowanceCharge a = Charge(Item);
-        iXML.Trade_Tax t = (a == null ? null : this.Item(a.Taxes, TaxItem, "tax of allowance or charge " + Item)) ?? new() { TypeCode = "" };
+        iXML.Trade_Tax t = (Charge(Item) is iXML.TradeAllowanceCharge a ? this.Item(a.Taxes, TaxItem, "tax of allowance or charge " + Item) : null) ?? new() { TypeCode = "" };
         TaxRate = t.RateApplicablePercent;
         CategoryCode = t.CategoryCode;
         TypeCode = t.TypeCode;

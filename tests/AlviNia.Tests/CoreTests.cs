@@ -49,14 +49,14 @@ public class CoreTests
         string scheme = "";
         Assert.Equal("sam@seller.example", y.get_URIUniversalCommunication(true, ref scheme));
         Assert.Equal("EM", scheme);
-        string name = "", post = "", city = "", street = "", street2 = "", country = "", id = "", vat = "", leitweg = "", street3 = "", gid = "", gscheme = "";
-        y.GetShipToTradeParty(ref name, ref post, ref city, ref street, ref street2, ref country, ref id, ref vat, ref leitweg, ref street3, ref gid, ref gscheme);
+        string name = "", city = "", id = "", vat = "", gid = "", gscheme = "", e = "";
+        y.GetShipToTradeParty(ref name, ref e, ref city, ref e, ref e, ref e, ref id, ref vat, ref e, ref e, ref gid, ref gscheme);
         Assert.Equal(new[] { "Depot", "Hamburg", "LOC-1", "4000001000012", "0088" }, new[] { name, city, id, gid, gscheme });
         string content = "", contentCode = "", subject = "";
         y.getDocumentNote(1, ref content, ref contentCode, ref subject);
         Assert.Equal("Second note", content);
         Assert.Equal("AAI", subject);
-        string pid = "", region = "", pcity = "", e = "";
+        string pid = "", region = "", pcity = "";
         y.GetPayeeTradeParty(ref pid, ref e, ref e, ref name, ref e, ref vat, ref e, ref e, ref e, ref e, ref e, ref e, ref e, ref e, ref e, ref pcity, ref e, ref region);
         Assert.Equal(new[] { "P-1", "Payee Bank", "DE111", "Frankfurt", "Hessen" }, new[] { pid, name, vat, pcity, region });
     }
