@@ -55,12 +55,7 @@ public partial class XML
     public void getItemSpecifiedTradeAllowanceCharge(int ItemIndex, int ChargeIndex, ref bool isCharge, [Optional, DefaultParameterValue("")] ref string CalculationPercent, [Optional, DefaultParameterValue("")] ref string BasisAmount, [Optional, DefaultParameterValue("")] ref string ActualAmount, [Optional, DefaultParameterValue("")] ref string ReasonCode, [Optional, DefaultParameterValue("")] ref string Reason)
     {
         iXML.AppliedTradeAllowanceCharge a = get_Trade_ItemAllowance(ItemIndex, ChargeIndex) ?? new();
-        isCharge = a.ChargeIndicator;
-        CalculationPercent = a.CalculationPercent;
-        BasisAmount = a.BasisAmount;
-        ActualAmount = a.ActualAmount;
-        ReasonCode = a.ReasonCode;
-        Reason = a.Reason;
+        (isCharge, CalculationPercent, BasisAmount, ActualAmount, ReasonCode, Reason) = (a.ChargeIndicator, a.CalculationPercent, a.BasisAmount, a.ActualAmount, a.ReasonCode, a.Reason);
     }
 
     public int addItemSpecifiedTradeAllowanceCharge(int ItemIndex, bool isCharge, string CalculationPercent, string BasisAmount, string ActualAmount, string ReasonCode, string Reason) => AddTo(ItemIndex, t => t.Settlement.AllowanceCharges, new iXML.TradeAllowanceCharge { ChargeIndicator = isCharge, CalculationPercent = CalculationPercent, BasisAmount = BasisAmount, ActualAmount = ActualAmount, ReasonCode = ReasonCode, Reason = Reason });
@@ -164,12 +159,7 @@ public partial class XML
     public void GetItemTradeTax(int ItemIndex, ref string RateApplicablePercent, ref string CategoryCode, [Optional, DefaultParameterValue("")] ref string Reason, [Optional, DefaultParameterValue("")] ref string ExemptionReasonCode, [Optional, DefaultParameterValue("")] ref string CalculatedAmount, [Optional, DefaultParameterValue("")] ref string TypeCode)
     {
         iXML.Trade_Tax t = get_Trade_ItemTradeTax(ItemIndex) ?? new() { TypeCode = "" };
-        RateApplicablePercent = t.RateApplicablePercent;
-        CategoryCode = t.CategoryCode;
-        Reason = t.ExemptionReason;
-        ExemptionReasonCode = t.ExemptionReasonCode;
-        CalculatedAmount = t.CalculatedAmount;
-        TypeCode = t.TypeCode;
+        (RateApplicablePercent, CategoryCode, Reason, ExemptionReasonCode, CalculatedAmount, TypeCode) = (t.RateApplicablePercent, t.CategoryCode, t.ExemptionReason, t.ExemptionReasonCode, t.CalculatedAmount, t.TypeCode);
     }
 
     public void AddItemAllowancePercent(int Itemno, string AllowancePercent) => LastAllowanceCharge(Itemno)?.CalculationPercent = AllowancePercent;
@@ -264,11 +254,7 @@ public partial class XML
     public void getApplicableProductCharacteristics(int ProductIndex, int CharacteristicsIndex, ref string Description, ref string Value, [Optional, DefaultParameterValue("")] ref string TypeCode, [Optional, DefaultParameterValue("")] ref string ValueMeasure, [Optional, DefaultParameterValue("")] ref string ValueMeasureUnitCode)
     {
         iXML.ProductCharacteristic c = GetFrom(ProductIndex, t => t.Product.Characteristics, CharacteristicsIndex, "product characteristic") ?? new();
-        Description = c.Description;
-        Value = c.Value;
-        TypeCode = c.TypeCode;
-        ValueMeasure = c.ValueMeasure;
-        ValueMeasureUnitCode = c.ValueMeasureUnitCode;
+        (Description, Value, TypeCode, ValueMeasure, ValueMeasureUnitCode) = (c.Description, c.Value, c.TypeCode, c.ValueMeasure, c.ValueMeasureUnitCode);
     }
 
     public int addApplicableProductCharacteristics(int ProductIndex, string Description, string Value, string TypeCode = "", string ValueMeasure = "", string ValueMeasureUnitCode = "") => AddTo(ProductIndex, t => t.Product.Characteristics, new() { Description = Description, Value = Value, TypeCode = TypeCode, ValueMeasure = ValueMeasure, ValueMeasureUnitCode = ValueMeasureUnitCode });

@@ -91,11 +91,7 @@ public partial class XML
     {
         // TypeCode is an input of the interface, so the charge's tax type cannot be given back here.
         iXML.LogisticsServiceCharge c = Item(Inv.LogisticsCharges, Index, "logistics service charge") ?? new();
-        Description = c.Description;
-        AppliedAmount = c.AppliedAmount;
-        AppliedAmountCurrencyID = c.AppliedAmountCurrencyID;
-        CategoryCode = c.Tax.CategoryCode;
-        ApplicablePercent = c.Tax.RateApplicablePercent;
+        (Description, AppliedAmount, AppliedAmountCurrencyID, CategoryCode, ApplicablePercent) = (c.Description, c.AppliedAmount, c.AppliedAmountCurrencyID, c.Tax.CategoryCode, c.Tax.RateApplicablePercent);
     }
 
     public void AddLogisticsServiceCharge(string Description, string AppliedAmount, string AppliedAmountCurrencyID, string TypeCode, string CategoryCode, string ApplicablePercent) => Inv.LogisticsCharges.Add(new() { Description = Description, AppliedAmount = AppliedAmount, AppliedAmountCurrencyID = AppliedAmountCurrencyID, Tax = new() { TypeCode = TypeCode, CategoryCode = CategoryCode, RateApplicablePercent = ApplicablePercent } });
@@ -129,11 +125,7 @@ public partial class XML
     public void GetSpecifiedAdvancePaymentTax(int index, int TaxIndex, ref string CalculatedAmount, [Optional, DefaultParameterValue("")] ref string TypeCode, [Optional, DefaultParameterValue("")] ref string ExemptionReason, [Optional, DefaultParameterValue("")] ref string CategoryCode, [Optional, DefaultParameterValue("")] ref string RateApplicablePercent)
     {
         iXML.Trade_Tax t = (Advance(index) is iXML.AdvancePayment p ? Item(p.Taxes, TaxIndex, "tax of advance payment " + index) : null) ?? new() { TypeCode = "" };
-        CalculatedAmount = t.CalculatedAmount;
-        TypeCode = t.TypeCode;
-        ExemptionReason = t.ExemptionReason;
-        CategoryCode = t.CategoryCode;
-        RateApplicablePercent = t.RateApplicablePercent;
+        (CalculatedAmount, TypeCode, ExemptionReason, CategoryCode, RateApplicablePercent) = (t.CalculatedAmount, t.TypeCode, t.ExemptionReason, t.CategoryCode, t.RateApplicablePercent);
     }
 
     public void GetSpecifiedAdvancePayment(int index, ref string PaidAmount, [Optional, DefaultParameterValue(0)] ref int TaxCount, [Optional, DefaultParameterValue("")] ref string ReceivedDate, [Optional, DefaultParameterValue("102")] ref string ReceivedDateFormat, [Optional, DefaultParameterValue("")] ref string InvoiceNumber, [Optional, DefaultParameterValue("")] ref string TypeCode, [Optional, DefaultParameterValue("")] ref string InvoiceDate, [Optional, DefaultParameterValue("")] ref string InvoiceDateFormat)
@@ -177,11 +169,7 @@ public partial class XML
     public void GetTradeAllowanceChargeTax(int Item, int TaxItem, ref string TaxRate, ref string CategoryCode, ref string TypeCode, ref string TaxReason, ref string CalculatedAmount)
     {
         iXML.Trade_Tax t = (Charge(Item) is iXML.TradeAllowanceCharge a ? this.Item(a.Taxes, TaxItem, "tax of allowance or charge " + Item) : null) ?? new() { TypeCode = "" };
-        TaxRate = t.RateApplicablePercent;
-        CategoryCode = t.CategoryCode;
-        TypeCode = t.TypeCode;
-        TaxReason = t.ExemptionReason;
-        CalculatedAmount = t.CalculatedAmount;
+        (TaxRate, CategoryCode, TypeCode, TaxReason, CalculatedAmount) = (t.RateApplicablePercent, t.CategoryCode, t.TypeCode, t.ExemptionReason, t.CalculatedAmount);
     }
 
     public iXML.TradeAllowanceCharge get_TradeAllowanceChargeItem(int Item) => Charge(Item);
