@@ -55,12 +55,7 @@ public partial class XML
     public void getItemSpecifiedTradeAllowanceCharge(int ItemIndex, int ChargeIndex, ref bool isCharge, [Optional, DefaultParameterValue("")] ref string CalculationPercent, [Optional, DefaultParameterValue("")] ref string BasisAmount, [Optional, DefaultParameterValue("")] ref string ActualAmount, [Optional, DefaultParameterValue("")] ref string ReasonCode, [Optional, DefaultParameterValue("")] ref string Reason)
     {
         iXML.AppliedTradeAllowanceCharge a = get_Trade_ItemAllowance(ItemIndex, ChargeIndex) ?? new();
-        isCharge = a.ChargeIndicator;
-        CalculationPercent = a.CalculationPercent;
-        BasisAmount = a.BasisAmount;
-        ActualAmount = a.ActualAmount;
-        ReasonCode = a.ReasonCode;
-        Reason = a.Reason;
+        (isCharge, CalculationPercent, BasisAmount, ActualAmount, ReasonCode, Reason) = (a.ChargeIndicator, a.CalculationPercent, a.BasisAmount, a.ActualAmount, a.ReasonCode, a.Reason);
     }
 
     public int addItemSpecifiedTradeAllowanceCharge(int ItemIndex, bool isCharge, string CalculationPercent, string BasisAmount, string ActualAmount, string ReasonCode, string Reason) => AddTo(ItemIndex, t => t.Settlement.AllowanceCharges, new iXML.TradeAllowanceCharge { ChargeIndicator = isCharge, CalculationPercent = CalculationPercent, BasisAmount = BasisAmount, ActualAmount = ActualAmount, ReasonCode = ReasonCode, Reason = Reason });
@@ -164,12 +159,7 @@ public partial class XML
     public void GetItemTradeTax(int ItemIndex, ref string RateApplicablePercent, ref string CategoryCode, [Optional, DefaultParameterValue("")] ref string Reason, [Optional, DefaultParameterValue("")] ref string ExemptionReasonCode, [Optional, DefaultParameterValue("")] ref string CalculatedAmount, [Optional, DefaultParameterValue("")] ref string TypeCode)
     {
         iXML.Trade_Tax t = get_Trade_ItemTradeTax(ItemIndex) ?? new() { TypeCode = "" };
-        RateApplicablePercent = t.RateApplicablePercent;
-        CategoryCode = t.CategoryCode;
-        Reason = t.ExemptionReason;
-        ExemptionReasonCode = t.ExemptionReasonCode;
-        CalculatedAmount = t.CalculatedAmount;
-        TypeCode = t.TypeCode;
+        (RateApplicablePercent, CategoryCode, Reason, ExemptionReasonCode, CalculatedAmount, TypeCode) = (t.RateApplicablePercent, t.CategoryCode, t.ExemptionReason, t.ExemptionReasonCode, t.CalculatedAmount, t.TypeCode);
     }
 
     public void AddItemAllowancePercent(int Itemno, string AllowancePercent) => LastAllowanceCharge(Itemno)?.CalculationPercent = AllowancePercent;
@@ -201,18 +191,11 @@ public partial class XML
         return Invoice.TradeItems.Count - 1;
     }
 
-    public int AddProduct_Basic(string BilledQuantity, string QuantityUnit, string ProductName, string ProductDescription = "", string GrossPrice = "", string NetPrice = "", string NetPriceBasisQuantity = "", string CurrencyID = "")
-    {
-        // The net price's basis quantity is counted in the billed unit.
-        return AddProduct_Comfort("", "", "", BilledQuantity, QuantityUnit, ProductName, ProductDescription, GrossPrice, CurrencyID, "", "", false, "", "", "",
-            NetPrice, CurrencyID, NetPriceBasisQuantity, QuantityUnit, "", "", "", "", "", "");
-    }
+    // The net price's basis quantity is counted in the billed unit.
+    public int AddProduct_Basic(string BilledQuantity, string QuantityUnit, string ProductName, string ProductDescription = "", string GrossPrice = "", string NetPrice = "", string NetPriceBasisQuantity = "", string CurrencyID = "") => AddProduct_Comfort("", "", "", BilledQuantity, QuantityUnit, ProductName, ProductDescription, GrossPrice, CurrencyID, "", "", false, "", "", "",
+        NetPrice, CurrencyID, NetPriceBasisQuantity, QuantityUnit, "", "", "", "", "", "");
 
-    public string get_TradeItemNoteLine(int TradeItemIndex, [Optional, DefaultParameterValue(0)] int NoteIndex, [Optional, DefaultParameterValue(0)] int NoteLine)
-    {
-        string[] lines = get_TradeItemNotes(TradeItemIndex, NoteIndex);
-        return lines == null ? "" : Item(lines, NoteLine, "note line") ?? "";
-    }
+    public string get_TradeItemNoteLine(int TradeItemIndex, [Optional, DefaultParameterValue(0)] int NoteIndex, [Optional, DefaultParameterValue(0)] int NoteLine) => get_TradeItemNotes(TradeItemIndex, NoteIndex) is string[] lines ? Item(lines, NoteLine, "note line") ?? "" : "";
 
     public void set_TradeItemNoteLine(int TradeItemIndex, [Optional, DefaultParameterValue(0)] int NoteIndex, [Optional, DefaultParameterValue(0)] int NoteLine, string value)
     {
@@ -253,12 +236,8 @@ public partial class XML
 
     public void setActualDeliveryDateItem(int Position, string DeliveryDateTimeString, string DeliveryDateFormat = "102") => set_ActualDeliveryDateItem(Position, Date(DeliveryDateTimeString, DeliveryDateFormat));
 
-    public InvoiceTradeItems.InvoiceTradeItem get_Invoice_TradeItem(int Index)
-    {
-        // A plain TradeItem put in the list is replaced by an InvoiceTradeItem sharing its parts.
-        iXML.TradeItem t = LineItem(Index);
-        return t == null ? null : (InvoiceTradeItems.InvoiceTradeItem)(Invoice.TradeItems[Index] = InvoiceTradeItems.InvoiceTradeItem.Of(t));
-    }
+    // A plain TradeItem put in the list is replaced by an InvoiceTradeItem sharing its parts.
+    public InvoiceTradeItems.InvoiceTradeItem get_Invoice_TradeItem(int Index) => LineItem(Index) is iXML.TradeItem t ? (InvoiceTradeItems.InvoiceTradeItem)(Invoice.TradeItems[Index] = InvoiceTradeItems.InvoiceTradeItem.Of(t)) : null;
 
     public void set_Invoice_TradeItem(int Index, InvoiceTradeItems.InvoiceTradeItem value) => set_Trade_Item(Index, value);
 
@@ -275,11 +254,7 @@ public partial class XML
     public void getApplicableProductCharacteristics(int ProductIndex, int CharacteristicsIndex, ref string Description, ref string Value, [Optional, DefaultParameterValue("")] ref string TypeCode, [Optional, DefaultParameterValue("")] ref string ValueMeasure, [Optional, DefaultParameterValue("")] ref string ValueMeasureUnitCode)
     {
         iXML.ProductCharacteristic c = GetFrom(ProductIndex, t => t.Product.Characteristics, CharacteristicsIndex, "product characteristic") ?? new();
-        Description = c.Description;
-        Value = c.Value;
-        TypeCode = c.TypeCode;
-        ValueMeasure = c.ValueMeasure;
-        ValueMeasureUnitCode = c.ValueMeasureUnitCode;
+        (Description, Value, TypeCode, ValueMeasure, ValueMeasureUnitCode) = (c.Description, c.Value, c.TypeCode, c.ValueMeasure, c.ValueMeasureUnitCode);
     }
 
     public int addApplicableProductCharacteristics(int ProductIndex, string Description, string Value, string TypeCode = "", string ValueMeasure = "", string ValueMeasureUnitCode = "") => AddTo(ProductIndex, t => t.Product.Characteristics, new() { Description = Description, Value = Value, TypeCode = TypeCode, ValueMeasure = ValueMeasure, ValueMeasureUnitCode = ValueMeasureUnitCode });
@@ -294,37 +269,30 @@ public partial class XML
     public void get_SpecifiedLineTradeSettlement_InvoiceReferencedDocument(int PositionNO, ref string IssuerAssignedID, ref string TypeCode, [Optional, DefaultParameterValue("")] ref string IssueDateTime, [Optional, DefaultParameterValue("")] ref string Document_DateFormat)
     {
         iXML.DeliveryNoteReferencedDocument d = LineItem(PositionNO)?.Settlement.InvoiceReferencedDocument ?? new();
-        IssuerAssignedID = d.IssuerAssignedID;
+        IssuerAssignedID = Out(d, ref IssueDateTime, ref Document_DateFormat);
         TypeCode = d.TypeCode;
-        IssueDateTime = d.IssueDateTime.DateTimeString;
-        Document_DateFormat = IssueDateTime == "" ? "" : d.IssueDateTime.Format;
     }
 
     public void get_SpecifiedLineTradeSettlement_AdditionalReferencedDocument(int PositionNO, int ID, ref string TypeCode, [Optional, DefaultParameterValue("")] ref string IssuerAssignedID, [Optional, DefaultParameterValue("")] ref string ReferenceTypeCode)
     {
         // ID is the index of the document on the line, as Add_SpecifiedLineTradeSettlement_AdditionalReferencedDocument counts them.
         iXML.DeliveryNoteReferencedDocument d = GetFrom(PositionNO, t => t.Settlement.AdditionalReferencedDocuments, ID, "additional referenced document") ?? new();
-        TypeCode = d.TypeCode;
-        IssuerAssignedID = d.IssuerAssignedID;
-        ReferenceTypeCode = d.ReferenceTypeCode;
+        (TypeCode, IssuerAssignedID, ReferenceTypeCode) = (d.TypeCode, d.IssuerAssignedID, d.ReferenceTypeCode);
     }
 
     public void Get_SpecifiedLineTradeSettlement_ReceivableSpecifiedTradeAccountingAccount(int PositionNO, int ItemNo, ref string ID, [Optional, DefaultParameterValue("")] ref string TypeCode)
     {
         iXML.TradeAccountingAccount a = GetFrom(PositionNO, t => t.Settlement.ReceivableAccounts, ItemNo, "accounting account") ?? new();
-        ID = a.ID;
-        TypeCode = a.TypeCode;
+        (ID, TypeCode) = (a.ID, a.TypeCode);
     }
 
     public bool Add_SpecifiedLineTradeSettlement_ReceivableSpecifiedTradeAccountingAccount(int PositionNO, string ID, string TypeCode = "") => AddTo(PositionNO, t => t.Settlement.ReceivableAccounts, new() { ID = ID, TypeCode = TypeCode }) >= 0;
 
     public bool Add_SpecifiedLineTradeSettlement_AdditionalReferencedDocument(int PositionNO, string TypeCode, string IssuerAssignedID = "", string ReferenceTypeCode = "") => AddTo(PositionNO, t => t.Settlement.AdditionalReferencedDocuments, new() { TypeCode = TypeCode, IssuerAssignedID = IssuerAssignedID, ReferenceTypeCode = ReferenceTypeCode }) >= 0;
 
-    public XmlElement get_SpecifiedTradeProduct(XmlDocument xmlDoc, iXML.TradeItem TradeItem)
+    public XmlElement get_SpecifiedTradeProduct(XmlDocument xmlDoc, iXML.TradeItem TradeItem) => LinePart(xmlDoc, "ram:SpecifiedTradeProduct", TradeItem, (e, line) =>
     {
-        XmlElement e = LinePart(xmlDoc, "ram:SpecifiedTradeProduct", TradeItem);
-        if (e == null) return null;
-        iXML.TradeProduct p = TradeItem.Product;
+        iXML.TradeProduct p = line.Product;
         Val(e, "ram:GlobalID", p.GlobalID, "schemeID", p.GlobalIDScheme);
         Val(e, "ram:SellerAssignedID", p.SellerAssignedID);
         Val(e, "ram:BuyerAssignedID", p.BuyerAssignedID);
@@ -346,14 +314,11 @@ public partial class XML
             Val(ke, "ram:ClassName", k.ClassName);
         }
         if (p.OriginCountry != "") Val(Add(e, "ram:OriginTradeCountry"), "ram:ID", p.OriginCountry);
-        return e;
-    }
+    });
 
-    public XmlElement get_SpecifiedSupplyChainTradeSettlement(XmlDocument xmlDoc, iXML.TradeItem TradeItem)
+    public XmlElement get_SpecifiedSupplyChainTradeSettlement(XmlDocument xmlDoc, iXML.TradeItem TradeItem) => LinePart(xmlDoc, "ram:SpecifiedLineTradeSettlement", TradeItem, (e, line) =>
     {
-        XmlElement e = LinePart(xmlDoc, "ram:SpecifiedLineTradeSettlement", TradeItem);
-        if (e == null) return null;
-        iXML.TradeItemSettlement s = TradeItem.Settlement;
+        iXML.TradeItemSettlement s = line.Settlement;
         foreach (iXML.Trade_Tax t in s.Taxes) AddTax(e, "ram:ApplicableTradeTax", t);
         AddPeriod(e, "ram:BillingSpecifiedPeriod", s.BillingPeriod);
         foreach (iXML.AppliedTradeAllowanceCharge a in s.AllowanceCharges) AddAllowanceCharge(e, "ram:SpecifiedTradeAllowanceCharge", a);
@@ -362,43 +327,31 @@ public partial class XML
         foreach (iXML.DeliveryNoteReferencedDocument d in s.AdditionalReferencedDocuments) AddDocument(e, "ram:AdditionalReferencedDocument", d);
         foreach (iXML.TradeAccountingAccount a in s.ReceivableAccounts)
             AddGroup(e, "ram:ReceivableSpecifiedTradeAccountingAccount", "ram:ID", a.ID, "ram:TypeCode", a.TypeCode);
-        return e;
-    }
+    });
 
-    public XmlElement get_SpecifiedSupplyChainTradeDelivery(XmlDocument xmlDoc, iXML.TradeItem TradeItem, [Optional, DefaultParameterValue(-1)] int ItemNo)
+    public XmlElement get_SpecifiedSupplyChainTradeDelivery(XmlDocument xmlDoc, iXML.TradeItem TradeItem, [Optional, DefaultParameterValue(-1)] int ItemNo) => LinePart(xmlDoc, "ram:SpecifiedLineTradeDelivery", TradeItem ?? LineItem(ItemNo), (e, line) =>
     {
-        TradeItem ??= LineItem(ItemNo);
-        XmlElement e = LinePart(xmlDoc, "ram:SpecifiedLineTradeDelivery", TradeItem);
-        if (e == null) return null;
-        iXML.TradeDelivery d = TradeItem.Delivery;
+        iXML.TradeDelivery d = line.Delivery;
         Val(e, "ram:BilledQuantity", d.BilledQuantity, "unitCode", d.BilledQuantityUnitCode);
         AddParty(e, "ram:ShipToTradeParty", d.ShipTo);
         if (d.ActualDeliveryDate.DateTimeString != "") AddDate(Add(e, "ram:ActualDeliverySupplyChainEvent"), "ram:OccurrenceDateTime", d.ActualDeliveryDate);
         AddDocument(e, "ram:DeliveryNoteReferencedDocument", d.DeliveryNoteReferencedDocument);
-        return e;
-    }
+    });
 
-    public XmlElement get_SpecifiedSupplyChainTradeAgreement(XmlDocument xmlDoc, iXML.TradeItem TradeItem, [Optional, DefaultParameterValue(-1L)] long ItemNo)
+    public XmlElement get_SpecifiedSupplyChainTradeAgreement(XmlDocument xmlDoc, iXML.TradeItem TradeItem, [Optional, DefaultParameterValue(-1L)] long ItemNo) => LinePart(xmlDoc, "ram:SpecifiedLineTradeAgreement", TradeItem ?? LineItem(ItemNo), (e, line) =>
     {
-        TradeItem ??= LineItem(ItemNo);
-        XmlElement e = LinePart(xmlDoc, "ram:SpecifiedLineTradeAgreement", TradeItem);
-        if (e == null) return null;
-        iXML.TradeAgreement a = TradeItem.Agreement;
+        iXML.TradeAgreement a = line.Agreement;
         AddDocument(e, "ram:BuyerOrderReferencedDocument", a.BuyerOrderReferencedDocument);
         AddDocument(e, "ram:AdditionalReferencedDocument", a.ReferencedDocument);
         AddPrice(e, "ram:GrossPriceProductTradePrice", a.GrossPrice);
         AddPrice(e, "ram:NetPriceProductTradePrice", a.NetPrice);
-        return e;
-    }
+    });
 
-    public XmlElement get_AssociatedDocumentLineDocument(XmlDocument xmlDoc, iXML.TradeItem TradeItem)
+    public XmlElement get_AssociatedDocumentLineDocument(XmlDocument xmlDoc, iXML.TradeItem TradeItem) => LinePart(xmlDoc, "ram:AssociatedDocumentLineDocument", TradeItem, (e, line) =>
     {
-        XmlElement e = LinePart(xmlDoc, "ram:AssociatedDocumentLineDocument", TradeItem);
-        if (e == null) return null;
-        Val(e, "ram:LineID", TradeItem.LineID);
-        foreach (iXML.TradeItemNote n in TradeItem.Notes) AddNote(e, n);
-        return e;
-    }
+        Val(e, "ram:LineID", line.LineID);
+        foreach (iXML.TradeItemNote n in line.Notes) AddNote(e, n);
+    });
 
     // ---------------------------------------------------------------- helpers
 
@@ -415,11 +368,7 @@ public partial class XML
     }
 
     /// <summary>Entry Entry of a list of line Index, or null with LastError.</summary>
-    T GetFrom<T>(long Index, Func<iXML.TradeItem, List<T>> list, long Entry, string what) where T : class
-    {
-        iXML.TradeItem t = LineItem(Index);
-        return t == null ? null : Item(list(t), Entry, what);
-    }
+    T GetFrom<T>(long Index, Func<iXML.TradeItem, List<T>> list, long Entry, string what) where T : class => LineItem(Index) is iXML.TradeItem t ? Item(list(t), Entry, what) : null;
 
     /// <summary>The line's last allowance or charge; a new allowance when it has none.</summary>
     iXML.AppliedTradeAllowanceCharge LastAllowanceCharge(int Itemno)
@@ -431,12 +380,13 @@ public partial class XML
 
     static string[] NoteLines(iXML.TradeItemNote note) => note?.Content.Replace("\r\n", "\n").Split('\n');
 
-    /// <summary>A part of a line, made in xmlDoc for the caller to place; null with LastError without document or line.</summary>
-    XmlElement LinePart(XmlDocument xmlDoc, string name, iXML.TradeItem TradeItem)
+    /// <summary>A part of a line, made in xmlDoc and filled with the line for the caller to place; null with LastError without document or line.</summary>
+    XmlElement LinePart(XmlDocument xmlDoc, string name, iXML.TradeItem TradeItem, Action<XmlElement, iXML.TradeItem> fill)
     {
-        if (xmlDoc != null && TradeItem != null) return xmlDoc.CreateElement(name, RAM);
-        LastError = "A line part needs an XmlDocument and a line item.";
-        return null;
+        XmlElement e = xmlDoc != null && TradeItem != null ? xmlDoc.CreateElement(name, RAM) : null;
+        if (e == null) LastError = "A line part needs an XmlDocument and a line item.";
+        else fill(e, TradeItem);
+        return e;
     }
 
     static void AddPrice(XmlNode parent, string name, iXML.TradePrice p)

@@ -44,11 +44,7 @@ public partial class XML
         return null;
     }
 
-    public string ExtractXML(string InvoicePath)
-    {
-        byte[] xml = Attempt<byte[]>(null, () => PdfFile.InvoiceXml(File.ReadAllBytes(InvoicePath)));
-        return xml == null ? "" : new StreamReader(new MemoryStream(xml)).ReadToEnd();
-    }
+    public string ExtractXML(string InvoicePath) => Attempt(null, () => PdfFile.InvoiceXml(File.ReadAllBytes(InvoicePath))) is byte[] xml ? new StreamReader(new MemoryStream(xml)).ReadToEnd() : "";
 
     public void AddFile2Attach(string FilePath) => filesToAttach.Add(FilePath);
 
@@ -65,10 +61,7 @@ public partial class XML
         string xmp = get_PDFMetaData_STR(InputPDF);
         string[] fx = xmp == "" ? null : Attempt(null, () => PdfFile.FacturX(xmp) ?? throw new InvalidDataException("The XMP holds no Factur-X values."));
         if (fx == null) return false;
-        ZUGFeRD_DocumentType = fx[0];
-        ZUGFeRD_FileName = fx[1];
-        ZUGFeRD_Version = fx[2];
-        ZUGFeRD_Level = fx[3];
+        (ZUGFeRD_DocumentType, ZUGFeRD_FileName, ZUGFeRD_Version, ZUGFeRD_Level) = (fx[0], fx[1], fx[2], fx[3]);
         XMLMetaDataSTR = xmp;
         return true;
     }
@@ -86,7 +79,7 @@ public partial class XML
 
     public byte[] GetZUGFeRD_XMLfromPDF(string InputPDF, [Optional, DefaultParameterValue("")] string Licensekey, [Optional, DefaultParameterValue(0)] ref int DataLenght)
     {
-        byte[] xml = Attempt<byte[]>(null, () => PdfFile.InvoiceXml(File.ReadAllBytes(InputPDF)));
+        byte[] xml = Attempt(null, () => PdfFile.InvoiceXml(File.ReadAllBytes(InputPDF)));
         DataLenght = xml?.Length ?? 0;
         return xml;
     }
@@ -148,8 +141,8 @@ public partial class XML
 
     public bool LoadPDF2Mem(string PDFFilePath, string OwnwerPass = "", string LicenseKey = "")
     {
-        List<iXML.PDFAttachment> list = Attempt(null, () => PdfFile.Attachments(File.ReadAllBytes(PDFFilePath), OwnwerPass));
-        loadedAttachments = list ?? loadedAttachments;
+        iXML.PDFAttachment[] list = get_PDFAttachments(PDFFilePath, OwnwerPass);
+        loadedAttachments = list?.ToList() ?? loadedAttachments;
         return list != null;
     }
 
@@ -258,10 +251,8 @@ internal static class PdfFile
     /// <summary>Embeds a file (replacing one of that name) into the EmbeddedFiles name tree and /AF, as PDF/A-3 asks.</summary>
     internal static void Embed(PdfDocument doc, string name, byte[] data, string relationship)
     {
-        string[] mime = " .xml text/xml .pdf application/pdf .png image/png .jpg image/jpeg .csv text/csv".Split(' ');
-        int m = Array.IndexOf(mime, Path.GetExtension(name).ToLowerInvariant());
         var stream = new PdfEmbeddedFileStream(doc, new MemoryStream(data));
-        stream.Elements.SetName("/Subtype", "/" + (m > 0 ? mime[m + 1] : "application/octet-stream"));
+        stream.Elements.SetName("/Subtype", "/" + (name.EndsWith(".xml", StringComparison.OrdinalIgnoreCase) ? "text/xml" : XML.Mime(name)));
         var spec = new PdfFileSpecification(doc, stream, name);
         spec.Elements.SetName("/AFRelationship", "/" + relationship);
         doc.Internals.AddObject(spec);
