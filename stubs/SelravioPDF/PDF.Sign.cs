@@ -86,8 +86,9 @@ public partial class PDF
         store.Open(OpenFlags.ReadOnly);
         var withKey = store.Certificates.Cast<X509Certificate2>().Where(c => c.HasPrivateKey).ToArray();
         store.Close();
+        // A serial is a number: a leading zero (DER's sign byte) may be shown or not.
         serial = serial.Replace(" ", "");
-        var found = withKey.FirstOrDefault(c => c.SerialNumber.Equals(serial, StringComparison.OrdinalIgnoreCase));
+        var found = withKey.FirstOrDefault(c => c.SerialNumber.TrimStart('0').Equals(serial.TrimStart('0'), StringComparison.OrdinalIgnoreCase));
         if (found == null && serial != "" && stopIfNotFound) throw new CryptographicException("No certificate with the serial number " + serial + " and a private key.");
         return found ?? withKey.FirstOrDefault(c => c.NotBefore <= DateTime.Now && DateTime.Now <= c.NotAfter) ?? throw new CryptographicException("No valid certificate with a private key.");
     }
