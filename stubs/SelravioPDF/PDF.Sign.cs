@@ -19,6 +19,7 @@ using Org.BouncyCastle.Crypto.Operators;
 using Org.BouncyCastle.Security;
 using Org.BouncyCastle.Tsp;
 using Org.BouncyCastle.X509;
+using Org.BouncyCastle.X509.Extension;
 using PdfSharp.Drawing;
 using PdfSharp.Pdf;
 using PdfSharp.Pdf.Annotations;
@@ -39,6 +40,8 @@ public partial class PDF
     /// OutputPDF (InputPDF itself when empty). Returns False with the reason in LastErrorSTR.
     /// SignatureHashtype: 1 SHA-1, 2 SHA-256, 3 SHA-384, 4 SHA-512. The place of a visible
     /// signature counts from the page's top left, in points or in percent of the page.
+    /// IncludeCRL embeds the CRLs of the certificate's distribution points. ForceSettingsGUI and
+    /// PIN find nothing to act on here: Mono has no certificate picker, and its store's keys no PIN.
     /// </summary>
     public static bool Sign_PDF(string InputPDFPath, string Licensekey, string CertificateSerialNumber, int SignatureHashtype, string SignReason, string SignContact, string SignLocation, string OutputPDFPath, string SignatureImagePath, double SignatureLeft, double SignatureTop, double SignatureWidth, double SignatureHeight, int SignPage, string InputPDFPassword, bool DoOverWrite, string TSAURL, int signatureLength, bool SizeIsPercent, bool ForceSettingsGUI, bool StopIfCertNotFound, ref string LastErrorSTR, bool DoCAdES, bool IncludeCRL, string PIN, ref string CertificateEmailAddress, ref X509Certificate2 Usedx509)
     {
@@ -60,7 +63,7 @@ public partial class PDF
             }
             // PDFsharp counts from the bottom; an empty rectangle is an invisible signature.
             bool visible = SignatureWidth > 0 && SignatureHeight > 0;
-            var signer = new Signer { Doc = doc, Cert = DotNetUtilities.FromX509Certificate(Usedx509), Key = DotNetUtilities.GetKeyPair(Usedx509.PrivateKey).Private, Image = SignatureImagePath, Contact = SignContact, CAdES = DoCAdES, Tsa = TSAURL, Size = signatureLength,
+            var signer = new Signer { Doc = doc, Cert = DotNetUtilities.FromX509Certificate(Usedx509), Key = DotNetUtilities.GetKeyPair(Usedx509.PrivateKey).Private, Image = SignatureImagePath, Contact = SignContact, CAdES = DoCAdES, IncludeCRL = IncludeCRL, Tsa = TSAURL, Size = signatureLength,
                 Digest = new[] { "SHA-1", "SHA-256", "SHA-384", "SHA-512" }[SignatureHashtype >= 1 && SignatureHashtype <= 4 ? SignatureHashtype - 1 : 1] };
             DigitalSignatureHandler.ForDocument(doc, signer, new DigitalSignatureOptions
             {
@@ -104,7 +107,7 @@ public partial class PDF
         internal X509Certificate Cert;
         internal AsymmetricKeyParameter Key;
         internal string Digest = "SHA-256", Tsa = "", Image = "", Contact = "";
-        internal bool CAdES;
+        internal bool CAdES, IncludeCRL;
         internal int Size;
 
         public string CertificateName { get { Complete(); return Cert.SubjectDN.GetValueList(X509Name.CN).FirstOrDefault(); } }
@@ -138,8 +141,21 @@ public partial class PDF
             var gen = new CmsSignedDataGenerator();
             gen.AddSignerInfoGenerator(builder.Build(new Asn1SignatureFactory(Digest.Replace("-", "") + "WithRSA", Key), Cert));
             gen.AddCertificate(Cert);
+            if (IncludeCRL)
+                foreach (string url in CrlUrls()) gen.AddCrl(new X509CrlParser().ReadCrl(new WebClient().DownloadData(url)));
             CmsSignedData signed = gen.Generate(new CmsProcessableByteArray(data), false);
             return Task.FromResult((Tsa == "" ? signed : TimeStamp(signed)).GetEncoded("DER"));
+        }
+
+        /// <summary>The addresses of the certificate's CRL distribution points.</summary>
+        IEnumerable<string> CrlUrls()
+        {
+            Asn1OctetString ext = Cert.GetExtensionValue(X509Extensions.CrlDistributionPoints);
+            if (ext == null) yield break;
+            foreach (DistributionPoint point in CrlDistPoint.GetInstance(X509ExtensionUtilities.FromExtensionValue(ext)).GetDistributionPoints())
+                if (point.DistributionPointName?.Name is GeneralNames names)
+                    foreach (GeneralName name in names.GetNames())
+                        if (name.TagNo == GeneralName.UniformResourceIdentifier) yield return name.Name.ToString();
         }
 
         /// <summary>Asks the time-stamp authority to stamp the signature value.</summary>
