@@ -39,7 +39,7 @@ public partial class XML
                 gfx.DrawImage(head, 0, 0, gfx.PageSize.Width, gfx.PageSize.Height);
             y = margin;
         }
-        foreach (string sheet in (AsciiText ?? "").Replace("\r\n", "\n").Split('\f'))
+        foreach (string sheet in (AsciiText ?? "").Replace("\r\n", "\n").Replace("\n\f", "\f").TrimEnd('\n', '\f').Split('\f'))
         {
             NewPage();
             foreach (string line in sheet.Split('\n'))

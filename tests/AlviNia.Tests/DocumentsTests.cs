@@ -33,10 +33,10 @@ public class DocumentsTests
     {
         string t = dir + "/t.pdf";
         Assert.True(x.Ascii2PDF(new string('\n', 60) + "LOGO", dir + "/head.pdf"));
-        Assert.True(x.Ascii2PDF(string.Join("\n", Enumerable.Range(1, 120).Select(i => (i == 9 ? "\f" : "") + "line " + i)), t, "", 0, 0, dir + "/head.pdf", true));
+        Assert.True(x.Ascii2PDF(string.Join("\n", Enumerable.Range(1, 120).Select(i => (i == 9 ? "\f" : "") + "line " + i)) + "\n\f", t, "", 0, 0, dir + "/head.pdf", true));
         Assert.Contains("LOGO", Text(t, 1));
         Assert.DoesNotContain("LOGO", Text(t, 2));
-        Assert.Matches("^line 1\n(.|\n)*line 8\n(.|\n)*\fline 9\n(.|\n)*line 120\n", Text(t));
+        Assert.Matches("^line 1\n(.|\n)*line 8\n(.|\n)*\fline 9\n(.|\n)*line 120\n+\f$", Text(t));
     }
 
     [Fact]
