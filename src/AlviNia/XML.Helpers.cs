@@ -255,7 +255,7 @@ public partial class XML
     {
         // The date in the UNTDID 2379 format CII takes: 102 CCYYMMDD, 610 CCYYMM, 616 CCYYWW.
         string d = CIIDate(DateSTR, DateForms);
-        if (d == "" || DateFormatSTR == "102")
+        if (d == "" || DateFormatSTR is "102" or "" or null)
             return d;
         if (DateFormatSTR == "610")
             return d.Substring(0, 6);

@@ -36,6 +36,7 @@ public class HelpersTests
         Assert.Equal("20240331", x.convertUBLdateToCII("2024-03-31"));
         Assert.Equal("20240331", x.convertFormsdateToCII("31.03.2024"));
         Assert.Equal("202501", x.get_DateFormat("30.12.2024", "616"));
+        Assert.Equal("20240331", x.get_DateFormat("31.03.2024", ""));
         Assert.Equal("Groesse Cafe", x.ReplaceUmlautsWithAscii("Größe Café"));
         string n = "12345";
         x.Check18Digits(ref n);
