@@ -71,8 +71,8 @@ public partial class XML
 
     public void setZUGFeRD_StructureOBJ(ref object ZugferdObj)
     {
-        Invoice = ZugferdObj as iXML.ZUGFeRD;
-        if (Invoice == null) LastError = "The object is no invoice structure (iXML.ZUGFeRD).";
+        if (ZugferdObj is iXML.ZUGFeRD inv) Invoice = inv;
+        else LastError = "The object is no invoice structure (iXML.ZUGFeRD).";
     }
 
     public void AddDocumentNote(string Content, string SubjectCode = "", string ContentCode = "")

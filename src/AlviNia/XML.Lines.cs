@@ -162,9 +162,9 @@ public partial class XML
         (RateApplicablePercent, CategoryCode, Reason, ExemptionReasonCode, CalculatedAmount, TypeCode) = (t.RateApplicablePercent, t.CategoryCode, t.ExemptionReason, t.ExemptionReasonCode, t.CalculatedAmount, t.TypeCode);
     }
 
-    public void AddItemAllowancePercent(int Itemno, string AllowancePercent) => LastAllowanceCharge(Itemno)?.CalculationPercent = AllowancePercent;
+    public void AddItemAllowancePercent(int Itemno, string AllowancePercent) => LastAllowance(Itemno)?.CalculationPercent = AllowancePercent;
 
-    public void AddItemAllowanceBasisAmount(int Itemno, string AllowanceBasisAmount) => LastAllowanceCharge(Itemno)?.BasisAmount = AllowanceBasisAmount;
+    public void AddItemAllowanceBasisAmount(int Itemno, string AllowanceBasisAmount) => LastAllowance(Itemno)?.BasisAmount = AllowanceBasisAmount;
 
     public int AddProduct_Comfort(string PositionID, string Note, string SellerAssignedID, string BilledQuantity, string QuantityUnit, string ProductName, string ProductDescription, string GrossPrice, string GrossPriceCurrency, string BasisQuantity, string BasisQuantityUnitCode, bool AllowanceChargeIndicator, string AllowanceAmount, string AllowanceAmountCurrencyID, string AllowanceReason, string NetPrice, string NetPriceCurrencyID, string NetPriceBasisQuantity, string NetPriceBasisQauntityUnit, string TaxTypeCode, string TAXCategoryCode, string TAXPercent, string TaxExemptionReason, string TotalAmount, string TotalAmountCurrencyID, string GlobalID = "", string GlobalIDScheme = "")
     {
@@ -370,12 +370,12 @@ public partial class XML
     /// <summary>Entry Entry of a list of line Index, or null with LastError.</summary>
     T GetFrom<T>(long Index, Func<iXML.TradeItem, List<T>> list, long Entry, string what) where T : class => LineItem(Index) is iXML.TradeItem t ? Item(list(t), Entry, what) : null;
 
-    /// <summary>The line's last allowance or charge; a new allowance when it has none.</summary>
-    iXML.AppliedTradeAllowanceCharge LastAllowanceCharge(int Itemno)
+    /// <summary>The line's last allowance (not a charge); a new one when it has none.</summary>
+    iXML.AppliedTradeAllowanceCharge LastAllowance(int Itemno)
     {
         List<iXML.AppliedTradeAllowanceCharge> list = LineItem(Itemno)?.Settlement.AllowanceCharges;
-        if (list?.Count == 0) list.Add(new iXML.TradeAllowanceCharge());
-        return list?[list.Count - 1];
+        if (list != null && !list.Exists(a => !a.ChargeIndicator)) list.Add(new iXML.TradeAllowanceCharge());
+        return list?.FindLast(a => !a.ChargeIndicator);
     }
 
     static string[] NoteLines(iXML.TradeItemNote note) => note?.Content.Replace("\r\n", "\n").Split('\n');

@@ -90,7 +90,7 @@ public class LinesTests
         bool isCharge = false;
         string percent = "", basis = "", amount = "", code = "", reason = "";
         x.getItemSpecifiedTradeAllowanceCharge(i, 1, ref isCharge, ref percent, ref basis, ref amount, ref code, ref reason);
-        Assert.Equal("True 60.00 3.00 Freight", string.Join(" ", isCharge, basis, amount, reason));
-        Assert.Equal("False 5", x.get_TradeItemAllowances(i)[0].ChargeIndicator + " " + x.get_Trade_ItemAllowance(i, 0).CalculationPercent);
+        Assert.Equal("True  3.00 Freight", string.Join(" ", isCharge, basis, amount, reason));
+        Assert.Equal("False 5 60.00", x.get_TradeItemAllowances(i)[0].ChargeIndicator + " " + x.get_Trade_ItemAllowance(i, 0).CalculationPercent + " " + x.get_Trade_ItemAllowance(i, 0).BasisAmount);
     }
 }
