@@ -257,12 +257,14 @@ internal static class PdfFile
         spec.Elements.SetName("/AFRelationship", "/" + relationship);
         doc.Internals.AddObject(spec);
         PdfCatalog catalog = doc.Internals.Catalog;
-        var files = Files(doc).Where(f => f.Item1 != name).Append((name, spec.Reference)).OrderBy(f => f.Item1, StringComparer.Ordinal);
+        // The invoice XML also replaces one written under the other standard's name.
+        bool Replaced(string n) => n == name || relationship == "Alternative" && (n == "factur-x.xml" || n == "xrechnung.xml");
+        var files = Files(doc).Where(f => !Replaced(f.Item1)).Append((name, spec.Reference)).OrderBy(f => f.Item1, StringComparer.Ordinal);
         var tree = new PdfDictionary(doc);
         tree.Elements["/Names"] = new PdfArray(doc, files.SelectMany(f => new[] { new PdfString(f.Item1), f.Item2 }).ToArray());
         catalog.Names.Elements["/EmbeddedFiles"] = tree;
         PdfArray af = catalog.Elements.GetArray("/AF") ?? new PdfArray(doc);
-        catalog.Elements["/AF"] = new PdfArray(doc, af.Elements.Where(f => FileName(Deref(f)) != name).Append(spec.Reference).ToArray());
+        catalog.Elements["/AF"] = new PdfArray(doc, af.Elements.Where(f => !Replaced(FileName(Deref(f)))).Append(spec.Reference).ToArray());
     }
 
     /// <summary>PDF 1.7 and an sRGB output intent.</summary>
