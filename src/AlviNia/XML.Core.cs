@@ -92,12 +92,7 @@ public partial class XML
         Schema = Inv.Buyer.LegalIDScheme;
     }
 
-    public string get_SellerLegalID(string Schema = "")
-    {
-        // With a Schema, only an ID of that scheme is returned.
-        iXML.TradeParty p = Inv.Seller;
-        return Schema == "" || Schema == p.LegalIDScheme ? p.LegalID : "";
-    }
+    public string get_SellerLegalID(string Schema = "") => LegalID(Inv.Seller, Schema);
 
     public void set_SellerLegalID([Optional, DefaultParameterValue("")] string Schema, string value)
     {
@@ -105,12 +100,7 @@ public partial class XML
         Inv.Seller.LegalIDScheme = Schema;
     }
 
-    public string get_BuyerLegalID(string Schema = "")
-    {
-        // With a Schema, only an ID of that scheme is returned.
-        iXML.TradeParty p = Inv.Buyer;
-        return Schema == "" || Schema == p.LegalIDScheme ? p.LegalID : "";
-    }
+    public string get_BuyerLegalID(string Schema = "") => LegalID(Inv.Buyer, Schema);
 
     public void set_BuyerLegalID([Optional, DefaultParameterValue("")] string Schema, string value)
     {
@@ -335,6 +325,9 @@ public partial class XML
         p.Phone = Telephone;
         p.Fax = FAX;
     }
+
+    /// <summary>The party's legal ID; with a Schema, only an ID of that scheme.</summary>
+    static string LegalID(iXML.TradeParty p, string Schema) => Schema == "" || Schema == p.LegalIDScheme ? p.LegalID : "";
 
     static string TaxID(iXML.TradeParty p, string Scheme) => p.TaxRegistrations.Find(t => t.Scheme == Scheme)?.ID ?? "";
 
