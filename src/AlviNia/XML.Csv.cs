@@ -65,7 +65,7 @@ public partial class XML
     static readonly (string Name, Func<iXML.ZUGFeRD, object> Rows, (string Head, string Path)[] Cols)[] CsvFiles =
     {
         ("Seller", v => v.Seller, PartyCols), ("Buyer", v => v.Buyer, PartyCols),
-        ("Items", v => v.TradeItems, Cols(typeof(iXML.TradeItem), "", "Notes.0.", "Product.", "Agreement.GrossPrice.", "Agreement.GrossPrice.AllowanceCharges.0.", "Agreement.NetPrice.", "Delivery.", "Settlement.Taxes.0.", "Settlement.")),
+        ("Items", v => v.TradeItems, Cols(typeof(iXML.TradeItem), "", "Notes.0.", "Product.", "Agreement.GrossPrice.", "Agreement.GrossPrice.AllowanceCharges.0.", "Agreement.NetPrice.", "Delivery.", "Settlement.Taxes.0.", "Settlement.", "Settlement.AllowanceCharges.0.")),
         ("Totals", v => v, Cols(typeof(iXML.ZUGFeRD), "", "InvoiceDate.", "Notes.0.", "PaymentTerms.0.", "PaymentTerms.0.DueDate.")
             .Concat(Enum.GetNames(typeof(iXML.SummationType)).SelectMany((n, i) => new[] { (n, "Totals." + i), (n + "Currency", "TotalCurrencies." + i) })).ToArray()),
         ("Allowances", v => v.AllowanceCharges, Cols(typeof(iXML.TradeAllowanceCharge), "", "Taxes.0.")), ("ShipTo", v => v.ShipTo, PartyCols), ("ShipFrom", v => v.ShipFrom, PartyCols)
@@ -114,7 +114,7 @@ public partial class XML
         var rows = new List<string[]>();
         var row = new List<string>();
         string s = Regex.Escape(sep);
-        foreach (Match m in Regex.Matches(text, "\\G(\"(?:[^\"]|\"\")*\"|(?:(?!" + s + ")[^\"\r\n])*)(" + s + "|\r?\n|$)"))
+        foreach (Match m in Regex.Matches(text, "\\G(\"(?:[^\"]|\"\")*\"|(?:(?!" + s + ")[^\r\n])*)(" + s + "|\r?\n|$)"))
         {
             string f = m.Groups[1].Value;
             row.Add(f.StartsWith("\"") ? f.Substring(1, f.Length - 2).Replace("\"\"", "\"") : f);

@@ -167,7 +167,7 @@ public partial class XML
                 {
                     var texts = p.SelectNodes(".//w:t", ns).Cast<XmlElement>().ToList();
                     texts[0].InnerText = string.Concat(texts.Select(t => t.InnerText));
-                    texts[0].SetAttribute("space", "http://www.w3.org/XML/1998/namespace", "preserve");
+                    texts[0].SetAttribute("xml:space", "preserve");
                     texts.Skip(1).ToList().ForEach(t => t.ParentNode.RemoveChild(t));
                 }
                 foreach (string each in new[] { "Line", "Tax" })
@@ -243,9 +243,9 @@ public partial class XML
                 var rows = block.LocalName == "p" ? new List<string[]> { new[] { Text(block) } } : block.SelectNodes("w:tr", w).Cast<XmlNode>()
                     .Select(r => r.SelectNodes("w:tc", w).Cast<XmlNode>().Select(c => string.Join(" ", c.SelectNodes(".//w:p", w).Cast<XmlNode>().Select(Text))).ToArray()).ToList();
                 foreach (string[] r in rows) // the cells in columns
-                    text.Append(string.Join("  ", r.Select((c, i) => c.PadRight(rows.Max(o => i < o.Length ? o[i].Length : 0)))).TrimEnd() + "\n");
+                    text.Append(string.Join("  ", r.Select((c, i) => c.PadRight(rows.Max(o => i < o.Length ? o[i].Length : 0)))).TrimEnd(' ') + "\n");
             }
-            string all = ConverDecimalDot2Comma ? Regex.Replace(text.ToString(), @"(?<=\d)\.(?=\d)", ",") : text.ToString();
+            string all = ConverDecimalDot2Comma ? Regex.Replace(text.ToString(), @"(?<!\d\.?)(\d+)\.(\d+)(?!\.?\d)", "$1,$2") : text.ToString();
             return Ascii2PDF(all, Output_PDF_Path);
         }
         catch (Exception ex)

@@ -75,12 +75,12 @@ Public Class RemoteSigner
         Return Nothing
     End Function
 
-    '--- reads InputPDF, seals it and writes OutputPDF ---
+    '--- reads InputPDF, seals it and writes OutputPDF (empty: InputPDF) ---
     Public Function SealFile(ByVal InputPDF As String, ByVal OutputPDF As String) As Boolean
         Try
             Dim sealed() As Byte = SealBytes(File.ReadAllBytes(InputPDF))
             If sealed Is Nothing Then Return False
-            File.WriteAllBytes(OutputPDF, sealed)
+            File.WriteAllBytes(If(OutputPDF = "", InputPDF, OutputPDF), sealed)
             Return True
         Catch ex As Exception
             LastError = ex.Message

@@ -26,6 +26,7 @@ public class CsvTests
     public void CsvFilesBringTheInvoiceBackAndAreNotOverwrittenUnasked()
     {
         XML x = MakeInvoice();
+        x.addItemSpecifiedTradeAllowanceCharge(1, false, "10", "8.00", "0.80", "95", "Discount");
         string d = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName());
         string[] p = { d + "s", d + "b", d + "i", d + "t", d + "a" };
         Assert.True(x.CreateCSV(ref p[0], ref p[1], ref p[2], ref p[3], ref p[4], false, ";"));
@@ -36,6 +37,9 @@ public class CsvTests
         Assert.True(y.ImportCSV(ref p[0], ref p[1], ref p[2], ref p[3], ref p[4], ";"));
         Assert.Equal("Bolt; \"M6\", zinc", y.get_Trade_ItemTradeProductName(0));
         Assert.Equal(Xml(x), Xml(y));
+        File.WriteAllText(p[2], "Product.Name\nRohr 12\" lang\nNut\n");
+        Assert.True(y.ImportCSV(ref p[0], ref p[1], ref p[2], ref p[3], ref p[4], ";"));
+        Assert.Equal("Nut", y.get_Trade_ItemTradeProductName(1));
     }
 
     [Fact]

@@ -28,6 +28,18 @@ public class DocumentsTests
         return dir + "/i.docx";
     }
 
+    /// <summary>The default template as Word saves it (no xml:space), with a date and a page break before the table.</summary>
+    void WordStyleTemplate()
+    {
+        Docx(false);
+        using ZipArchive z = ZipFile.Open(template, ZipArchiveMode.Update);
+        string s;
+        using (var r = new StreamReader(z.GetEntry("word/document.xml").Open())) s = r.ReadToEnd();
+        z.GetEntry("word/document.xml").Delete();
+        using var w = new StreamWriter(z.CreateEntry("word/document.xml").Open());
+        w.Write(s.Replace(" xml:space=\"preserve\"", "").Replace("<w:tbl>", "<w:p><w:r><w:t>15.12.2026</w:t><w:br w:type=\"page\"/></w:r></w:p><w:tbl>"));
+    }
+
     [Fact]
     public void TextPagesInOrderLetterheadOnFirstOnly()
     {
@@ -42,17 +54,21 @@ public class DocumentsTests
     [Fact]
     public void InvoiceBecomesWordDocWithRowPerLine()
     {
+        WordStyleTemplate();
         string xml = new StreamReader(ZipFile.OpenRead(Docx(true)).GetEntry("word/document.xml").Open()).ReadToEnd();
         Assert.True(File.Exists(template));
         foreach (string v in Values.Append("2,5")) Assert.Contains(v, xml);
         Assert.DoesNotContain("{", xml);
+        Assert.Contains("<w:t xml:space=\"preserve\">Invoice RE-7", xml);
     }
 
     [Fact]
     public void WordDocumentBecomesAPdf()
     {
-        Assert.True(x.ConvertDOCX2PDF(Docx(false), ref pdf));
-        foreach (string v in Values.Append("2.5")) Assert.Contains(v, Text(dir + "/i.pdf"));
+        WordStyleTemplate();
+        Assert.True(x.ConvertDOCX2PDF(Docx(false), ref pdf, true, "", true));
+        foreach (string v in Values.Append("2,5").Append("15.12.2026")) Assert.Contains(v, Text(dir + "/i.pdf"));
+        Assert.Contains("Widget", Text(dir + "/i.pdf", 2));
     }
 
     [Fact]

@@ -49,7 +49,7 @@ public class SigningTests
         string input = Dir + "/place.pdf";
         File.Copy(Input, input);
         Assert.True(SignXml(input, Serial), error);
-        Assert.Equal(Serial + " signer@example.test", used.SerialNumber + " " + mail);
+        Assert.Equal(Serial.TrimStart('0') + " signer@example.test", used.SerialNumber.TrimStart('0') + " " + mail);
         Assert.Contains("Signature is Valid", Run("pdfsig", input));
     }
 

@@ -52,6 +52,8 @@ Public Class RemoteSigningTests
         Dim pdf As String = Text.Encoding.GetEncoding(28591).GetString(File.ReadAllBytes(outPdf))
         Assert.Contains("/SubFilter/ETSI.CAdES.detached", pdf)
         Assert.Contains("/Reason(Gepr" & ChrW(&HFC) & "ft)", pdf)
+        Assert.True(SignConfig.SignFile(inPdf, "", "", "", False, err, level), err)
+        Assert.Contains("/SubFilter/ETSI.CAdES.detached", File.ReadAllText(inPdf))
     End Sub
 
     <Fact>
