@@ -323,7 +323,7 @@ Public Class SignSettingsForm
         ' test server: save only after confirmation
         If rbRemote.Checked AndAlso SignConfig.IsTestServer(RemoteURL) Then
             ' Any answer other than Yes aborts the save and keeps the dialog open.
-            If MsgBox(SignConfig.TestServerWarning() & vbCrLf & vbCrLf & SignConfig.T("Save anyway (for tests)?", "Trotzdem speichern (für Tests)?"), MsgBoxStyle.YesNo Or MsgBoxStyle.Critical Or MsgBoxStyle.Question, Text) <> MsgBoxResult.Yes Then Return
+            If MsgBox(SignConfig.TestServerWarning() & vbCrLf & vbCrLf & SignConfig.T("Save anyway (for tests)?", "Trotzdem speichern (für Tests)?"), MsgBoxStyle.YesNo Or MsgBoxStyle.Critical, Text) <> MsgBoxResult.Yes Then Return
         End If
 
         ' Every field is saved whichever method is chosen, so the settings of the unused method
