@@ -205,7 +205,7 @@ namespace AlviNia
             /// to the "0.00" strings of the string overload.
             /// </summary>
             [DispId(49)]
-            void WriteTotals(double NettoTotal, double Total, double DuePayable, double TaxableTotal = (double)0.0, double TaxTotal = (double)0.0, double DiscountTotal = (double)0.0, double Prepaid = (double)0.0, double RoundingAmount = (double)0.0, double ChargeTotal = (double)0.0);
+            void WriteTotals(double NettoTotal, double Total, double DuePayable, double TaxableTotal = 0.0, double TaxTotal = 0.0, double DiscountTotal = 0.0, double Prepaid = 0.0, double RoundingAmount = 0.0, double ChargeTotal = 0.0);
             [DispId(50)]
             void WriteBuyerContactPerson(string Person_Name, string Department = "", string email = "", string Telephone = "", string FAX = "");
             [DispId(51)]
@@ -725,7 +725,7 @@ namespace AlviNia
             /// Level defaults to -1.
             /// </summary>
             [DispId(263)]
-            void EnableXmlSerializationCompileSwitch(int Level = (int)-1);
+            void EnableXmlSerializationCompileSwitch(int Level = -1);
             [DispId(264)]
             void UnloadEverything();
             [DispId(265)]
@@ -989,8 +989,8 @@ namespace AlviNia
             bool Ascii2PDF(string AsciiText,
             string OutputFile = "",
             string Font_name = "",
-            double Font_Size = (double)0.0,
-            double Line_Distance = (double)0.0,
+            double Font_Size = 0.0,
+            double Line_Distance = 0.0,
             string LetterHeadPath = "",
             bool LetterheadOnFirstPageOnly = false);
             [DispId(320)]
@@ -1069,8 +1069,8 @@ namespace AlviNia
             [Optional, DefaultParameterValue(true)] bool AutoScaling,
             [Optional, DefaultParameterValue("")] ref string PrintTitle,
             string Password = "",
-            int StartPage = (int)-1,
-            int EndPage = (int)-1);
+            int StartPage = -1,
+            int EndPage = -1);
             [DispId(342)]
             bool CreateDocFromXML(string XMLPath,
             string OutputDocPath,
@@ -1105,15 +1105,15 @@ namespace AlviNia
             [Optional, DefaultParameterValue("")] string SignLocation,
             [Optional, DefaultParameterValue("")] string OutputPDFPath,
             [Optional, DefaultParameterValue("")] string SignatureImagePath,
-            [Optional, DefaultParameterValue((double)0.0d)] double SignatureLeft,
-            [Optional, DefaultParameterValue((double)0.0)] double SignatureTop,
-            [Optional, DefaultParameterValue((double)0.0)] double SignatureWidth,
-            [Optional, DefaultParameterValue((double)0.0)] double SignatureHeight,
-            [Optional, DefaultParameterValue((int)1)] int SignPage,
+            [Optional, DefaultParameterValue(0.0)] double SignatureLeft,
+            [Optional, DefaultParameterValue(0.0)] double SignatureTop,
+            [Optional, DefaultParameterValue(0.0)] double SignatureWidth,
+            [Optional, DefaultParameterValue(0.0)] double SignatureHeight,
+            [Optional, DefaultParameterValue(1)] int SignPage,
             [Optional, DefaultParameterValue("")] string InputPDFPassword,
             [Optional, DefaultParameterValue(true)] bool DoOverWrite,
             [Optional, DefaultParameterValue("")] string TSAURL,
-            [Optional, DefaultParameterValue((int)30000)] int signatureLength,
+            [Optional, DefaultParameterValue(30000)] int signatureLength,
             [Optional, DefaultParameterValue(false)] bool SizeIsPercent,
             [Optional, DefaultParameterValue(false)] bool ForceSettingsGUI,
             [Optional, DefaultParameterValue(false)] bool StopIfCertNotFound,
