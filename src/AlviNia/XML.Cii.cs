@@ -5,9 +5,9 @@ namespace AlviNia;
 
 /// <summary>
 /// The one writer and the one reader of the invoice as UN/CEFACT Cross Industry Invoice D16B.
-/// The core writes the document's frame and the parties; each area writes its parts through the
-/// partial methods below, which the writer calls in the schema's order, and reads them back
-/// through its Read method.
+/// WriteInvoice writes the document's frame and the parties; the lines, the settlement and the
+/// references write their parts through the partial methods below, which the writer calls in the
+/// schema's order, and read them back through their Read methods.
 /// </summary>
 public partial class XML
 {

@@ -5,7 +5,7 @@ namespace AlviNia;
 
 /// <summary>
 /// The types of the invoice model that the COM interface names. The interface holds no
-/// members; each area adds the fields of its types in a partial declaration of its own.
+/// members; each iXML.*.cs file adds the fields of its types in a partial declaration of its own.
 /// </summary>
 [ComVisible(true)]
 public partial interface iXML
