@@ -29,8 +29,7 @@ public partial class XML
 
     public bool CreateCSV([Optional, DefaultParameterValue("")] ref string SellerPath, [Optional, DefaultParameterValue("")] ref string BuyerPath, [Optional, DefaultParameterValue("")] ref string ItemsPath, [Optional, DefaultParameterValue("")] ref string TotalsPath, [Optional, DefaultParameterValue("")] ref string AllowancesPath, bool DoOverWriteFiles = false, string Seperator_Char = ",")
     {
-        string[] p = CsvPaths(ref SellerPath, ref BuyerPath, ref ItemsPath, ref TotalsPath, ref AllowancesPath);
-        return WriteFiles(DoOverWriteFiles, p, i => Table(i, Seperator_Char));
+        return WriteFiles(DoOverWriteFiles, CsvPaths(ref SellerPath, ref BuyerPath, ref ItemsPath, ref TotalsPath, ref AllowancesPath), i => Table(i, Seperator_Char));
     }
 
     public bool ImportCSV([Optional, DefaultParameterValue("")] ref string SellerPath, [Optional, DefaultParameterValue("")] ref string BuyerPath, [Optional, DefaultParameterValue("")] ref string ItemsPath, [Optional, DefaultParameterValue("")] ref string TotalsPath, [Optional, DefaultParameterValue("")] ref string AllowancesPath, string SeperatorChar = ",", string ImportCharacterSet = "", string deliverto = "", string deliverfrom = "")

@@ -234,14 +234,14 @@ public partial class XML
                 word.Load(s);
             if (string.IsNullOrEmpty(Output_PDF_Path)) Output_PDF_Path = Path.ChangeExtension(Input_DOCX_Path, ".pdf");
             if (!DoOverWrite && File.Exists(Output_PDF_Path)) throw new IOException("File exists: " + Output_PDF_Path);
-            var w = Prefixes(word);
-            string Text(XmlNode p) => string.Concat(p.SelectNodes(".//w:r/w:t|.//w:r/w:tab|.//w:r/w:br", w).Cast<XmlElement>().Select(n =>
+            var ns = Prefixes(word);
+            string Text(XmlNode p) => string.Concat(p.SelectNodes(".//w:r/w:t|.//w:r/w:tab|.//w:r/w:br", ns).Cast<XmlElement>().Select(n =>
                 n.LocalName == "t" ? n.InnerText : n.LocalName == "tab" ? "\t" : n.GetAttribute("type", W) == "page" ? "\f" : "\n"));
             var text = new StringBuilder();
-            foreach (XmlNode block in word.SelectNodes("/w:document/w:body/*[self::w:p or self::w:tbl]", w))
+            foreach (XmlNode block in word.SelectNodes("/w:document/w:body/*[self::w:p or self::w:tbl]", ns))
             {
-                var rows = block.LocalName == "p" ? new List<string[]> { new[] { Text(block) } } : block.SelectNodes("w:tr", w).Cast<XmlNode>()
-                    .Select(r => r.SelectNodes("w:tc", w).Cast<XmlNode>().Select(c => string.Join(" ", c.SelectNodes(".//w:p", w).Cast<XmlNode>().Select(Text))).ToArray()).ToList();
+                var rows = block.LocalName == "p" ? new List<string[]> { new[] { Text(block) } } : block.SelectNodes("w:tr", ns).Cast<XmlNode>()
+                    .Select(r => r.SelectNodes("w:tc", ns).Cast<XmlNode>().Select(c => string.Join(" ", c.SelectNodes(".//w:p", ns).Cast<XmlNode>().Select(Text))).ToArray()).ToList();
                 foreach (string[] r in rows) // the cells in columns
                     text.Append(string.Join("  ", r.Select((c, i) => c.PadRight(rows.Max(o => i < o.Length ? o[i].Length : 0)))).TrimEnd(' ') + "\n");
             }

@@ -367,8 +367,8 @@ public partial class XML
         return list(t).Count - 1;
     }
 
-    /// <summary>Entry Entry of a list of line Index, or null with LastError.</summary>
-    T GetFrom<T>(long Index, Func<iXML.TradeItem, List<T>> list, long Entry, string what) where T : class => LineItem(Index) is iXML.TradeItem t ? Item(list(t), Entry, what) : null;
+    /// <summary>Entry EntryIndex of a list of line Index, or null with LastError.</summary>
+    T GetFrom<T>(long Index, Func<iXML.TradeItem, List<T>> list, long EntryIndex, string what) where T : class => LineItem(Index) is iXML.TradeItem t ? Item(list(t), EntryIndex, what) : null;
 
     /// <summary>The line's last allowance (not a charge); a new one when it has none.</summary>
     iXML.AppliedTradeAllowanceCharge LastAllowance(int Itemno)

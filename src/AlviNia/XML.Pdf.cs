@@ -22,7 +22,7 @@ public partial class XML
     List<iXML.PDFAttachment> loadedAttachments = new();
 
     /// <summary>Writes what make gives (null: it failed) to path, not over a file unless DoOverWrite.</summary>
-    bool PdfToFile(string path, bool DoOverWrite, Func<byte[]> make)
+    bool BytesToFile(string path, bool DoOverWrite, Func<byte[]> make)
     {
         if (File.Exists(path) && !DoOverWrite)
         {
@@ -75,7 +75,7 @@ public partial class XML
     public SelravioPDF.NET.PDF.File_Attachment[] FileAttachments(string InputPDF, string OwnwerPass = "", bool ForceLiveCycleMode = false, string Licensekey = "") =>
         get_PDFAttachments(InputPDF, OwnwerPass)?.Select(a => new SelravioPDF.NET.PDF.File_Attachment { FileName = a.FileName, Description = a.Description, MimeType = a.MimeType, FileData = a.Data }).ToArray();
 
-    public bool ExportZUGFeRDXML2Disk(string InputPDFPath, string OutputXMLPath, string Licensekey = "", bool DoOverwrite = false) => PdfToFile(OutputXMLPath, DoOverwrite, () => PdfFile.InvoiceXml(File.ReadAllBytes(InputPDFPath)));
+    public bool ExportZUGFeRDXML2Disk(string InputPDFPath, string OutputXMLPath, string Licensekey = "", bool DoOverwrite = false) => BytesToFile(OutputXMLPath, DoOverwrite, () => PdfFile.InvoiceXml(File.ReadAllBytes(InputPDFPath)));
 
     public byte[] GetZUGFeRD_XMLfromPDF(string InputPDF, [Optional, DefaultParameterValue("")] string Licensekey, [Optional, DefaultParameterValue(0)] ref int DataLenght)
     {
@@ -85,9 +85,9 @@ public partial class XML
     }
 
     // ConverDecimalDot2Comma concerns invoice text, which a PDF alone has not.
-    public bool ConvertPDF2PDFA(string InputPDF, string OutputPDF, string Licensekey, bool ConverDecimalDot2Comma = false) => PdfToFile(OutputPDF == "" ? InputPDF : OutputPDF, true, () => PdfFile.Change(File.ReadAllBytes(InputPDF), "", true, doc => null));
+    public bool ConvertPDF2PDFA(string InputPDF, string OutputPDF, string Licensekey, bool ConverDecimalDot2Comma = false) => BytesToFile(OutputPDF == "" ? InputPDF : OutputPDF, true, () => PdfFile.Change(File.ReadAllBytes(InputPDF), "", true, doc => null));
 
-    public bool AddAttachments2PDF(string InputPDF, string[] AttachmentFileList, string OutPutPDF, bool DoOverWrite, string Licensekey) => PdfToFile(OutPutPDF, DoOverWrite, () => PdfFile.Change(File.ReadAllBytes(InputPDF), "", false, doc =>
+    public bool AddAttachments2PDF(string InputPDF, string[] AttachmentFileList, string OutPutPDF, bool DoOverWrite, string Licensekey) => BytesToFile(OutPutPDF, DoOverWrite, () => PdfFile.Change(File.ReadAllBytes(InputPDF), "", false, doc =>
     {
         foreach (string f in AttachmentFileList)
             PdfFile.Embed(doc, Path.GetFileName(f), File.ReadAllBytes(f), "Unspecified");
@@ -123,7 +123,7 @@ public partial class XML
         return done;
     }
 
-    public bool MergeXMLIntoTargetPDF(string XMLPath, string PDFInputPath, string PDFOutputPath, bool DoOverWrite = false, string AdditionalFile = "", string LicenseKey = "", string Author = "", string Title = "", string Subject = "", string Keywords = "") => PdfToFile(PDFOutputPath == "" ? PDFInputPath : PDFOutputPath, DoOverWrite, () =>
+    public bool MergeXMLIntoTargetPDF(string XMLPath, string PDFInputPath, string PDFOutputPath, bool DoOverWrite = false, string AdditionalFile = "", string LicenseKey = "", string Author = "", string Title = "", string Subject = "", string Keywords = "") => BytesToFile(PDFOutputPath == "" ? PDFInputPath : PDFOutputPath, DoOverWrite, () =>
     {
         Stream output = new MemoryStream();
         using (var xml = File.OpenRead(XMLPath))
@@ -157,7 +157,7 @@ public partial class XML
     public bool SaveAttachment(string TargetPath, int Index, bool DoOverWrite = false)
     {
         iXML.PDFAttachment a = LoadedAttachment(Index);
-        return a != null && PdfToFile(Directory.Exists(TargetPath) ? Path.Combine(TargetPath, a.FileName) : TargetPath, DoOverWrite, () => a.Data);
+        return a != null && BytesToFile(Directory.Exists(TargetPath) ? Path.Combine(TargetPath, a.FileName) : TargetPath, DoOverWrite, () => a.Data);
     }
 }
 

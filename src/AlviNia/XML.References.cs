@@ -121,11 +121,11 @@ public partial class XML
     /// <summary>Document Doctype of the invoice (PositionNo below 0; its last preceding invoice) or of line PositionNo; null with LastError.</summary>
     iXML.DeliveryNoteReferencedDocument Slot(Which Doctype, long PositionNo)
     {
-        iXML.ZUGFeRD i = Inv;
+        iXML.ZUGFeRD inv = Inv;
         iXML.TradeItem t = PositionNo < 0 ? null : LineItem(PositionNo);
         if (PositionNo >= 0 && t == null) return null;
         iXML.DeliveryNoteReferencedDocument d = (t == null
-            ? new[] { i.BuyerOrderReferencedDocument, i.ContractReferencedDocument, i.DeliveryNoteReferencedDocument, i.DespatchAdviceReferencedDocument, i.ReceivingAdviceReferencedDocument, i.InvoiceReferencedDocuments.LastOrDefault() }
+            ? new[] { inv.BuyerOrderReferencedDocument, inv.ContractReferencedDocument, inv.DeliveryNoteReferencedDocument, inv.DespatchAdviceReferencedDocument, inv.ReceivingAdviceReferencedDocument, inv.InvoiceReferencedDocuments.LastOrDefault() }
             : new[] { t.Agreement.BuyerOrderReferencedDocument, null, t.Delivery.DeliveryNoteReferencedDocument, null, null, t.Settlement.InvoiceReferencedDocument }).ElementAtOrDefault((int)Doctype);
         if (d == null) LastError = (t == null ? "The invoice" : "Line " + PositionNo) + " has no " + Doctype + ".";
         return d;

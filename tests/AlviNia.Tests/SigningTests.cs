@@ -27,7 +27,7 @@ public class SigningTests
 
     internal static string Run(string file, string args) => Process.Start(new ProcessStartInfo(file, args) { UseShellExecute = false, RedirectStandardOutput = true }).StandardOutput.ReadToEnd();
 
-    bool SignXml(string input, string serial, string output = "") => xml.SignPDF(input, "", serial, OutputPDFPath: output, StopIfCertNotFound: true, LastErrorSTR: ref error, CertificateEmailAddress: ref mail, Usedx509: ref used);
+    bool SignThroughXml(string input, string serial, string output = "") => xml.SignPDF(input, "", serial, OutputPDFPath: output, StopIfCertNotFound: true, LastErrorSTR: ref error, CertificateEmailAddress: ref mail, Usedx509: ref used);
 
     bool Sign(string output, bool overwrite, string tsa = "") => SelravioPDF.NET.PDF.Sign_PDF(Input, "", Serial, 2, "Approved", "", "Berlin", output, "", 0, 0, 0, 0, 1, "", overwrite, tsa, 30000, false, false, true, ref error, false, false, "", ref mail, ref used);
 
@@ -48,7 +48,7 @@ public class SigningTests
     {
         string input = Dir + "/place.pdf";
         File.Copy(Input, input);
-        Assert.True(SignXml(input, Serial), error);
+        Assert.True(SignThroughXml(input, Serial), error);
         Assert.Equal(Serial.TrimStart('0') + " signer@example.test", used.SerialNumber.TrimStart('0') + " " + mail);
         Assert.Contains("Signature is Valid", Run("pdfsig", input));
     }
@@ -58,7 +58,7 @@ public class SigningTests
     {
         string output = Dir + "/old.pdf";
         File.WriteAllText(output, "old");
-        Assert.False(SignXml(Input, "0BADC0DE", output + ".pdf"));
+        Assert.False(SignThroughXml(Input, "0BADC0DE", output + ".pdf"));
         Assert.Contains("0BADC0DE", xml.LastError);
         Assert.False(Sign(output, false));
         Assert.Equal("old", File.ReadAllText(output));
