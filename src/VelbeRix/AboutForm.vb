@@ -80,7 +80,7 @@ Public Class AboutForm
              If(copyright <> "", copyright & " ", "") & company & vbCrLf & vbCrLf &
              DescriptionLine1 & vbCrLf & DescriptionLine2 & vbCrLf & vbCrLf &
              SignConfig.T("Questions, licensing and support", "Fragen, Lizenzen und Support") & vbCrLf &
-             "(" & SignConfig.T("contact ", "Kontakt: ") & "info@vendor.example)."
+             "(" & SignConfig.T("contact ", "Kontakt: ") & SupportMail & ")."
         col.Controls.Add(about)
 
         Dim contactHeading As New Label()
@@ -220,9 +220,7 @@ Public Class AboutForm
     End Sub
 
     Private Sub MailLink_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles MailLink.LinkClicked
-        ' The address is written out here and in the about text separately from SupportMail, so
-        ' change all three together.
-        OpenLink("mailto:info@vendor.example", MailLink)
+        OpenLink("mailto:" & SupportMail, MailLink)
     End Sub
 End Class
 End Namespace

@@ -344,16 +344,15 @@ Public Module SignConfig
                 Dim SignError As String = ""
                 ' A certificate is preselected only when a serial number is configured. Otherwise
                 ' the signing call chooses one itself.
-                Dim CAPICOMOK As Boolean = (Trim(CertSerial) <> "")
+                Dim StopIfCertNotFound As Boolean = (Trim(CertSerial) <> "")
                 Dim ret As Boolean
-                Dim Base64CAPICOMCert As String = ""
+                Dim CertEmail As String = ""
                 Dim SignCert As X509Certificates.X509Certificate2 = Nothing
                 If UseStaticPDFSign Then
-                    ret = PDF.Sign_PDF(InputPDF, LicenseKey, Trim(CertSerial), 2, signReason, Contact, Location, OutputPDF, "", 0, 0, 0, 0, 1, "", True, Trim(TSAURL), 30000, False, False, CAPICOMOK, SignError, False, False, "", Base64CAPICOMCert, SignCert)
+                    ret = PDF.Sign_PDF(InputPDF, LicenseKey, Trim(CertSerial), 2, signReason, Contact, Location, OutputPDF, "", 0, 0, 0, 0, 1, "", True, Trim(TSAURL), 30000, False, False, StopIfCertNotFound, SignError, False, False, "", CertEmail, SignCert)
                 Else
-                    Dim iLic As iXML.ZUGFeRDVersion = iXML.ZUGFeRDVersion.Version2
-                    Dim iXMLObject As New AlviNia.XML(LicenseKey, iLic)
-                    ret = iXMLObject.SignPDF(InputPDF, LicenseKey, Trim(CertSerial), 2, signReason, Contact, Location, OutputPDF, "", 0, 0, 0, 0, 1, "", True, Trim(TSAURL), 30000, False, False, CAPICOMOK, SignError, False, False, "", Base64CAPICOMCert, "", False, True, SignCert)
+                    Dim iXMLObject As New AlviNia.XML(LicenseKey, iXML.ZUGFeRDVersion.Version2)
+                    ret = iXMLObject.SignPDF(InputPDF, LicenseKey, Trim(CertSerial), 2, signReason, Contact, Location, OutputPDF, "", 0, 0, 0, 0, 1, "", True, Trim(TSAURL), 30000, False, False, StopIfCertNotFound, SignError, False, False, "", CertEmail, "", False, True, SignCert)
                     ' The error is taken from the object only when the call returned no text of
                     ' its own.
                     If Not ret AndAlso SignError = "" Then SignError = iXMLObject.LastError

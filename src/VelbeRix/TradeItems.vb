@@ -40,13 +40,13 @@ Public Class TradeItems
         End Set
     End Property
 
-    Private _decription As String
+    Private _description As String
     Public Property Description
         Get
-            Return _decription
+            Return _description
         End Get
         Set(value)
-            _decription = value
+            _description = value
         End Set
     End Property
 
